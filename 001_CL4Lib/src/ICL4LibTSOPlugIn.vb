@@ -1,0 +1,12 @@
+''' <summary>
+''' Contract for TSO menu plugins; PerformAction receives the editor's main form.
+''' </summary>
+Public Interface ICL4LibTSOPlugIn
+
+    ''' <summary>
+    ''' Run this task.
+    ''' </summary>
+    ''' <param name="docWindow">Named object to be treated as 'document'.</param>
+    Sub PerformAction(ByVal docWindow As CL4Mainform)
+
+End Interface

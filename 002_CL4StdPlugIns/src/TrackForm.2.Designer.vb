@@ -1,0 +1,94 @@
+Imports System.Windows.Forms
+Imports CL4Lib
+
+Partial Class TrackForm
+    Inherits CLTrkDocForm
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.  
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.StatusBar1 = New System.Windows.Forms.StatusBar
+        Me.SBSegments = New System.Windows.Forms.StatusBarPanel
+        Me.sbTrackLen = New System.Windows.Forms.StatusBarPanel
+        Me.SBMiles = New System.Windows.Forms.StatusBarPanel
+        Me.SBTSOs = New System.Windows.Forms.StatusBarPanel
+        Me.SBTSDs = New System.Windows.Forms.StatusBarPanel
+        Me.cmTrackForm = New System.Windows.Forms.ContextMenu
+        CType(Me.SBSegments, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.sbTrackLen, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.SBMiles, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.SBTSOs, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.SBTSDs, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'StatusBar1
+        '
+        Me.StatusBar1.Location = New System.Drawing.Point(0, 360)
+        Me.StatusBar1.Name = "StatusBar1"
+        Me.StatusBar1.Panels.AddRange(New System.Windows.Forms.StatusBarPanel() {Me.SBSegments, Me.sbTrackLen, Me.SBMiles, Me.SBTSOs, Me.SBTSDs})
+        Me.StatusBar1.ShowPanels = True
+        Me.StatusBar1.Size = New System.Drawing.Size(696, 16)
+        Me.StatusBar1.TabIndex = 51
+        Me.StatusBar1.Text = "StatusBar1"
+        '
+        'SBSegments
+        '
+        Me.SBSegments.Text = "Segments"
+        Me.SBSegments.ToolTipText = "Number of Segments"
+        Me.SBSegments.Width = 125
+        '
+        'sbTrackLen
+        '
+        Me.sbTrackLen.Text = "Track Len"
+        Me.sbTrackLen.ToolTipText = "Track Length"
+        Me.sbTrackLen.Width = 150
+        '
+        'SBMiles
+        '
+        Me.SBMiles.Text = "Miles"
+        Me.SBMiles.ToolTipText = "Track Length in Miles"
+        Me.SBMiles.Width = 150
+        '
+        'SBTSOs
+        '
+        Me.SBTSOs.Text = "TSOs"
+        Me.SBTSOs.Width = 150
+        '
+        'SBTSDs
+        '
+        Me.SBTSDs.Text = "TSD's"
+        '
+        'TrackForm
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(696, 376)
+        Me.ControlBox = False
+        Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.StatusBar1})
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
+        Me.MaximizeBox = False
+        Me.MinimizeBox = False
+        Me.Name = "TrackForm"
+        Me.Text = "TrackForm"
+        CType(Me.SBSegments, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.sbTrackLen, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.SBMiles, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.SBTSOs, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.SBTSDs, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class

@@ -1,0 +1,36 @@
+Partial Class frmFSectionEdit
+    Inherits CL4Lib.CLTrkDocForm
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not (components Is Nothing) Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.
+    'Do not modify it using the code editor.
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents pbSurfaces As System.Windows.Forms.PictureBox
+    Friend WithEvents LVF As System.Windows.Forms.ListView
+    Friend WithEvents ContextMenu1 As System.Windows.Forms.ContextMenu
+    Friend WithEvents tvF As System.Windows.Forms.TreeView
+    Friend WithEvents sbHint As System.Windows.Forms.StatusBarPanel
+    Friend WithEvents Panel2 As System.Windows.Forms.Panel
+    Friend WithEvents bnSegDn As System.Windows.Forms.Button
+    Friend WithEvents bnSegUp As System.Windows.Forms.Button
+    Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
+    Friend WithEvents chAft As System.Windows.Forms.ColumnHeader
+    Friend WithEvents chPrev As System.Windows.Forms.ColumnHeader
+    Friend WithEvents StatusBar1 As System.Windows.Forms.StatusBar
+    Friend WithEvents chValue As System.Windows.Forms.ColumnHeader
+    Friend WithEvents chProp As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Panel1 As System.Windows.Forms.Panel
+End Class

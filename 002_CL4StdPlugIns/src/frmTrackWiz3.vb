@@ -1,0 +1,23 @@
+Option Strict Off
+Option Explicit On
+Partial Public Class frmTrackWiz3
+    Inherits System.Windows.Forms.Form
+	''' <summary>
+	''' 0 is Cancel, 1 is Previous, 2 is Finish; closing from the title bar leaves it unchanged, 0
+	''' on a new form.
+	''' </summary>
+	Public btnPressed As Integer
+	
+	Private Sub btnCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnCancel.Click
+		btnPressed = 0
+		Me.Close()
+    End Sub
+    Private Sub btnFinish_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles btnFinish.Click
+        btnPressed = 2
+        Me.Close()
+    End Sub
+    Private Sub Button1_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Button1.Click
+        btnPressed = 1
+        Me.Close()
+    End Sub
+End Class

@@ -1,0 +1,288 @@
+''' <summary>
+''' All settings are string values under one subkey of HKEY_LOCAL_MACHINE. Each getter and setter
+''' reopens it with CreateSubKey, which creates the key on first use, so even a read needs write
+''' access to that hive.
+''' </summary>
+Module utils
+
+
+    ''' <summary>
+    ''' Returns the first child's value (the text of a text-only element), or "" when the node or
+    ''' that child is missing. The result is untyped, so callers convert it with CType.
+    ''' </summary>
+    Public Function GetValue(ByVal node As Xml.XmlNode)
+        If Not (node Is Nothing) Then
+            If Not (node.FirstChild Is Nothing) Then
+                Return node.FirstChild.Value
+            End If
+        End If
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' Only replaces existing text, so an element with no child is left unchanged. node must not be
+    ''' Nothing.
+    ''' </summary>
+    Public Sub SetValue(ByVal node As Xml.XmlNode, ByVal _val As String)
+        If Not (node.FirstChild Is Nothing) Then
+            node.FirstChild.Value = _val
+        End If
+    End Sub
+
+    Public Function GetImageDir() As String
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            Return CType(p_key.GetValue("ImageDir", "c:\"), String)
+        End If
+
+    End Function
+
+    Public Function setImageDir(ByVal _dir As String)
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            p_key.SetValue("ImageDir", _dir)
+        End If
+
+    End Function
+
+    ''' <summary>
+    ''' "C:\" is the default both for a missing value and when the key cannot be opened.
+    ''' </summary>
+    Public Function GetFilePath()
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            Return p_key.GetValue("FilePath", "C:\")
+        End If
+
+        Return "C:\"
+
+    End Function
+
+    Public Sub SaveFilePath(ByVal _filePath As String)
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            p_key.SetValue("FilePath", _filePath)
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' The colour is stored as its signed ARGB integer in string form, so the default blue,
+    ''' &amp;HFF0000FF, is stored as "-16776961". A stored value that is not an integer makes CInt
+    ''' throw.
+    ''' </summary>
+    Public Function GetColor() As Color
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+        Dim val As String
+        Dim retColor As Color
+
+        retColor = New Color
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            val = CType(p_key.GetValue("BGColor", CStr(Color.Blue.ToArgb)), String)
+            retColor = Color.FromArgb(CInt(val))
+        End If
+
+        Return retColor
+
+    End Function
+
+    Public Function SetColor(ByVal _color As Color)
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            p_key.SetValue("BGColor", CStr(_color.ToArgb))
+        End If
+
+    End Function
+
+    ''' <summary>
+    ''' Defaults to 1. The stored string must parse with CInt, so a non-numeric value throws.
+    ''' </summary>
+    Public Function GetPreview() As Integer
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+        Dim val As String
+        Dim res As Integer
+
+        res = 1
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            val = CType(p_key.GetValue("Preview", CStr(1)), String)
+            res = CInt(val)
+        End If
+
+        Return res
+
+    End Function
+
+    Public Function SetPreview(ByVal _preview As Integer)
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            p_key.SetValue("Preview", CStr(_preview))
+        End If
+
+    End Function
+
+    Public Function GetLinkDir() As String
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            Return CType(p_key.GetValue("LinkDir", "c:\"), String)
+        End If
+
+    End Function
+
+    Public Function setLinkDir(ByVal _dir As String)
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            p_key.SetValue("LinkDir", _dir)
+        End If
+
+    End Function
+
+    ''' <summary>
+    ''' Same default of 1 and the same integer parsing as GetPreview.
+    ''' </summary>
+    Public Function GetGroundPlane() As Integer
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+        Dim val As String
+        Dim res As Integer
+
+        res = 1
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            val = CType(p_key.GetValue("GroundPlane", CStr(1)), String)
+            res = CInt(val)
+        End If
+
+        Return res
+
+    End Function
+
+    Public Function SetGroundPlane(ByVal _plane As Integer)
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            p_key.SetValue("GroundPlane", CStr(_plane))
+        End If
+
+    End Function
+
+    ''' <summary>
+    ''' Defaults to -0.5. CStr and CDbl both use the current culture, so a value written with one
+    ''' decimal separator may not parse under a culture that uses another.
+    ''' </summary>
+    Public Function GetPlaneZ() As Double
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+        Dim val As String
+        Dim res As Double
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            val = CType(p_key.GetValue("Zmin", CStr(-0.5)), String)
+            res = CDbl(val)
+        End If
+
+        Return res
+
+    End Function
+
+    Public Function SetPlaneZ(ByVal _zmin As Double)
+        Dim localMachine As Microsoft.Win32.RegistryKey
+        Dim p_key As Microsoft.Win32.RegistryKey
+
+        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
+        Microsoft.Win32.RegistryHive.LocalMachine, "")
+
+        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+
+        If Not (p_key Is Nothing) Then
+            p_key.SetValue("Zmin", CStr(_zmin))
+        End If
+
+    End Function
+
+End Module
