@@ -1,0 +1,12 @@
+#!/bin/bash
+# Builds every part, stand-in and the tests, then runs all tests under Mono and Xvfb.
+set -eo pipefail
+cd "$(dirname "$0")"
+dotnet build CL4Suite.slnx -c Release -nologo -v q
+export MONO_IOMAP=all
+export MONO_REGISTRY_PATH="$(mktemp -d)"
+log="$(mktemp)"
+xvfb-run -a mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
+    tests/bin/Release/Tests.dll -parallel none "$@" | tee "$log"
+sed -n 's/.*Total: \([0-9]*\), Errors: \([0-9]*\), Failed: \([0-9]*\), Skipped: \([0-9]*\).*/Tests: \1 passed, \3 failed, \4 skipped/p' "$log" | tail -1 \
+    | awk '{ $2 = $2 - $4 - $6; print }'
