@@ -20,6 +20,7 @@ Public Class CBrowseFolder
         BIF_BROWSEFORCOMPUTER = &H1000
         BIF_BROWSEFORPRINTER = &H2000
         BIF_BROWSEINCLUDEFILES = &H4000
+        enDefaultDialog = BIF_RETURNONLYFSDIRS Or BIF_STATUSTEXT
     End Enum
 
     '/* User defined types: */
@@ -101,6 +102,14 @@ Public Class CBrowseFolder
 
         Try
             lpIDL = SHBrowseForFolder(lpBrowseInfo)
+        Catch ex As DllNotFoundException
+            ' Without shell32 WinForms' own folder dialog asks instead.
+            Using dlg As New FolderBrowserDialog
+                dlg.Description = UserPrompt
+                dlg.SelectedPath = StartDir
+                If dlg.ShowDialog() = DialogResult.OK Then Return dlg.SelectedPath
+            End Using
+            Return ""
         Catch
             MsgBox("Failed to browse for folder.", MsgBoxStyle.OKOnly Or MsgBoxStyle.Exclamation, "Browse For Folder")
             Return ""

@@ -142,7 +142,7 @@ Public Class frmMain
         End If
 
         ' Dir returns "" when nothing matches.
-        If Dir(sDestination, FileAttribute.Directory) = "" Then
+        If Dir(sDestination.TrimEnd("\"c), FileAttribute.Directory) = "" Then
             MsgBox("The specified destination path could not be found.", MsgBoxStyle.Information, Application.ProductName)
             Exit Sub
         End If
@@ -160,6 +160,7 @@ Public Class frmMain
                 MsgBox("The specified source folder could not be found.", MsgBoxStyle.Information, Application.ProductName)
                 Exit Sub
             End If
+            If sSource.EndsWith("\") = False Then sSource += "\"
 
             ' The pattern is "*" plus the extension of the current tab, for example "*.3ds".
             Dim objFileList As New CFileList(sSource, "*" & GetFilenameExt())

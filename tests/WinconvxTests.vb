@@ -1,0 +1,143 @@
+Imports System.IO
+Imports System.Reflection
+Imports Xunit
+
+Public Class WinconvxTests
+
+    ' The converters go where the program looks for an installed DirectX 9 SDK.
+    Shared Sub New()
+        Dim sSdk As String = NewFolder()
+        Dim sTools As String = Path.Combine(sSdk, "Extras", "Direct3D", "Old DXUtilities")
+        Directory.CreateDirectory(sTools)
+        For Each sName As String In {"conv3ds.exe", "convx.exe", "convxof.exe"}
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sName), Path.Combine(sTools, sName))
+        Next
+        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Microsoft\DirectX SDK")
+            key.SetValue("DX9SDK Samples Path", Path.Combine(sSdk, "Samples"))
+        End Using
+    End Sub
+
+    ' A 3D Studio file holding one triangle: main, editor, named object, mesh, vertices, faces.
+    Private Shared Sub WriteTriangle3ds(ByVal sFile As String)
+        Dim verts As Byte() = Chunk(&H4110, BitConverter.GetBytes(3S), _
+            Floats(0, 0, 0, 1, 0, 0, 0, 1, 0))
+        Dim faces As Byte() = Chunk(&H4120, BitConverter.GetBytes(1S), BitConverter.GetBytes(0S), _
+            BitConverter.GetBytes(1S), BitConverter.GetBytes(2S), BitConverter.GetBytes(0S))
+        Dim obj As Byte() = Chunk(&H4000, Text.Encoding.ASCII.GetBytes("tri" & Chr(0)), Chunk(&H4100, verts, faces))
+        File.WriteAllBytes(sFile, Chunk(&H4D4D, Chunk(&H3D3D, obj)))
+    End Sub
+
+    Private Shared Function Chunk(ByVal id As Integer, ByVal ParamArray parts As Byte()()) As Byte()
+        Dim body As New List(Of Byte)
+        For Each part As Byte() In parts
+            body.AddRange(part)
+        Next
+        body.InsertRange(0, BitConverter.GetBytes(body.Count + 6))
+        body.InsertRange(0, BitConverter.GetBytes(CShort(id)))
+        Return body.ToArray()
+    End Function
+
+    Private Shared Function Floats(ByVal ParamArray values As Single()) As Byte()
+        Dim bytes As New List(Of Byte)
+        For Each v As Single In values
+            bytes.AddRange(BitConverter.GetBytes(v))
+        Next
+        Return bytes.ToArray()
+    End Function
+
+    Private Shared Function NewFolder() As String
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(sDir)
+        Return sDir
+    End Function
+
+    ' Clicks the item while a timer closes each message box it opens; returns their texts.
+    Private Shared Function ClickAndCloseMessages(ByVal item As Object) As List(Of String)
+        Dim texts As New List(Of String)
+        Using t As New Timer With {.Interval = 100}
+            AddHandler t.Tick, Sub()
+                                   For Each f As Form In Application.OpenForms
+                                       If f.GetType().Name = "MessageBoxForm" Then
+                                           texts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
+                                           f.Close()
+                                           Exit For
+                                       End If
+                                   Next
+                               End Sub
+            t.Start()
+            CallByName(item, "PerformClick", CallType.Method)
+        End Using
+        Return texts
+    End Function
+
+    <Fact>
+    Public Sub ConvertsOne3dsFile()
+        Dim sSrc As String = NewFolder(), sDest As String = NewFolder()
+        WriteTriangle3ds(Path.Combine(sSrc, "ship.3ds"))
+        Using f As New winconvx.frmMain
+            f.Show()
+            f.chkSingleMesh.Checked = True
+            f.chkSaveText.Checked = True
+            f.txtSrc.Text = Path.Combine(sSrc, "ship.3ds")
+            f.txtDest.Text = sDest
+            Assert.Empty(ClickAndCloseMessages(f.CmdConvert))
+        End Using
+        Assert.Contains("Mesh", File.ReadAllText(Path.Combine(sDest, "ship.x")))
+    End Sub
+
+    <Fact>
+    Public Sub ConvertsFolderIntoEmptyPickedDestination()
+        Dim sSrc As String = NewFolder(), sDest As String = NewFolder()
+        WriteTriangle3ds(Path.Combine(sSrc, "ship.3ds"))
+        WriteTriangle3ds(Path.Combine(sSrc, "boat.3ds"))
+        Using f As New winconvx.frmMain
+            f.Show()
+            f.chkConvertFolder.Checked = True
+            f.txtSrc.Text = sSrc
+            ' As the folder dialog leaves it: with a trailing separator.
+            f.txtDest.Text = sDest & "\"
+            Assert.Equal({"Finished converting 2 file(s)..."}, ClickAndCloseMessages(f.mnuConvert))
+        End Using
+        Assert.True(File.Exists(Path.Combine(sDest, "ship.x")))
+        Assert.True(File.Exists(Path.Combine(sDest, "boat.x")))
+    End Sub
+
+    <Fact>
+    Public Sub RefusesMissingDestination()
+        Dim sSrc As String = NewFolder()
+        WriteTriangle3ds(Path.Combine(sSrc, "ship.3ds"))
+        Using f As New winconvx.frmMain
+            f.Show()
+            f.txtSrc.Text = Path.Combine(sSrc, "ship.3ds")
+            f.txtDest.Text = Path.Combine(sSrc, "missing")
+            Assert.Equal({"The specified destination path could not be found."}, ClickAndCloseMessages(f.CmdConvert))
+        End Using
+        Assert.Equal(1, Directory.GetFiles(sSrc).Length)
+    End Sub
+
+    <Fact>
+    Public Sub TabOptionsBuildSwitchesAndDefaultClearsThem()
+        Dim switches As MethodInfo = GetType(winconvx.frmMain).GetMethod("GetCommandLineSwitches", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Using f As New winconvx.frmMain
+            f.Show()
+            f.chkSingleMesh.Checked = True
+            f.chkChangeMapExtension.Checked = True
+            f.cboMapExtension.SelectedIndex = 2
+            f.chkFaceColorAlpha.Checked = True
+            f.txtFaceColorAlpha.Text = "0.""5"
+            f.chkVerbose.Checked = True
+            f.cboVerboseLevel.SelectedIndex = 3
+            Assert.Equal("-m -e""tga"" -z""0.5"" -v3", switches.Invoke(f, Nothing))
+            f.cmdConv3dsDefault.PerformClick()
+            Assert.Equal("", switches.Invoke(f, Nothing))
+
+            f.TabControl1.SelectedTab = f.TabConvx
+            f.chkXText.Checked = True
+            f.chkXTemplate.Checked = True
+            Assert.Equal("-t -s", switches.Invoke(f, Nothing))
+            f.cmdConvxDefault.PerformClick()
+            Assert.Equal("", switches.Invoke(f, Nothing))
+        End Using
+    End Sub
+
+End Class
