@@ -116,6 +116,24 @@ Public Class WinconvxTests
     End Sub
 
     <Fact>
+    Public Sub ResetEverythingRestoresSingleFileMode()
+        Using f As New winconvx.frmMain
+            f.Show()
+            f.chkConvertFolder.CheckState = CheckState.Checked
+            f.chkSingleMesh.Checked = True
+            f.mnuHideDOS.PerformClick()
+            f.TabControl1.SelectedTab = f.TabConvxof
+            f.txtSrc.Text = "in"
+            f.mnuResetAll.PerformClick()
+            Assert.Equal("Source File:", f.GroupSrc.Text)
+            Assert.Equal("&Convert File", f.CmdConvert.Text)
+            Assert.False(f.chkSingleMesh.Checked Or f.mnuHideDOS.Checked)
+            Assert.Same(f.TabConv3ds, f.TabControl1.SelectedTab)
+            Assert.Equal("", f.txtSrc.Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TabOptionsBuildSwitchesAndDefaultClearsThem()
         Dim switches As MethodInfo = GetType(winconvx.frmMain).GetMethod("GetCommandLineSwitches", BindingFlags.NonPublic Or BindingFlags.Instance)
         Using f As New winconvx.frmMain

@@ -318,8 +318,8 @@ Public Class frmMain
         cmdConvxofDefault_Click(sender, e)
         mnuHideDOS.Checked = False
         m_AppWinStyle = AppWinStyle.NormalFocus
-        ' Setting Checked raises CheckStateChanged, which restores the single-file captions.
-        chkConvertFolder.Checked = False
+        ' Setting CheckState raises CheckStateChanged, which restores the single-file captions.
+        chkConvertFolder.CheckState = CheckState.Unchecked
         txtSrc.Text = ""
         txtDest.Text = ""
         ' Recomputes the tools path from scratch, so a folder chosen through mnuToolsPath is
