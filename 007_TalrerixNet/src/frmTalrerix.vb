@@ -151,13 +151,14 @@ Friend Class frmTalrerix
             If System.IO.File.Exists(fn) = True Then
                 System.IO.File.Delete(fn)
             End If
-            dfn = FreeFile()
+            dfn = 1
             FileOpen(dfn, fn, OpenMode.Binary)
-            ' Every writer puts to file number 1, so output lands in this file only when FreeFile
-            ' returned 1.
+            ' Every writer puts to file number 1, so the output is opened on 1 and closed again
+            ' when a run fails.
             grabDescriptor(currNode)
             FileClose(dfn)
         Catch ex As Exception
+            FileClose(1)
             MsgBox("Error:" & ex.Source)
         End Try
 
