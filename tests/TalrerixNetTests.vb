@@ -4,6 +4,7 @@ Imports System.Text
 Imports Xunit
 
 Public Class TalrerixNetTests
+    Implements IDisposable
 
     ' Closes every message box that a handler opens, keeping its text.
     Private Class MessageBoxCloser
@@ -47,6 +48,11 @@ Public Class TalrerixNetTests
             Return Me
         End Function
 
+        Public Function S(ByVal ParamArray v() As Single) As Expect
+            For Each x As Single In v : w.Write(x) : Next
+            Return Me
+        End Function
+
         Public Function B(ByVal v As Byte) As Expect
             w.Write(v)
             Return Me
@@ -68,6 +74,10 @@ Public Class TalrerixNetTests
 
     Public Sub New()
         Directory.CreateDirectory(dir)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(dir, True)
     End Sub
 
     ' Elements tag_first, tag_first+1, ... holding the values.
@@ -185,6 +195,24 @@ Public Class TalrerixNetTests
             Dim e As Expect = GroupStart(2).I(3, 4).Name("TextureDescriptor").Head("tex", 4).Name("wall.mip").I(3)
             Assert.Equal(e.Stream.ToArray(), System.IO.File.ReadAllBytes(Path.Combine(dir, "r.3do")))
             Assert.Equal(New Object() {5}, f.List2.Items.Cast(Of Object).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ForceUnk15WritesOneAfterTheAnimatedTransformsChild()
+        Dim xml As String = "<AnimatedTransformDescriptor ref=""1""><headname>at</headname><version>1</version>" & vbLf _
+            & Numbered("unk_", 1, "1", "2", "3", "4", "5", "6", "7", "8", "9", "10", "11", "12", "13", "14") _
+            & "<trans_x>0.5</trans_x><trans_y>1</trans_y><trans_z>2</trans_z><rot_x>3</rot_x><rot_y>4</rot_y><rot_z>5</rot_z>" & vbLf _
+            & "<child><EmptyDescriptor ref=""2""/></child><unk_15>7</unk_15><animationvariable>spin</animationvariable>" & vbLf _
+            & "<state><var_val>3</var_val><trans_x>0.5</trans_x><trans_y>1</trans_y><trans_z>2</trans_z>" _
+            & "<rot_x>3</rot_x><rot_y>4</rot_y><rot_z>5</rot_z><unk_end>6</unk_end></state></AnimatedTransformDescriptor>"
+        Using f As TalrerixNet.frmTalrerix = NewForm()
+            Convert(f, Model("a.xml", xml), "a.3do")
+            Dim e As New Expect
+            e.I(1, 2).Name("AnimatedTransformDescriptor").Head("at", 1).I(1, 2, 3, 4, 5, 6, 7, 8, 9, 10, 11, 12, 13, 14).D(0.5, 1, 2, 3, 4, 5)
+            e.I(3, 4).Name("EmptyDescriptor").I(1, 0)
+            e.I(1).Name("spin").I(1, 32).I(3).S(0.5, 1, 2, 3, 4, 5, 6)
+            Assert.Equal(e.Stream.ToArray(), System.IO.File.ReadAllBytes(Path.Combine(dir, "a.3do")))
         End Using
     End Sub
 
