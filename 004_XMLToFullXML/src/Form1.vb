@@ -149,15 +149,15 @@ Public Class Form1
     _node.LocalName = "TriFanDescriptor" Or _
     _node.LocalName = "TriStripDescriptor" Or _
     _node.LocalName = "SelfLightingDescriptor" Or _
-    _node.LocalName = "BillBoardDescriptor" Or _
+    _node.LocalName = "BillboardDescriptor" Or _
     _node.LocalName = "EmptyDescriptor" Or _
     _node.LocalName = "PortalDescriptor" Or _
-    _node.LocalName = "PointLightDescriptor" Then
+    _node.LocalName = "PointLightingDescriptor" Then
             'Get Ref 
             xmlRef = _node.Attributes("ref")
 
-            'Test for ref
-            If xmlRef Is Nothing Then Exit Sub
+            'Test for ref; a ref of 0 means the descriptor is not shared
+            If xmlRef Is Nothing OrElse xmlRef.Value = "0" Then Exit Sub
 
             ' A ref value that is not numeric makes CInt throw, which stops the run before
             ' anything is saved.
