@@ -1,37 +1,9 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Text
 Imports Xunit
 
 Public Class TalrerixNetTests
     Implements IDisposable
-
-    ' Closes every message box that a handler opens, keeping its text.
-    Private Class MessageBoxCloser
-        Implements IDisposable
-        Public ReadOnly Texts As New List(Of String)
-        Private WithEvents Ticker As New Timer
-
-        Public Sub New()
-            Ticker.Interval = 50
-            Ticker.Start()
-        End Sub
-
-        Private Sub Ticker_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles Ticker.Tick
-            Dim open As New List(Of Form)
-            For Each f As Form In Application.OpenForms
-                If f.GetType().Name = "MessageBoxForm" Then open.Add(f)
-            Next
-            For Each f As Form In open
-                Texts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                f.Close()
-            Next
-        End Sub
-
-        Public Sub Dispose() Implements IDisposable.Dispose
-            Ticker.Dispose()
-        End Sub
-    End Class
 
     ' The bytes a conversion should write, put down value by value as FilePut writes them.
     Private Class Expect
@@ -137,7 +109,7 @@ Public Class TalrerixNetTests
     Private Function Convert(ByVal f As TalrerixNet.frmTalrerix, ByVal xml As String, ByVal tdo As String) As List(Of String)
         f.txtXmlFile.Text = xml
         f.txtSaveFile.Text = Path.Combine(dir, tdo)
-        Using closer As New MessageBoxCloser
+        Using closer As New ModalCloser
             f.Command1.PerformClick()
             Return closer.Texts
         End Using
