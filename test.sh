@@ -5,6 +5,9 @@ cd "$(dirname "$0")"
 dotnet build CL4Suite.slnx -c Release -nologo -v q
 export MONO_IOMAP=all
 export MONO_REGISTRY_PATH="$(mktemp -d)"
+# Mono keeps the user's keys (GetSetting/SaveSetting) under $HOME/.mono, so HOME moves into that folder too.
+ln -s "$HOME/.nuget" "$MONO_REGISTRY_PATH/.nuget"
+export HOME="$MONO_REGISTRY_PATH"
 log="$(mktemp)"
 xvfb-run -a mono "$HOME/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe" \
     tests/bin/Release/Tests.dll -parallel none "$@" | tee "$log"
