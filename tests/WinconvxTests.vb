@@ -51,23 +51,12 @@ Public Class WinconvxTests
         Return sDir
     End Function
 
-    ' Clicks the item while a timer closes each message box it opens; returns their texts.
-    Private Shared Function ClickAndCloseMessages(ByVal item As Object) As List(Of String)
-        Dim texts As New List(Of String)
-        Using t As New Timer With {.Interval = 100}
-            AddHandler t.Tick, Sub()
-                                   For Each f As Form In Application.OpenForms
-                                       If f.GetType().Name = "MessageBoxForm" Then
-                                           texts.Add(CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)))
-                                           f.Close()
-                                           Exit For
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
+    ' Clicks Convert (button or menu item) and returns the texts of the message boxes it showed.
+    Private Shared Function ClickConvert(ByVal item As Object) As List(Of String)
+        Using closer As New ModalCloser
             CallByName(item, "PerformClick", CallType.Method)
+            Return closer.Texts
         End Using
-        Return texts
     End Function
 
     <Fact>
@@ -80,7 +69,7 @@ Public Class WinconvxTests
             f.chkSaveText.Checked = True
             f.txtSrc.Text = Path.Combine(sSrc, "ship.3ds")
             f.txtDest.Text = sDest
-            Assert.Empty(ClickAndCloseMessages(f.CmdConvert))
+            Assert.Empty(ClickConvert(f.CmdConvert))
         End Using
         Assert.Contains("Mesh", File.ReadAllText(Path.Combine(sDest, "ship.x")))
     End Sub
@@ -96,7 +85,7 @@ Public Class WinconvxTests
             f.txtSrc.Text = sSrc
             ' As the folder dialog leaves it: with a trailing separator.
             f.txtDest.Text = sDest & "\"
-            Assert.Equal({"Finished converting 2 file(s)..."}, ClickAndCloseMessages(f.mnuConvert))
+            Assert.Equal({"Finished converting 2 file(s)..."}, ClickConvert(f.mnuConvert))
         End Using
         Assert.True(File.Exists(Path.Combine(sDest, "ship.x")))
         Assert.True(File.Exists(Path.Combine(sDest, "boat.x")))
@@ -110,7 +99,7 @@ Public Class WinconvxTests
             f.Show()
             f.txtSrc.Text = Path.Combine(sSrc, "ship.3ds")
             f.txtDest.Text = Path.Combine(sSrc, "missing")
-            Assert.Equal({"The specified destination path could not be found."}, ClickAndCloseMessages(f.CmdConvert))
+            Assert.Equal({"The specified destination path could not be found."}, ClickConvert(f.CmdConvert))
         End Using
         Assert.Equal(1, Directory.GetFiles(sSrc).Length)
     End Sub
