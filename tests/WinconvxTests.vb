@@ -3,14 +3,17 @@ Imports System.Reflection
 Imports Xunit
 
 Public Class WinconvxTests
+    Implements IDisposable
+
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
 
     ' The converters go where the program looks for an installed DirectX 9 SDK.
     Shared Sub New()
-        Dim sSdk As String = NewFolder()
+        Dim sSdk As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DXSDK")
         Dim sTools As String = Path.Combine(sSdk, "Extras", "Direct3D", "Old DXUtilities")
         Directory.CreateDirectory(sTools)
         For Each sName As String In {"conv3ds.exe", "convx.exe", "convxof.exe"}
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sName), Path.Combine(sTools, sName))
+            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sName), Path.Combine(sTools, sName), True)
         Next
         Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Microsoft\DirectX SDK")
             key.SetValue("DX9SDK Samples Path", Path.Combine(sSdk, "Samples"))
@@ -45,11 +48,13 @@ Public Class WinconvxTests
         Return bytes.ToArray()
     End Function
 
-    Private Shared Function NewFolder() As String
-        Dim sDir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(sDir)
-        Return sDir
+    Private Function NewFolder(ByVal sName As String) As String
+        Return Directory.CreateDirectory(Path.Combine(dir, sName)).FullName
     End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        If Directory.Exists(dir) Then Directory.Delete(dir, True)
+    End Sub
 
     ' Clicks Convert (button or menu item) and returns the texts of the message boxes it showed.
     Private Shared Function ClickConvert(ByVal item As Object) As List(Of String)
@@ -61,7 +66,7 @@ Public Class WinconvxTests
 
     <Fact>
     Public Sub ConvertsOne3dsFile()
-        Dim sSrc As String = NewFolder(), sDest As String = NewFolder()
+        Dim sSrc As String = NewFolder("in"), sDest As String = NewFolder("out")
         WriteTriangle3ds(Path.Combine(sSrc, "ship.3ds"))
         Using f As New winconvx.frmMain
             f.Show()
@@ -76,7 +81,7 @@ Public Class WinconvxTests
 
     <Fact>
     Public Sub ConvertsFolderIntoEmptyPickedDestination()
-        Dim sSrc As String = NewFolder(), sDest As String = NewFolder()
+        Dim sSrc As String = NewFolder("in"), sDest As String = NewFolder("out")
         WriteTriangle3ds(Path.Combine(sSrc, "ship.3ds"))
         WriteTriangle3ds(Path.Combine(sSrc, "boat.3ds"))
         Using f As New winconvx.frmMain
@@ -93,7 +98,7 @@ Public Class WinconvxTests
 
     <Fact>
     Public Sub RefusesMissingDestination()
-        Dim sSrc As String = NewFolder()
+        Dim sSrc As String = NewFolder("in")
         WriteTriangle3ds(Path.Combine(sSrc, "ship.3ds"))
         Using f As New winconvx.frmMain
             f.Show()
