@@ -364,7 +364,7 @@ Public Class ApperanceDesc
         xmlCur = xmlTemp.NextSibling
         hasValue = True
 
-        If Not xmlCur Is Nothing AndAlso xmlCur.FirstChild Is Nothing Then
+        If Not xmlCur Is Nothing AndAlso Not xmlCur.FirstChild Is Nothing Then
             CenteLine.SetValue(xmlCur, Shared1, False)
             hasValue = False
         End If

@@ -33,7 +33,7 @@ Public Class LPFile
         segcount = _segcount
         trackDir = getTrackDir()
         filename = _filename
-        mStream = System.IO.File.OpenRead(trackDir & " \" & filename)
+        mStream = System.IO.File.OpenRead(trackDir & "\" & filename)
         br = New System.IO.BinaryReader(mStream)
         ' File layout: two 2-byte version fields, an Int32 record count, then six Singles (24
         ' bytes) per record. saveFile writes the version bytes back unchanged.
@@ -109,11 +109,11 @@ Public Class LPFile
         Dim cntr As Int32
         ' OpenWrite does not truncate, so the old file is deleted first. Otherwise a shorter save
         ' would leave stale bytes at the end.
-        If System.IO.File.Exists(trackDir & " \" & filename) Then
-            System.IO.File.Delete(trackDir & " \" & filename)
+        If System.IO.File.Exists(trackDir & "\" & filename) Then
+            System.IO.File.Delete(trackDir & "\" & filename)
         End If
 
-        mStream = System.IO.File.OpenWrite(trackDir & " \" & filename)
+        mStream = System.IO.File.OpenWrite(trackDir & "\" & filename)
         bw = New System.IO.BinaryWriter(mStream)
 
         bw.Write(ver1)
@@ -439,15 +439,16 @@ Public Class LPRec
         If _curLPRec = True Then lppen = mypen
 
         ' On a curve, the point lies on a circle of radius (radius - latoffset) around the centre,
-        ' at the start angle + seqr + 270°. Angles of 180° or more mirror the point through the
-        ' centre.
+        ' at the start angle + seqr + 270°. Angles of 180° or more (right-hand curves, centre on
+        ' the right) mirror the point through the centre, turn seqr the other way and use radius +
+        ' latoffset.
         If segment.GetSegType = 1 Or segment.GetSegType = 2 Then
             If segment.GetAngleRadians >= 0 And segment.GetAngleRadians < CenteLine.Radians(180) Then
                 x = segment.GetCX + ((segment.GetRadius - Me.latoffset) * System.Math.Cos(((segment.GetSORadians + seqr) + dd)))
                 y = segment.GetCY + ((segment.GetRadius - Me.latoffset) * System.Math.Sin(((segment.GetSORadians + seqr) + dd)))
             Else
-                x = segment.GetCX - ((segment.GetRadius - Me.latoffset) * System.Math.Cos(((segment.GetSORadians + seqr) + dd)))
-                y = segment.GetCY - ((segment.GetRadius - Me.latoffset) * System.Math.Sin(((segment.GetSORadians + seqr) + dd)))
+                x = segment.GetCX - ((segment.GetRadius + Me.latoffset) * System.Math.Cos(((segment.GetSORadians - seqr) + dd)))
+                y = segment.GetCY - ((segment.GetRadius + Me.latoffset) * System.Math.Sin(((segment.GetSORadians - seqr) + dd)))
 
             End If
             v = _myGraphics.BeginContainer()

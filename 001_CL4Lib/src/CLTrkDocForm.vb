@@ -190,7 +190,7 @@ Public Class CLTrkDocForm
     End Sub
 
     Public Overrides Sub OnUndo()
-        clDoc.CL_Undo.Pop(clDoc.XmlDocument)
+        If Not clDoc.CL_Undo.Pop(clDoc.XmlDocument) Then Exit Sub
         clDoc.tsoCount = clDoc.CL_Undo.GetTSOCount
         clDoc.tsos = clDoc.CL_Undo.GetTSOs
         clDoc.tsdcount = clDoc.CL_Undo.GetTSDCount

@@ -86,10 +86,10 @@ Public Class ClTrkDocument
             tText = tText.NextSibling
             CenteLine.SetValue(tText, northAngle, False)
             Dim newNode As XmlNode
-            ' The scan starts at the north-angle node, so a trackdetails element placed before it
+            ' The scan starts at the north-angle node, so a TrackDetails element placed before it
             ' is never rewritten.
             While Not tText Is Nothing
-                If tText.Name = "trackdetails" Then
+                If tText.Name = "TrackDetails" Then
                     newSegNode = tText.FirstChild
                     ' Always take FirstChild after each removal; walking NextSibling from a
                     ' removed node would lose the position in the list.
@@ -187,7 +187,7 @@ Public Class ClTrkDocument
                 CenteLine.SetValue(tText, Me.northAngle, False)
                 Dim newNode As XmlNode
                 While Not tText Is Nothing
-                    If tText.Name = "trackdetails" Then
+                    If tText.Name = "TrackDetails" Then
                         newSegNode = tText.FirstChild
                         While Not newSegNode Is Nothing
                             tText.RemoveChild(newSegNode)

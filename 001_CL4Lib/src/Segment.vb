@@ -405,7 +405,7 @@ Public Class Segment
         End If
         If type = 2 Then
             If Not _bActAng Then
-                Return -CenteLine.Radians(360.0) - Angle
+                Return -(CenteLine.Radians(360.0) - Angle)
             Else
                 Return Angle
             End If
@@ -2272,7 +2272,7 @@ Public Class Segment
             Case "SX", "SY", "SO"
                 retVal = "Start X,Y and Orientation"
             Case "EX", "EY", "EO"
-                retVal = "Start X,Y and Orientation"
+                retVal = "End X,Y and Orientation"
             Case "Angle"
                 retVal = "The angle of the segment"
             Case "Radius/Length"

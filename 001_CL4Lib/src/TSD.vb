@@ -247,7 +247,7 @@ Public Class TSD
             ' First Check if TSD falls on a curved section
             ''''''''''''''''''''''''''''
             If _segments(q + 1).GetSegType = 1 Or _segments(q + 1).GetSegType = 2 Then
-                If _segments(q + 1).GetAngleRadians(999, False) < Radians(180) Then
+                If _segments(q + 1).GetAngleRadians(999, True) < Radians(180) Then
                     ' Turns the distance along the arc into an angle. Example: tmpD 20 on radius
                     ' 100 gives about 11.46 degrees, which is 0.2 radians. Radius minus CL Offset
                     ' places the point across the track.
@@ -263,16 +263,17 @@ Public Class TSD
                          ((_segments(q + 1).GetRadius(999999.99) - unk_2) * System.Math.Sin((_segments(q + 1).GetSORadians(999999.99) + tmpD + rot90)))
                 Else
 
-                    ' Same arc angle as above, but the point is mirrored through the segment
-                    ' centre when the segment angle is 180 degrees or more.
+                    ' Same arc angle as above, but a right-hand curve (angle of 180 degrees or more)
+                    ' has its centre on the right, so the point is mirrored through it, the arc
+                    ' angle runs the other way and a left (+) CL Offset moves away from the centre.
                     tmpD *= 360
                     tmpD /= 2
                     tmpD /= 3.14159
                     tmpD /= _segments(q + 1).GetRadius(999999.99)
                     tmpD = Radians(tmpD)
 
-                    tmpX = _segments(q + 1).GetCX - (((_segments(q + 1).GetRadius(999999.99) - unk_2) * (System.Math.Cos(_segments(q + 1).GetSORadians(999999.99) + tmpD + rot90))))
-                    tmpY = _segments(q + 1).GetCY - (((_segments(q + 1).GetRadius(999999.99) - unk_2) * (System.Math.Sin(_segments(q + 1).GetSORadians(999999.99) + tmpD + rot90))))
+                    tmpX = _segments(q + 1).GetCX - (((_segments(q + 1).GetRadius(999999.99) + unk_2) * (System.Math.Cos(_segments(q + 1).GetSORadians(999999.99) - tmpD + rot90))))
+                    tmpY = _segments(q + 1).GetCY - (((_segments(q + 1).GetRadius(999999.99) + unk_2) * (System.Math.Sin(_segments(q + 1).GetSORadians(999999.99) - tmpD + rot90))))
 
                 End If
             Else

@@ -46,7 +46,7 @@ Public Class TexCoordDesc
     ''' </summary>
     Public Sub LoadListView(ByVal _lv As ListView)
         With _lv
-            .Items.Add("Vertex count")
+            .Items.Add("Vertex Count")
             .Items(0).SubItems.Add(vertexcount)
             .Items.Add("Unk x")
             .Items(1).SubItems.Add(unk_x)

@@ -378,7 +378,7 @@ Public Class Undo
             ' already in this document. A node from another document makes it throw, and the push
             ' is reported as failed.
             While Not loop1Ref Is Nothing
-                If loop1Ref.Name = "trackdetails" Then
+                If loop1Ref.Name = "TrackDetails" Then
                     trackDetails = loop1Ref.FirstChild
                     While Not trackDetails Is Nothing
                         loop1Ref.RemoveChild(trackDetails)
@@ -446,10 +446,10 @@ Public Class Undo
             tmpFileName = files(StackCount)
 
             segcount = 0 : curseg = 0 : tsoCount = 0 : tsdcount = 0
-            ' Capacities are fixed: TSOs fill tsos(1..500) and segments fill segments(1..101). One
-            ' more raises an index error, which is caught as an undo failure. TSDs grow one at a
-            ' time from index 0.
-            ReDim tsds(0) : ReDim tsos(500) : ReDim segments(101)
+            ' Capacities match the document's: TSOs fill tsos(1..2500) and segments fill
+            ' segments(1..1501). One more raises an index error, which is caught as an undo
+            ' failure. TSDs grow one at a time from index 0.
+            ReDim tsds(0) : ReDim tsos(2500) : ReDim segments(1501)
 
             Dim trackDetails As Xml.XmlNode
             Dim tsoRef As Xml.XmlNode
@@ -467,7 +467,7 @@ Public Class Undo
 
             loop1Ref = tsrd.FirstChild
             While Not loop1Ref Is Nothing
-                If loop1Ref.Name = "trackdetails" Then
+                If loop1Ref.Name = "TrackDetails" Then
                     trackDetails = loop1Ref.FirstChild
                     While Not trackDetails Is Nothing
                         tsdcount += 1 : ReDim Preserve tsds(tsdcount - 1)

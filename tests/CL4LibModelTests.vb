@@ -1,0 +1,225 @@
+Imports System.IO
+Imports System.Xml
+Imports CL4Lib
+Imports Xunit
+
+Public Class CL4LibModelTests
+
+    ' A right-hand 90 degree curve of radius 40 from (10,-10) heading along +x: its centre is
+    ' (10,-50), and the point 45 degrees into it at lateral offset 5 (left) is 45 from the centre.
+    Private Shared ReadOnly LeftOfRightCurve As New PointF(10 + 45 * Math.Sin(Math.PI / 4), 50 - 45 * Math.Cos(Math.PI / 4))
+    Private Shared ReadOnly HalfRightCurve As Double = 40 * 2 * CenteLine.pi / 8
+
+    Private Shared Function NewDir() As String
+        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+        Directory.CreateDirectory(dir)
+        Return dir
+    End Function
+
+    Private Shared Function TsdXml(ByVal dlong As Double, ByVal offset As Double) As String
+        Dim s As String = "<TSD><Apperance>"
+        For i As Integer = 1 To 7
+            s &= "<Tex><File>road.tga</File></Tex>"
+        Next
+        s &= "<Red>1</Red><Green>1</Green><Blue>1</Blue>"
+        For i As Integer = 1 To 10
+            s &= "<U>0</U>"
+        Next
+        s &= "</Apperance><V>" & dlong & "</V><V>" & offset & "</V><V>2</V><V>2</V><V>0</V>"
+        For i As Integer = 1 To 8
+            s &= "<V>0</V>"
+        Next
+        Return s & "</TSD>"
+    End Function
+
+    ''' <summary>
+    ''' Writes a track file holding the given TSDs and segcount segments (the first a right 90 of
+    ''' radius 40, the others straights) and loads it into a document as the track opener does.
+    ''' </summary>
+    Private Shared Function NewTrack(ByVal dir As String, ByVal segcount As Integer, ByVal ParamArray tsds() As String) As ClTrkDocument
+        Dim s As String = "<Track><TrackDescriptor><GPS>0</GPS><Night>0</Night><Red>1</Red><Green>1</Green><Blue>1</Blue><North>0</North><TrackDetails>"
+        s &= String.Join("", tsds) & "</TrackDetails><TSOReferences/><Segments>"
+        s &= "<SegmentDescriptor><segment_type>1</segment_type><SX>10</SX><SY>-10</SY><SO>0</SO><EX>50</EX><EY>-50</EY><EO>" & CenteLine.Radians(270) & "</EO><B1>0</B1><B2>0</B2></SegmentDescriptor>"
+        For i As Integer = 2 To segcount
+            s &= "<SegmentDescriptor><segment_type>0</segment_type><SX>0</SX><SY>0</SY><SO>0</SO><EX>10</EX><EY>0</EY><EO>0</EO><B1>0</B1><B2>0</B2></SegmentDescriptor>"
+        Next
+        s &= "</Segments></TrackDescriptor></Track>"
+        Dim doc As New ClTrkDocument
+        doc.FileName = Path.Combine(dir, "track.xtf")
+        doc.filePath = dir
+        File.WriteAllText(doc.FileName, s)
+        doc.XmlDocument = New XmlDocument
+        doc.XmlDocument.Load(doc.FileName)
+        Dim desc As XmlNode = doc.XmlDocument.DocumentElement.FirstChild
+        ReDim doc.tsds(0)
+        For Each n As XmlNode In desc.SelectSingleNode("TrackDetails").ChildNodes
+            doc.tsdcount += 1
+            ReDim Preserve doc.tsds(doc.tsdcount - 1)
+            doc.tsds(doc.tsdcount - 1) = New TSD(n)
+        Next
+        For Each n As XmlNode In desc.LastChild.ChildNodes
+            doc.segCount += 1
+            doc.segments(doc.segCount) = New Segment(n)
+        Next
+        doc.segments(1).SetAll(10, -10, 0, CenteLine.Radians(270), 40, 2)
+        doc.CL_Undo = New Undo(5, dir)
+        Return doc
+    End Function
+
+    ''' <summary>
+    ''' Runs the action while a timer closes any message box it opens; returns how many it closed.
+    ''' </summary>
+    Private Shared Function ClosingMessageBoxes(ByVal action As Action) As Integer
+        Dim closed As Integer = 0
+        Using t As New Timer
+            t.Interval = 100
+            AddHandler t.Tick, Sub()
+                                   Dim open(Application.OpenForms.Count - 1) As Form
+                                   CType(Application.OpenForms, ICollection).CopyTo(open, 0)
+                                   For Each f As Form In open
+                                       If f.GetType.Name.Contains("MessageBox") Then f.Close() : closed += 1
+                                   Next
+                               End Sub
+            t.Start()
+            action()
+        End Using
+        Return closed
+    End Function
+
+    ''' <summary>The centre of everything drawn on a white 100 x 100 canvas.</summary>
+    Private Shared Function MarkCentre(ByVal draw As Action(Of Graphics)) As PointF
+        Using bmp As New Bitmap(100, 100)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.Clear(Color.White)
+                draw(g)
+            End Using
+            Dim sx, sy As Double, n As Integer
+            For x As Integer = 0 To 99
+                For y As Integer = 0 To 99
+                    If bmp.GetPixel(x, y).ToArgb <> Color.White.ToArgb Then sx += x + 0.5 : sy += y + 0.5 : n += 1
+                Next
+            Next
+            Assert.True(n > 0, "nothing drawn on the canvas")
+            Return New PointF(sx / n, sy / n)
+        End Using
+    End Function
+
+    Private Shared Sub AssertNear(ByVal expected As PointF, ByVal actual As PointF)
+        Assert.InRange(actual.X, expected.X - 1.5, expected.X + 1.5)
+        Assert.InRange(actual.Y, expected.Y - 1.5, expected.Y + 1.5)
+    End Sub
+
+    <Fact>
+    Public Sub RightCurveAngleIsNegativeTurn()
+        Dim doc As ClTrkDocument = NewTrack(NewDir(), 1)
+        Assert.Equal(-CenteLine.Radians(90), CDbl(doc.segments(1).GetAngleRadians()), 6)
+        Assert.Equal(-90.0, CDbl(doc.segments(1).GetAngleDegrees()), 6)
+    End Sub
+
+    <Fact>
+    Public Sub RightCurvePlacesTsdAndLpRecordOnTheCurve()
+        Dim doc As ClTrkDocument = NewTrack(NewDir(), 1, TsdXml(HalfRightCurve, 5))
+        Using img As New Bitmap(2, 2)
+            Using g As Graphics = Graphics.FromImage(img)
+                g.Clear(Color.Black)
+            End Using
+            AssertNear(LeftOfRightCurve, MarkCentre(Sub(g) doc.tsds(0).DrawTSD(g, doc.segments, doc.segCount, img)))
+        End Using
+        Dim rec As New LPRec(0, 0, 5, 0, 0, 0, HalfRightCurve, doc.segments, doc.segCount)
+        Dim lineCentre As New PointF(LeftOfRightCurve.X + 0.5F, LeftOfRightCurve.Y)
+        AssertNear(lineCentre, MarkCentre(Sub(g) rec.Draw(g)))
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesAddedTrackDetails()
+        Dim doc As ClTrkDocument = NewTrack(NewDir(), 2, TsdXml(5, 0))
+        Dim added As XmlNode = doc.XmlDocument.ImportNode(LoadXml(TsdXml(7, 0)), True)
+        doc.tsdcount = 2
+        ReDim Preserve doc.tsds(1)
+        doc.tsds(1) = New TSD(added)
+        Using f As New CLTrkDocForm
+            f.SetDocument(doc)
+            f.OnSave()
+        End Using
+        Dim saved As New XmlDocument
+        saved.Load(doc.FileName)
+        Assert.Equal(2, saved.SelectNodes("/Track/TrackDescriptor/TrackDetails/TSD").Count)
+    End Sub
+
+    Private Shared Function LoadXml(ByVal s As String) As XmlNode
+        Dim d As New XmlDocument
+        d.LoadXml(s)
+        Return d.DocumentElement
+    End Function
+
+    Private Shared Sub PushUndo(ByVal doc As ClTrkDocument)
+        doc.CL_Undo.Push(doc.XmlDocument, doc.segments, doc.segCount, 1, doc.tsoCount, doc.tsos, 0, doc.tsds, doc.tsdcount)
+    End Sub
+
+    ''' <summary>Undo in the track view; returns how many message boxes it opened.</summary>
+    Private Shared Function UndoInView(ByVal doc As ClTrkDocument) As Integer
+        Using f As New CLTrkDocForm
+            f.SetDocument(doc)
+            Return ClosingMessageBoxes(AddressOf f.OnUndo)
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub UndoBringsBackTrackDetails()
+        Dim doc As ClTrkDocument = NewTrack(NewDir(), 2, TsdXml(5, 0), TsdXml(7, 0))
+        PushUndo(doc)
+        doc.tsdcount = 1
+        Assert.Equal(0, UndoInView(doc))
+        Assert.Equal(2, doc.tsdcount)
+        Assert.Equal(7.0, CDbl(CenteLine.GetValue(doc.tsds(1).GetXmlNode.ChildNodes(1))))
+    End Sub
+
+    <Fact>
+    Public Sub UndoOnEmptyStackKeepsTheTrack()
+        Dim doc As ClTrkDocument = NewTrack(NewDir(), 3, TsdXml(5, 0))
+        Dim segs() As Segment = doc.segments
+        UndoInView(doc)
+        Assert.Equal(3, doc.segCount)
+        Assert.Same(segs, doc.segments)
+        Assert.Equal(1, doc.tsdcount)
+        Assert.Equal(3, doc.XmlDocument.SelectNodes("//SegmentDescriptor").Count)
+    End Sub
+
+    <Fact>
+    Public Sub UndoHoldsAsManySegmentsAsTheDocument()
+        Dim doc As ClTrkDocument = NewTrack(NewDir(), 150)
+        Dim capacity As Integer = doc.segments.Length
+        PushUndo(doc)
+        doc.segCount = 149
+        Assert.Equal(0, UndoInView(doc))
+        Assert.Equal(150, doc.segCount)
+        Assert.Equal(capacity, doc.segments.Length)
+    End Sub
+
+    <Fact>
+    Public Sub LpFileOpensAndSavesUnchanged()
+        Dim dir As String = NewDir()
+        CenteLine.setTrackDir(dir)
+        Dim doc As ClTrkDocument = NewTrack(dir, 2)
+        Dim ms As New MemoryStream
+        Using w As New BinaryWriter(ms)
+            w.Write(New Byte() {1, 2, 3, 4})
+            w.Write(2)
+            For Each v As Single In New Single() {10, 1, 2, 3, 4, 0, 20, 5, 6, 7, 8, 1}
+                w.Write(v)
+            Next
+        End Using
+        Dim original() As Byte = ms.ToArray()
+        File.WriteAllBytes(Path.Combine(dir, "race.lp"), original)
+
+        Dim lp As New LPFile("race.lp", doc.segments, doc.segCount)
+        Assert.Equal(2, CInt(lp.RecCount))
+        lp.setProp(2, 2, 99, 1, False)
+        lp.saveFile()
+
+        Dim expected() As Byte = CType(original.Clone(), Byte())
+        BitConverter.GetBytes(99.0F).CopyTo(expected, 8 + 24)
+        Assert.Equal(expected, File.ReadAllBytes(Path.Combine(dir, "race.lp")))
+    End Sub
+
+End Class
