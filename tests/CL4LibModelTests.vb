@@ -66,26 +66,6 @@ Public Class CL4LibModelTests
         Return doc
     End Function
 
-    ''' <summary>
-    ''' Runs the action while a timer closes any message box it opens; returns how many it closed.
-    ''' </summary>
-    Private Shared Function ClosingMessageBoxes(ByVal action As Action) As Integer
-        Dim closed As Integer = 0
-        Using t As New Timer
-            t.Interval = 100
-            AddHandler t.Tick, Sub()
-                                   Dim open(Application.OpenForms.Count - 1) As Form
-                                   CType(Application.OpenForms, ICollection).CopyTo(open, 0)
-                                   For Each f As Form In open
-                                       If f.GetType.Name.Contains("MessageBox") Then f.Close() : closed += 1
-                                   Next
-                               End Sub
-            t.Start()
-            action()
-        End Using
-        Return closed
-    End Function
-
     ''' <summary>The centre of everything drawn on a white 100 x 100 canvas.</summary>
     Private Shared Function MarkCentre(ByVal draw As Action(Of Graphics)) As PointF
         Using bmp As New Bitmap(100, 100)
@@ -158,9 +138,10 @@ Public Class CL4LibModelTests
 
     ''' <summary>Undo in the track view; returns how many message boxes it opened.</summary>
     Private Shared Function UndoInView(ByVal doc As ClTrkDocument) As Integer
-        Using f As New CLTrkDocForm
+        Using f As New CLTrkDocForm, closer As New ModalCloser
             f.SetDocument(doc)
-            Return ClosingMessageBoxes(AddressOf f.OnUndo)
+            f.OnUndo()
+            Return closer.Texts.Count
         End Using
     End Function
 
