@@ -33,4 +33,28 @@ Partial Class frmFSectionEdit
     Friend WithEvents chValue As System.Windows.Forms.ColumnHeader
     Friend WithEvents chProp As System.Windows.Forms.ColumnHeader
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+        Me.ContextMenu1 = New System.Windows.Forms.ContextMenu
+        Me.Panel1 = New System.Windows.Forms.Panel
+        Me.tvF = New System.Windows.Forms.TreeView With {.ContextMenu = Me.ContextMenu1}
+        Me.LVF = New System.Windows.Forms.ListView
+        Me.chProp = New System.Windows.Forms.ColumnHeader
+        Me.chValue = New System.Windows.Forms.ColumnHeader
+        Me.chPrev = New System.Windows.Forms.ColumnHeader
+        Me.chAft = New System.Windows.Forms.ColumnHeader
+        Me.Panel2 = New System.Windows.Forms.Panel
+        Me.bnSegUp = New System.Windows.Forms.Button With {.Text = "^"}
+        Me.bnSegDn = New System.Windows.Forms.Button With {.Text = "v"}
+        Me.pbSurfaces = New System.Windows.Forms.PictureBox
+        Me.StatusBar1 = New System.Windows.Forms.StatusBar
+        Me.sbHint = New System.Windows.Forms.StatusBarPanel With {.Width = 900}
+        SectionEditLayout.Arrange(Me, Panel1, tvF, LVF, New ColumnHeader() {chProp, chValue, chPrev, chAft}, Panel2, _
+            New Button() {bnSegUp, bnSegDn}, pbSurfaces, StatusBar1, New StatusBarPanel() {sbHint})
+        Me.Name = "frmFSectionEdit"
+        Me.Text = "frmFSectionEdit"
+    End Sub
 End Class

@@ -34,4 +34,33 @@ Partial Class frmXSectionEdit
     Friend WithEvents bnSegDn As System.Windows.Forms.Button
     Friend WithEvents Panel2 As System.Windows.Forms.Panel
     Friend WithEvents LVX As System.Windows.Forms.ListView
+
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+        Me.Panel1 = New System.Windows.Forms.Panel
+        Me.tvX = New System.Windows.Forms.TreeView
+        Me.LVX = New System.Windows.Forms.ListView
+        Me.chProp = New System.Windows.Forms.ColumnHeader
+        Me.chValue = New System.Windows.Forms.ColumnHeader
+        Me.chPrev = New System.Windows.Forms.ColumnHeader
+        Me.chAft = New System.Windows.Forms.ColumnHeader
+        Me.Panel2 = New System.Windows.Forms.Panel
+        Me.bnSegUp = New System.Windows.Forms.Button With {.Text = "^"}
+        Me.bnSegDn = New System.Windows.Forms.Button With {.Text = "v"}
+        Me.bnAdd = New System.Windows.Forms.Button With {.Text = "+"}
+        Me.btnDel = New System.Windows.Forms.Button With {.Text = "-"}
+        Me.bnLnkPrev = New System.Windows.Forms.Button With {.Text = "<"}
+        Me.bnLinkAft = New System.Windows.Forms.Button With {.Text = ">"}
+        Me.PictureBox1 = New System.Windows.Forms.PictureBox
+        Me.StatusBar1 = New System.Windows.Forms.StatusBar
+        Me.SbStartBank = New System.Windows.Forms.StatusBarPanel With {.Width = 200}
+        Me.sbEndBank = New System.Windows.Forms.StatusBarPanel With {.Width = 200}
+        SectionEditLayout.Arrange(Me, Panel1, tvX, LVX, New ColumnHeader() {chProp, chValue, chPrev, chAft}, Panel2, _
+            New Button() {bnSegUp, bnSegDn, bnAdd, btnDel, bnLnkPrev, bnLinkAft}, PictureBox1, StatusBar1, _
+            New StatusBarPanel() {SbStartBank, sbEndBank})
+        Me.Name = "frmXSectionEdit"
+        Me.Text = "frmXSectionEdit"
+    End Sub
 End Class
