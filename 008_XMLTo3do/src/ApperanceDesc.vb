@@ -36,6 +36,9 @@ Public Class ApperanceDesc
 
 	Public Sub New(ByVal _xmlNode As XmlNode)
 		xmlNode = _xmlNode
+		xmlRef = xmlNode.Attributes("ref")
+		If xmlRef Is Nothing Then SetRefToZero()
+		ref = xmlRef.Value
 
 		' Child nodes are read strictly by position: headname, version, seven texture entries,
 		' red, green, blue, then unk_1 to unk_10, 22 siblings in all. Save walks the same
@@ -281,7 +284,6 @@ Public Class ApperanceDesc
 		SetValue(curNode, CStr(unk_9))
 		curNode = curNode.NextSibling
 		SetValue(curNode, CStr(unk_10))
-		' xmlRef is assigned only in SetRefToZero, so that must run before Save.
 		xmlRef.Value = ref
 	End Sub
 

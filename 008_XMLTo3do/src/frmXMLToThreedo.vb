@@ -1227,8 +1227,12 @@ Public Class frmXMLToThreedo
     ''' </summary>
     Public Sub compile()
         Dim form As New frmTalrerix()
-        form.txtXmlFile.Text = filename
-        form.txtSaveFile.Text = tdofilename
+        ' The dialog's own Load fills both boxes from its saved settings; this handler runs after it,
+        ' so the names handed in are the ones shown.
+        AddHandler form.Load, Sub(sender As Object, e As EventArgs)
+                                  form.txtXmlFile.Text = filename
+                                  form.txtSaveFile.Text = tdofilename
+                              End Sub
         form.ShowDialog(Me)
 
         ' The output name is kept for the next compile, whichever way the dialog was closed.

@@ -33,8 +33,7 @@ Module utils
         Dim localMachine As Microsoft.Win32.RegistryKey
         Dim p_key As Microsoft.Win32.RegistryKey
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -48,8 +47,7 @@ Module utils
         Dim localMachine As Microsoft.Win32.RegistryKey
         Dim p_key As Microsoft.Win32.RegistryKey
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -66,8 +64,7 @@ Module utils
         Dim localMachine As Microsoft.Win32.RegistryKey
         Dim p_key As Microsoft.Win32.RegistryKey
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -83,8 +80,7 @@ Module utils
         Dim localMachine As Microsoft.Win32.RegistryKey
         Dim p_key As Microsoft.Win32.RegistryKey
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -107,8 +103,7 @@ Module utils
 
         retColor = New Color
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -125,8 +120,7 @@ Module utils
         Dim localMachine As Microsoft.Win32.RegistryKey
         Dim p_key As Microsoft.Win32.RegistryKey
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -147,8 +141,7 @@ Module utils
 
         res = 1
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -165,8 +158,7 @@ Module utils
         Dim localMachine As Microsoft.Win32.RegistryKey
         Dim p_key As Microsoft.Win32.RegistryKey
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -180,8 +172,7 @@ Module utils
         Dim localMachine As Microsoft.Win32.RegistryKey
         Dim p_key As Microsoft.Win32.RegistryKey
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -195,8 +186,7 @@ Module utils
         Dim localMachine As Microsoft.Win32.RegistryKey
         Dim p_key As Microsoft.Win32.RegistryKey
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -217,8 +207,7 @@ Module utils
 
         res = 1
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -235,8 +224,7 @@ Module utils
         Dim localMachine As Microsoft.Win32.RegistryKey
         Dim p_key As Microsoft.Win32.RegistryKey
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -256,8 +244,7 @@ Module utils
         Dim val As String
         Dim res As Double
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -274,8 +261,7 @@ Module utils
         Dim localMachine As Microsoft.Win32.RegistryKey
         Dim p_key As Microsoft.Win32.RegistryKey
 
-        localMachine = Microsoft.Win32.RegistryKey.OpenRemoteBaseKey( _
-        Microsoft.Win32.RegistryHive.LocalMachine, "")
+        localMachine = Microsoft.Win32.Registry.LocalMachine
 
         p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
 
@@ -284,5 +270,20 @@ Module utils
         End If
 
     End Function
+
+    ''' <summary>
+    ''' Moves node one place up or down among its siblings by putting a copy of that sibling on its
+    ''' other side, as the descriptors' MoveUp and MoveDn do. At either end nothing changes.
+    ''' </summary>
+    Public Sub MoveNode(ByVal node As Xml.XmlNode, ByVal up As Boolean)
+        Dim sibling As Xml.XmlNode = IIf(up, node.PreviousSibling, node.NextSibling)
+        If sibling Is Nothing Then Exit Sub
+        If up Then
+            node.ParentNode.InsertAfter(sibling.Clone(), node)
+        Else
+            node.ParentNode.InsertBefore(sibling.Clone(), node)
+        End If
+        node.ParentNode.RemoveChild(sibling)
+    End Sub
 
 End Module
