@@ -10,12 +10,6 @@ Public Class CL4LibModelTests
     Private Shared ReadOnly LeftOfRightCurve As New PointF(10 + 45 * Math.Sin(Math.PI / 4), 50 - 45 * Math.Cos(Math.PI / 4))
     Private Shared ReadOnly HalfRightCurve As Double = 40 * 2 * CenteLine.pi / 8
 
-    Private Shared Function NewDir() As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(dir)
-        Return dir
-    End Function
-
     Private Shared Function TsdXml(ByVal dlong As Double, ByVal offset As Double) As String
         Dim s As String = "<TSD><Apperance>"
         For i As Integer = 1 To 7
@@ -36,7 +30,7 @@ Public Class CL4LibModelTests
     ''' Writes a track file holding the given TSDs and segcount segments (the first a right 90 of
     ''' radius 40, the others straights) and loads it into a document as the track opener does.
     ''' </summary>
-    Private Shared Function NewTrack(ByVal dir As String, ByVal segcount As Integer, ByVal ParamArray tsds() As String) As ClTrkDocument
+    Friend Shared Function NewTrack(ByVal dir As String, ByVal segcount As Integer, ByVal ParamArray tsds() As String) As ClTrkDocument
         Dim s As String = "<Track><TrackDescriptor><GPS>0</GPS><Night>0</Night><Red>1</Red><Green>1</Green><Blue>1</Blue><North>0</North><TrackDetails>"
         s &= String.Join("", tsds) & "</TrackDetails><TSOReferences/><Segments>"
         s &= "<SegmentDescriptor><segment_type>1</segment_type><SX>10</SX><SY>-10</SY><SO>0</SO><EX>50</EX><EY>-50</EY><EO>" & CenteLine.Radians(270) & "</EO><B1>0</B1><B2>0</B2></SegmentDescriptor>"

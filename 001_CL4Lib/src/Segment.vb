@@ -316,7 +316,7 @@ Public Class Segment
 
     ''' <summary>
     ''' The sweep is recomputed against so with the same full-turn wrap as the constructor, then the
-    ''' end is rebuilt.
+    ''' end is rebuilt. A straight stays a straight.
     ''' </summary>
     Public Function GetEORadians(Optional ByVal _eoRadians As Double = 999999.99)
         If _eoRadians <> 999999.99 Then
@@ -330,7 +330,7 @@ Public Class Segment
             End If
             If type <> 0 And Angle >= CenteLine.Radians(180.0) Then
                 type = 2 'right
-            Else
+            ElseIf type <> 0 Then
                 type = 1 'left
             End If
             CalcEnd()
@@ -350,7 +350,7 @@ Public Class Segment
             End If
             If type <> 0 And Angle >= CenteLine.Radians(180.0) Then
                 type = 2 'right
-            Else
+            ElseIf type <> 0 Then
                 type = 1 'left
             End If
         End If

@@ -16,6 +16,7 @@ Public Class BankEdit
         If (doc.DocName = "CLTrackDocument") Then
             trkDoc = f.GetCurrentDoc
             frm.SetDocument(doc)
+            frm.SetProperties(trkDoc.segCount)
             frm.ShowDialog(f)
         End If
     End Sub
@@ -108,15 +109,24 @@ Public Class CLValidate
         End If
 
         For i = 1 To CLTrkDoc.segCount
-            ' Only segment types 1 and 2 are checked against the radius.
+            ' Only segment types 1 and 2 are checked against the radius. A right curve (type 2)
+            ' has its centre on the negative side, so its lats are checked mirrored and its X lat
+            ' is the smallest of its X-section lats.
             If CLTrkDoc.segments(i).GetSegType = 1 Or CLTrkDoc.segments(i).GetSegType = 2 Then
-                If CLTrkDoc.segments(i).GetXInLat > CLTrkDoc.segments(i).GetRadius Then
-                    mainform.OutputLine("Track Seg #" & i & "  X-Section: " & CLTrkDoc.segments(i).GetXInLat & " lat is beyond the center point of curve. Radius = " & CLTrkDoc.segments(i).GetRadius & ".")
+                Dim side As Integer = 1
+                Dim xLat As Double = CLTrkDoc.segments(i).GetXInLat
+                If CLTrkDoc.segments(i).GetSegType = 2 Then
+                    side = -1
+                    segNode = CLTrkDoc.segments(i).GetXMLNode : BuildXArr()
+                    xLat = Math.Min(xarrStart(0), xarrEnd(0))
                 End If
-                If CLTrkDoc.segments(i).GetWInLat > CLTrkDoc.segments(i).GetRadius Then
+                If side * xLat > CLTrkDoc.segments(i).GetRadius Then
+                    mainform.OutputLine("Track Seg #" & i & "  X-Section: " & xLat & " lat is beyond the center point of curve. Radius = " & CLTrkDoc.segments(i).GetRadius & ".")
+                End If
+                If side * CLTrkDoc.segments(i).GetWInLat > CLTrkDoc.segments(i).GetRadius Then
                     mainform.OutputLine("Track Seg #" & i & "  W-Section: " & CLTrkDoc.segments(i).GetWInLat & " lat is beyond the center point of curve. Radius = " & CLTrkDoc.segments(i).GetRadius & ".")
                 End If
-                If CLTrkDoc.segments(i).GetFInLat > CLTrkDoc.segments(i).GetRadius Then
+                If side * CLTrkDoc.segments(i).GetFInLat > CLTrkDoc.segments(i).GetRadius Then
                     mainform.OutputLine("Track Seg #" & i & "  F-Section: " & CLTrkDoc.segments(i).GetFInLat & " lat is beyond the center point of curve. Radius = " & CLTrkDoc.segments(i).GetRadius & ".")
                 End If
             End If

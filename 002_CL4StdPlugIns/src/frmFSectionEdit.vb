@@ -283,6 +283,7 @@ Partial Public Class frmFSectionEdit
         Me.LVF.Items(0).SubItems.Add("")
         Me.LVF.Items(1).SubItems.Add("")
         Me.LVF.Items(2).SubItems.Add("")
+        Me.LVF.Items(3).SubItems.Add("")
         Me.LVF.Items(4).SubItems.Add("")
     End Function
 
@@ -472,9 +473,9 @@ Partial Public Class frmFSectionEdit
             Dim mipFact As frmMipFactor = New frmMipFactor
             mipFact.ShowDialog(Me)
             mipFactor = mipFact.GetMipFactor()
-            ' A negative factor from the dialog means it was cancelled; nothing is changed in that
-            ' case.
-            If mipFactor < 0 Then
+            ' A zero or negative factor from the dialog means it was cancelled (Cancel gives 0);
+            ' nothing is changed in that case.
+            If mipFactor <= 0 Then
                 MsgBox("Canceled")
                 Exit Sub
             End If
@@ -663,7 +664,8 @@ Partial Public Class frmFSectionEdit
             ' Clears the highlight so painting does not refer to the removed surface.
             curSurface = 0
         End If
-        curNode.Remove()
+        ' Later surfaces move down one place, so the tree is rebuilt to match their numbers.
+        LoadTreeView()
         pbSurfaces.Invalidate()
     End Sub
 

@@ -272,9 +272,10 @@ Partial Public Class frmLPEdit
 
     ''' <summary>
     ''' Clears the other file boxes so they act as one choice, then loads the file for the box that
-    ''' stays checked.
+    ''' stays checked. A box being unchecked does nothing, so clearing the others leaves it checked.
     ''' </summary>
     Private Sub cbRace_CheckedChanged_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbRace.CheckedChanged
+        If Not CType(sender, CheckBox).Checked Then Exit Sub
         cbRaceLine.Checked = False
         cbMinRace.Checked = False
         cbMaxRace.Checked = False
@@ -288,6 +289,7 @@ Partial Public Class frmLPEdit
     End Sub
 
     Private Sub cbRaceLine_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbRaceLine.CheckedChanged
+        If Not CType(sender, CheckBox).Checked Then Exit Sub
         cbRace.Checked = False
         cbMinRace.Checked = False
         cbMaxRace.Checked = False
@@ -301,6 +303,7 @@ Partial Public Class frmLPEdit
     End Sub
 
     Private Sub cbMinRace_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbMinRace.CheckedChanged
+        If Not CType(sender, CheckBox).Checked Then Exit Sub
         cbRace.Checked = False
         cbRaceLine.Checked = False
         cbMaxRace.Checked = False
@@ -314,6 +317,7 @@ Partial Public Class frmLPEdit
     End Sub
 
     Private Sub cbMaxRace_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbMaxRace.CheckedChanged
+        If Not CType(sender, CheckBox).Checked Then Exit Sub
         cbRace.Checked = False
         cbMinRace.Checked = False
         cbRaceLine.Checked = False
@@ -327,6 +331,7 @@ Partial Public Class frmLPEdit
     End Sub
 
     Private Sub cbMinPanic_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbMinPanic.CheckedChanged
+        If Not CType(sender, CheckBox).Checked Then Exit Sub
         cbRace.Checked = False
         cbMinRace.Checked = False
         cbMaxRace.Checked = False
@@ -340,6 +345,7 @@ Partial Public Class frmLPEdit
     End Sub
 
     Private Sub cbMaxPanic_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbMaxPanic.CheckedChanged
+        If Not CType(sender, CheckBox).Checked Then Exit Sub
         cbRace.Checked = False
         cbMinRace.Checked = False
         cbMaxRace.Checked = False
@@ -353,6 +359,7 @@ Partial Public Class frmLPEdit
     End Sub
 
     Private Sub cbPit_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbPit.CheckedChanged
+        If Not CType(sender, CheckBox).Checked Then Exit Sub
         cbRace.Checked = False
         cbMinRace.Checked = False
         cbMaxRace.Checked = False
@@ -366,6 +373,7 @@ Partial Public Class frmLPEdit
     End Sub
 
     Private Sub cbMinPit_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbMinPit.CheckedChanged
+        If Not CType(sender, CheckBox).Checked Then Exit Sub
         cbRace.Checked = False
         cbMinRace.Checked = False
         cbMaxRace.Checked = False
@@ -379,6 +387,7 @@ Partial Public Class frmLPEdit
     End Sub
 
     Private Sub cbMaxPit_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbMaxPit.CheckedChanged
+        If Not CType(sender, CheckBox).Checked Then Exit Sub
         cbRace.Checked = False
         cbMinRace.Checked = False
         cbMaxRace.Checked = False
@@ -392,6 +401,7 @@ Partial Public Class frmLPEdit
     End Sub
 
     Private Sub cbLimp_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbLimp.CheckedChanged
+        If Not CType(sender, CheckBox).Checked Then Exit Sub
         cbRace.Checked = False
         cbMinRace.Checked = False
         cbMaxRace.Checked = False

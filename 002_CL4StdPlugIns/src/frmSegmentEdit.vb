@@ -551,7 +551,7 @@ Public Class frmSegmentEdit
 
     ''' <summary>
     ''' The next segment wraps to the first when curseg is the last. The current segment's end is
-    ''' taken from that segment's start.
+    ''' taken from that segment's start; a straight keeps that end and takes its length from it.
     ''' </summary>
     Private Sub SegLockAft(ByVal sender As Object, ByVal e As System.EventArgs)
 
@@ -563,7 +563,7 @@ Public Class frmSegmentEdit
             segments(curseg).GetEX(segments(c).GetSX(999999.99))
             segments(curseg).GetEY(segments(c).GetSY(999999.99))
             segments(curseg).GetEORadians(segments(c).GetSORadians(999999.99))
-            Call segments(curseg).CalcEnd(True)
+            If segments(curseg).GetSegType = 0 Then segments(curseg).CalcLength() Else segments(curseg).CalcEnd(True)
             curSegment = segments(curseg)
             UpdateListView()
             pbSegs.Invalidate()
@@ -580,7 +580,7 @@ Public Class frmSegmentEdit
             segments(curseg).GetEX(segments(c).GetSX(999999.99))
             segments(curseg).GetEY(segments(c).GetSY(999999.99))
             segments(curseg).GetEODegrees(segments(c).GetSODegrees(999999.99))
-            Call segments(curseg).CalcEnd(True)
+            If segments(curseg).GetSegType = 0 Then segments(curseg).CalcLength() Else segments(curseg).CalcEnd(True)
             UpdateListView()
             pbSegs.Invalidate()
         End If
@@ -592,7 +592,7 @@ Public Class frmSegmentEdit
     ''' at 1.
     ''' </summary>
     Private Sub segDelete(ByVal sender As Object, ByVal e As System.EventArgs)
-        Dim SegArray(101) As Segment
+        Dim SegArray(segments.GetUpperBound(0)) As Segment
         Dim answer As Boolean
         Dim count As Integer
         If curseg > 0 And curseg <= 100 And segcount > 1 Then
@@ -849,8 +849,8 @@ Public Class frmSegmentEdit
     Private Sub segSplit(ByVal sender As Object, ByVal e As EventArgs)
         Dim count As Integer
         Dim SegA As Segment
-        Dim SegArrayPre(501) As Segment
-        Dim SegArrayAft(501) As Segment
+        Dim SegArrayPre(segments.GetUpperBound(0)) As Segment
+        Dim SegArrayAft(segments.GetUpperBound(0)) As Segment
         If curseg > 0 Then
             clDoc.CL_Undo.Push(clDoc.XmlDocument, segments, segcount, curseg, clDoc.tsoCount, clDoc.tsos, clDoc.tsoCount, clDoc.tsds, clDoc.tsdcount)
             SegA = segments(curseg)
