@@ -28,7 +28,7 @@ Public Class CL4LibModelTests
 
     ''' <summary>
     ''' Writes a track file holding the given TSDs and segcount segments (the first a right 90 of
-    ''' radius 40, the others straights) and loads it into a document as the track opener does.
+    ''' radius 40, the others straights) and loads it into a document as the track opener and view do.
     ''' </summary>
     Friend Shared Function NewTrack(ByVal dir As String, ByVal segcount As Integer, ByVal ParamArray tsds() As String) As ClTrkDocument
         Dim s As String = "<Track><TrackDescriptor><GPS>0</GPS><Night>0</Night><Red>1</Red><Green>1</Green><Blue>1</Blue><North>0</North><TrackDetails>"
@@ -57,6 +57,7 @@ Public Class CL4LibModelTests
         Next
         doc.segments(1).SetAll(10, -10, 0, CenteLine.Radians(270), 40, 2)
         doc.CL_Undo = New Undo(5, dir)
+        doc.zoom = 4 ' as the track view sets it
         Return doc
     End Function
 
