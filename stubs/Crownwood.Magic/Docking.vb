@@ -32,8 +32,37 @@ Namespace Crownwood.Magic.Docking
         Public ParentZone As Zone
     End Class
 
+    Public Enum State
+        DockRight
+        DockBottom
+    End Enum
+
     Public Class DockingManager
         Public ReadOnly Contents As New ContentCollection
+        ' The control that fills the room the zones leave.
+        Public InnerControl As System.Windows.Forms.Control
+        Private ReadOnly container As System.Windows.Forms.ContainerControl
+
+        Public Sub New(ByVal container As System.Windows.Forms.ContainerControl, ByVal style As Crownwood.Magic.Common.VisualStyle)
+            Me.container = container
+        End Sub
+
+        ' Docks a new zone at the given side of the container, holding the content.
+        Public Function AddContentWithState(ByVal c As Content, ByVal newState As State) As WindowContent
+            Dim wc As New WindowContent
+            wc.ParentZone = New Zone
+            If newState = State.DockRight Then
+                wc.ParentZone.Dock = System.Windows.Forms.DockStyle.Right
+                wc.ParentZone.Width = 250
+            Else
+                wc.ParentZone.Dock = System.Windows.Forms.DockStyle.Bottom
+                wc.ParentZone.Height = 150
+            End If
+            container.Controls.Add(wc.ParentZone)
+            If InnerControl IsNot Nothing Then InnerControl.BringToFront()
+            AddContentToZone(c, wc.ParentZone, 0)
+            Return wc
+        End Function
 
         Public Sub AddContentToZone(ByVal c As Content, ByVal z As Zone, ByVal index As Integer)
             Dim page As New System.Windows.Forms.TabPage(c.Title)
