@@ -118,11 +118,12 @@ Partial Class Mainform
         'Mainform
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
-        Me.ClientSize = New System.Drawing.Size(800, 560)
+        Me.ClientSize = New System.Drawing.Size(960, 680)
         Me.Controls.Add(Me.ftab)
         Me.Menu = Me.MainMenu1
         Me.Name = "Mainform"
         Me.Text = "CenterLine 4"
+        Me.WindowState = System.Windows.Forms.FormWindowState.Maximized
         Me.ResumeLayout(False)
 
     End Sub
