@@ -68,7 +68,7 @@ Public Class CL4AppTests
         End Using
         Dim expected As New List(Of String)
         For Each plugInAssembly As Assembly In {GetType(CL4StdPlugIns.OpenTrackXTF).Assembly, GetType(TSOList.TSOList).Assembly}
-            For Each c As Type In plugInAssembly.GetExportedTypes().Where(Function(x) x.IsClass)
+            For Each c As Type In plugInAssembly.GetExportedTypes()
                 For Each contract As Type In c.GetInterfaces().Where(Function(i) menuOf.ContainsKey(i))
                     expected.Add(menuOf(contract) & ":" & c.FullName & ":" & c.Name)
                 Next
@@ -82,9 +82,9 @@ Public Class CL4AppTests
 
     <Fact>
     Public Sub OpenerItemOpensTrackTabAndZoomInZooms()
-        Dim file As String = TestTrack.Write(TestTrack.NewDir())
+        Dim dir As String = TestTrack.NewDir()
         Using f As Mainform = Started()
-            ClickAnsweringFileDialog(PlugInItem(f, "CL4StdPlugIns.OpenTrackXTF"), file)
+            ClickAnsweringFileDialog(PlugInItem(f, "CL4StdPlugIns.OpenTrackXTF"), TestTrack.Write(dir))
             Dim view As CL4StdPlugIns.TrackForm = f.ftab.SelectedTab.Controls.OfType(Of CL4StdPlugIns.TrackForm).Single()
             Assert.Equal("test.xtf", f.ftab.SelectedTab.Text)
             Assert.Equal(2, view.GetDocument().segCount)
@@ -92,15 +92,18 @@ Public Class CL4AppTests
             f.mnuZoomIn.PerformClick()
             Assert.Equal(zoom + 1, view.GetDocument().zoom)
         End Using
+        IO.Directory.Delete(dir, True)
     End Sub
 
     <Fact>
     Public Sub SaveGoesToTheSelectedTrack()
+        Dim dir As String = TestTrack.NewDir()
         Using f As Mainform = Started()
-            Dim doc As CL4Lib.ClTrkDocument = TestTrack.Open(f, TestTrack.NewDir())
+            Dim doc As CL4Lib.ClTrkDocument = TestTrack.Open(f, dir)
             f.mnuSave.PerformClick()
             Assert.Equal(doc.FileName & " saved.", LastOutput(f))
         End Using
+        IO.Directory.Delete(dir, True)
     End Sub
 
     ' A document form that notes the tab changes it hears of.

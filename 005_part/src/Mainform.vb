@@ -72,7 +72,6 @@ Public Class Mainform
     ''' The menu type of the first ICL4Lib interface that the class implements; 0 for none.
     ''' </summary>
     Private Function GetPlugInType(ByVal plugInClass As Type) As PlugInType
-        If Not plugInClass.IsClass OrElse plugInClass.IsAbstract Then Return 0
         For Each contract As Type In plugInClass.GetInterfaces()
             Select Case contract.Name
                 Case "ICL4LibFileOpenPlugIn" : Return PlugInType.FileOpenMenu
