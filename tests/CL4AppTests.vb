@@ -13,7 +13,7 @@ Public Class CL4AppTests
         {GetType(CL4Lib.ICL4LibTrkAIPlugIn), "&AI"}, {GetType(CL4Lib.ICL4LibToolsPlugIn), "T&ools"},
         {GetType(CL4Lib.ICL4LibGraphicsPlugIn), "&Graphics"}, {GetType(CL4Lib.ICL4LibFileExportPlugIn), "&Export"}}
 
-    Private Shared Function Started() As Mainform
+    Friend Shared Function Started() As Mainform
         Dim f As New Mainform
         f.Show()
         Return f
@@ -31,7 +31,7 @@ Public Class CL4AppTests
     End Function
 
     ' Clicks the item and answers the open-file dialog it shows: types the file name and clicks Open.
-    Private Shared Sub ClickAnsweringFileDialog(ByVal item As MenuItem, ByVal fileName As String)
+    Friend Shared Sub ClickAnsweringFileDialog(ByVal item As MenuItem, ByVal fileName As String)
         Dim field = Function(owner As Object, declaring As Type, name As String) declaring.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(owner)
         Using t As New Timer With {.Interval = 50}
             AddHandler t.Tick, Sub()

@@ -3,7 +3,21 @@ Imports System.Xml
 Imports CL4Lib
 Imports Xunit
 
+''' <summary>
+''' Gives each test a folder of its own, removed afterwards.
+''' </summary>
+Public MustInherit Class InTempFolder
+    Implements IDisposable
+
+    Protected ReadOnly dir As String = NewDir()
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(dir, True)
+    End Sub
+End Class
+
 Public Class CL4LibModelTests
+    Inherits InTempFolder
 
     ' A right-hand 90 degree curve of radius 40 from (10,-10) heading along +x: its centre is
     ' (10,-50), and the point 45 degrees into it at lateral offset 5 (left) is 45 from the centre.
@@ -86,14 +100,14 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub RightCurveAngleIsNegativeTurn()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 1)
+        Dim doc As ClTrkDocument = NewTrack(dir, 1)
         Assert.Equal(-CenteLine.Radians(90), CDbl(doc.segments(1).GetAngleRadians()), 6)
         Assert.Equal(-90.0, CDbl(doc.segments(1).GetAngleDegrees()), 6)
     End Sub
 
     <Fact>
     Public Sub RightCurvePlacesTsdAndLpRecordOnTheCurve()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 1, TsdXml(HalfRightCurve, 5))
+        Dim doc As ClTrkDocument = NewTrack(dir, 1, TsdXml(HalfRightCurve, 5))
         Using img As New Bitmap(2, 2)
             Using g As Graphics = Graphics.FromImage(img)
                 g.Clear(Color.Black)
@@ -107,7 +121,7 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub SaveWritesAddedTrackDetails()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 2, TsdXml(5, 0))
+        Dim doc As ClTrkDocument = NewTrack(dir, 2, TsdXml(5, 0))
         Dim added As XmlNode = doc.XmlDocument.ImportNode(LoadXml(TsdXml(7, 0)), True)
         doc.tsdcount = 2
         ReDim Preserve doc.tsds(1)
@@ -142,7 +156,7 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub UndoBringsBackTrackDetails()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 2, TsdXml(5, 0), TsdXml(7, 0))
+        Dim doc As ClTrkDocument = NewTrack(dir, 2, TsdXml(5, 0), TsdXml(7, 0))
         PushUndo(doc)
         doc.tsdcount = 1
         Assert.Equal(0, UndoInView(doc))
@@ -152,7 +166,7 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub UndoOnEmptyStackKeepsTheTrack()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 3, TsdXml(5, 0))
+        Dim doc As ClTrkDocument = NewTrack(dir, 3, TsdXml(5, 0))
         Dim segs() As Segment = doc.segments
         UndoInView(doc)
         Assert.Equal(3, doc.segCount)
@@ -163,7 +177,7 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub UndoHoldsAsManySegmentsAsTheDocument()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 150)
+        Dim doc As ClTrkDocument = NewTrack(dir, 150)
         Dim capacity As Integer = doc.segments.Length
         PushUndo(doc)
         doc.segCount = 149
@@ -174,7 +188,6 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub LpFileOpensAndSavesUnchanged()
-        Dim dir As String = NewDir()
         CenteLine.setTrackDir(dir)
         Dim doc As ClTrkDocument = NewTrack(dir, 2)
         Dim ms As New MemoryStream

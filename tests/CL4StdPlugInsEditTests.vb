@@ -3,6 +3,7 @@ Imports CL4Lib
 Imports Xunit
 
 Public Class CL4StdPlugInsEditTests
+    Inherits InTempFolder
 
     ''' <summary>Clicks one of the segment editor's tree menu items, as its context menu does.</summary>
     Private Shared Sub ClickMenu(ByVal f As CL4StdPlugIns.frmSegmentEdit, ByVal item As String)
@@ -11,7 +12,7 @@ Public Class CL4StdPlugInsEditTests
 
     <Fact>
     Public Sub LockToAfterKeepsAStraightEndingWhereTheNextStarts()
-        Dim doc As ClTrkDocument = CL4LibModelTests.NewTrack(NewDir(), 3)
+        Dim doc As ClTrkDocument = CL4LibModelTests.NewTrack(dir, 3)
         doc.segments(3).GetSX(12)
         Using f As New CL4StdPlugIns.frmSegmentEdit
             f.SetDocument(doc)
@@ -28,7 +29,7 @@ Public Class CL4StdPlugInsEditTests
 
     <Fact>
     Public Sub ValidateChecksARightCurveAgainstItsCentreSide()
-        Dim doc As ClTrkDocument = CL4LibModelTests.NewTrack(NewDir(), 1)
+        Dim doc As ClTrkDocument = CL4LibModelTests.NewTrack(dir, 1)
         ' Radius 40, centre on the right (negative) side: lat 50 is the outside, lat -45 beyond the centre.
         doc.segments(1).GetXMLNode.InnerXml &= "<X_SectionDescriptor><a>50</a><b>0</b><c>0</c><d>50</d><e>0</e><f>0</f></X_SectionDescriptor>" &
             "<X_SectionDescriptor><a>-45</a><b>0</b><c>0</c><d>-45</d><e>0</e><f>0</f></X_SectionDescriptor>"

@@ -64,6 +64,8 @@ Public Class CL4Proj
         projSettings.ProjFileName = CLProj.GetProjFileName
 
         AddHandler mnuAdd.Click, AddressOf FileAdd
+        AddHandler mnuProjOpen.Click, AddressOf ProjOpen
+        AddHandler mnuProjNew.Click, AddressOf ProjNew
         AddHandler mnuDel.Click, AddressOf FileDel
         AddHandler mnuRemove.Click, AddressOf FileRemove
 
@@ -92,25 +94,67 @@ Public Class CL4Proj
         End If
     End Sub
 
+    ''' <summary>
+    ''' Opens a chosen project file the way OnLoad opens the last one.
+    ''' </summary>
     Private Sub ProjOpen(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim fileName As String = AskProjFile(New OpenFileDialog, "Open Project")
+        If fileName <> "" Then
+            CLProj.SetProjFileName(fileName)
+            CLProj.OpenProject()
+            ShowProject()
+        End If
     End Sub
 
+    ''' <summary>
+    ''' Starts an empty project under a chosen new file name; cancelling keeps the current one.
+    ''' </summary>
+    Private Sub ProjNew(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim fileName As String = AskProjFile(New SaveFileDialog, "Save Project")
+        If fileName <> "" Then
+            CLProj = New CLProjDocument
+            CLProj.SetProjFileName(fileName)
+            CLProj.SaveProject()
+            ShowProject()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Shows the project's files in the tree and its name and file name in the settings.
+    ''' </summary>
+    Private Sub ShowProject()
+        projfiles = CLProj.FileNames()
+        projSettings.ProjName = CLProj.GetProjName
+        projSettings.ProjFileName = CLProj.GetProjFileName
+        LoadTreeView()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the dialog for a project file; returns the chosen file name, or "" when cancelled.
+    ''' </summary>
+    Private Function AskProjFile(ByVal fileDlg As FileDialog, ByVal title As String) As String
+        fileDlg.Title = title
+        fileDlg.InitialDirectory = CenteLine.GetFilePath
+        fileDlg.Filter = "CL Project files (*.clp|*.clp|All files (*.*)|*.*"
+        fileDlg.FilterIndex = 1
+        If fileDlg.ShowDialog() = DialogResult.OK Then Return fileDlg.FileName
+        Return ""
+    End Function
+
+    ''' <summary>
+    ''' A project without a file name gets one first, since changes are saved at once; False when
+    ''' that dialog is cancelled.
+    ''' </summary>
+    Private Function HasProjFileName() As Boolean
+        If CLProj.GetProjFileName = "" Then CLProj.SetProjFileName(AskProjFile(New SaveFileDialog, "Save Project"))
+        Return CLProj.GetProjFileName <> ""
+    End Function
+
     Private Sub FileAdd(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim fileDlgSave As New SaveFileDialog
         Dim fileDlgOpen As New OpenFileDialog
         ' A project without a file name gets one first, since the added file is saved at once.
         ' Cancelling that dialog drops the add.
-        If CLProj.GetProjFileName = "" Then
-            fileDlgSave.Title = "Save Project"
-            fileDlgSave.InitialDirectory = CenteLine.GetFilePath
-            fileDlgSave.Filter = "CL Project files (*.clp|*.clp|All files (*.*)|*.*"
-            fileDlgSave.FilterIndex = 1
-            If fileDlgSave.ShowDialog() = DialogResult.OK Then
-                CLProj.SetProjFileName(fileDlgSave.FileName)
-            Else
-                Exit Sub
-            End If
-        End If
+        If Not HasProjFileName() Then Exit Sub
 
         fileDlgOpen.Title = "Add File"
         fileDlgOpen.Filter = "All files (*.*)|*.*"
@@ -126,12 +170,22 @@ Public Class CL4Proj
         End If
     End Sub
 
+    ''' <summary>
+    ''' Removes the selected file from the project as Remove does, then deletes it from the disk.
+    ''' </summary>
     Private Sub FileDel(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        CLProj.SaveProject()
+        Dim fileName As String = tvProject.SelectedNode.Text
+        FileRemove(sender, e)
+        File.Delete(fileName)
     End Sub
 
+    ''' <summary>
+    ''' Takes the selected file out of the project, saves it and reloads the tree.
+    ''' </summary>
     Private Sub FileRemove(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        CLProj.RemoveFile(tvProject.SelectedNode.Text)
         CLProj.SaveProject()
+        ShowProject()
     End Sub
 
     Private Sub tvProject_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvProject.AfterSelect
@@ -144,8 +198,11 @@ Public Class CL4Proj
 
     Private Sub propGrid_PropertyValueChanged(ByVal s As Object, ByVal e As System.Windows.Forms.PropertyValueChangedEventArgs) Handles propGrid.PropertyValueChanged
         ' Only project settings edits are applied, as the grid may show other objects.
-        ' ProjFileName is read-only, so the changed value is the name.
+        ' ProjFileName is read-only, so the changed value is the name. Setting the name saves the
+        ' project, so a project without a file name gets one first, as FileAdd does.
         If TypeOf propGrid.SelectedObject Is ProjSettings Then
+            If Not HasProjFileName() Then Exit Sub
+            projSettings.ProjFileName = CLProj.GetProjFileName
             CLProj.SetProjName(e.ChangedItem.Value)
             LoadTreeView()
         End If
