@@ -26,9 +26,20 @@ Public Class ModalDriver
                 Dim field As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                 Texts.Add(If(field Is Nothing, f.Text, CStr(field.GetValue(f))))
                 Dim modal As Form = f
-                f.BeginInvoke(New MethodInvoker(Sub() answer(modal)))
+                f.BeginInvoke(New MethodInvoker(Sub() Respond(modal)))
             End If
         Next
+    End Sub
+
+    ''' <summary>Runs the test's answer; a window it leaves open (as when it fails) is closed.</summary>
+    Private Sub Respond(ByVal modal As Form)
+        Try
+            answer(modal)
+        Catch ex As Exception
+            Texts.Add(ex.Message)
+        Finally
+            If Not modal.IsDisposed AndAlso modal.Visible Then Close(modal, DialogResult.Cancel)
+        End Try
     End Sub
 
     ''' <summary>Types the path into a file dialog and presses its Open or Save button.</summary>
@@ -142,6 +153,77 @@ Public Class XMLTo3doTests
         Dim doc As New XmlDocument
         doc.Load(file)
         Assert.Equal(New String() {"left", "rear"}, doc.SelectNodes("/tdo/GroupDescriptor/children/ShapeDescriptor/headname").Cast(Of XmlNode).Select(Function(n) n.InnerText).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub NewStartsAFileFromTheTemplate()
+        Dim file As String = Path.Combine(dir, "new.xml")
+        Using New ModalDriver(Sub(f) ModalDriver.ChooseFile(f, file))
+            window.FileNew.PerformClick()
+        End Using
+
+        Assert.Equal("MX: " & file, window.Text)
+        Assert.Equal("3do", window.tv1.Nodes(0).Text)
+        Dim doc As New XmlDocument
+        doc.Load(file)
+        Assert.Equal("2", doc.DocumentElement.GetAttribute("xmlver"))
+        Assert.Equal("tdo", doc.DocumentElement.LocalName)
+    End Sub
+
+    <Fact>
+    Public Sub CompileWritesTheOpenFilesTdoUnderTheNamesHandedIn()
+        Dim file As String = MakeModel("model.xml")
+        Dim tdoFile As String = Path.Combine(dir, "model.3do")
+        SaveSetting("Talrerix", "settings", "xmlFilePath", Path.Combine(dir, "other.xml"))
+        OpenModel(file)
+        Dim shown As New List(Of String)
+        Dim compile As MethodInfo = GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance)
+        For Each save As String In New String() {tdoFile, Nothing}
+            Using New ModalDriver(Sub(f)
+                                      If TypeOf f Is frmTalrerix Then
+                                          Dim dialog As frmTalrerix = CType(f, frmTalrerix)
+                                          shown.Add(dialog.txtXmlFile.Text & "|" & dialog.txtSaveFile.Text)
+                                          If save IsNot Nothing Then
+                                              dialog.txtSaveFile.Text = save
+                                              dialog.Command1.PerformClick()
+                                          End If
+                                      End If
+                                      ModalDriver.Close(f)
+                                  End Sub)
+                compile.Invoke(window.ToolBar1, New Object() {New ToolBarButtonClickEventArgs(window.tbbCompile)})
+            End Using
+        Next
+
+        Assert.Equal(New String() {file & "|", file & "|" & tdoFile}, shown.ToArray())
+        Dim bytes As Byte() = System.IO.File.ReadAllBytes(tdoFile)
+        ' Object 1, class 2, then the class name "GroupDescriptor" with its length and terminator.
+        Assert.Equal(New Integer() {1, 2, 16}, Enumerable.Range(0, 3).Select(Function(i) BitConverter.ToInt32(bytes, i * 4)).ToArray())
+        Assert.Equal("GroupDescriptor", System.Text.Encoding.ASCII.GetString(bytes, 12, 15))
+    End Sub
+
+    <Fact>
+    Public Sub OptionsAreKeptInTheRegistry()
+        Using New ModalDriver(Sub(f)
+                                  Dim options As frmOptions = CType(f, frmOptions)
+                                  options.tbImageDir.Text = Path.Combine(dir, "images")
+                                  options.tbLinkDir.Text = Path.Combine(dir, "links")
+                                  options.cbGroundPlane.Checked = False
+                                  options.tbZPlane.Text = "-1.5"
+                                  options.btnOk.PerformClick()
+                              End Sub)
+            window.ToolsOptions.PerformClick()
+        End Using
+        Dim shown As String = Nothing
+        Using New ModalDriver(Sub(f)
+                                  Dim options As frmOptions = CType(f, frmOptions)
+                                  shown = String.Join("|", options.tbImageDir.Text, options.tbLinkDir.Text, options.cbPreview.Checked, options.cbGroundPlane.Checked, options.tbZPlane.Text)
+                                  options.btnCancel.PerformClick()
+                              End Sub)
+            window.ToolsOptions.PerformClick()
+        End Using
+
+        Assert.Equal(String.Join("|", Path.Combine(dir, "images"), Path.Combine(dir, "links"), True, False, "-1.5"), shown)
+        Assert.Equal(Path.Combine(dir, "links"), utils.GetLinkDir())
     End Sub
 
 End Class
