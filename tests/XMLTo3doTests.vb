@@ -38,15 +38,16 @@ Public Class ModalDriver
         Catch ex As Exception
             Texts.Add(ex.Message)
         Finally
-            If Not modal.IsDisposed AndAlso modal.Visible Then Close(modal, DialogResult.Cancel)
+            If Not modal.IsDisposed AndAlso modal.Visible AndAlso modal.DialogResult = DialogResult.None Then Close(modal, DialogResult.Cancel)
         End Try
     End Sub
 
     ''' <summary>Types the path into a file dialog and presses its Open or Save button.</summary>
     Public Shared Sub ChooseFile(ByVal dialog As Form, ByVal path As String)
-        Dim name As ComboBox = dialog.Controls.OfType(Of ComboBox).Where(Function(c) c.GetType() Is GetType(ComboBox)).OrderBy(Function(c) c.Top).First()
-        name.Text = path
-        dialog.Controls.OfType(Of Button).First(Function(b) b.Text = "Open" OrElse b.Text = "Save").PerformClick()
+        Dim owner As Object = dialog.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog)
+        Dim field As Func(Of String, Object) = Function(name) GetType(FileDialog).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(owner)
+        CType(field("fileNameComboBox"), ComboBox).Text = path
+        CType(field("openSaveButton"), Button).PerformClick()
     End Sub
 
     Public Shared Sub Close(ByVal f As Form, Optional ByVal result As DialogResult = DialogResult.OK)
@@ -54,8 +55,15 @@ Public Class ModalDriver
         f.Close()
     End Sub
 
+    ''' <summary>
+    ''' The windows answered are disposed here, while their owner still stands; left to the finalizer,
+    ''' an owned form's Dispose reaches its disposed owner.
+    ''' </summary>
     Public Sub Dispose() Implements IDisposable.Dispose
         timer.Dispose()
+        For Each f As Form In handled
+            f.Dispose()
+        Next
     End Sub
 End Class
 
