@@ -107,24 +107,40 @@ Public Class XMLTo3doTests
         window.Dispose()
     End Sub
 
-    ''' <summary>A group holding two shapes, each with an appearance (seven textures) and a triangle.</summary>
-    Private Function MakeModel(ByVal name As String) As String
+    Private Shared Function Elements(ByVal name As String, ByVal values As IEnumerable(Of Integer)) As String
+        Return String.Concat(values.Select(Function(v) "<" & name & ">" & v & "</" & name & ">"))
+    End Function
+
+    Private Shared Function Unks(ByVal count As Integer) As String
+        Return String.Concat(Enumerable.Range(1, count).Select(Function(i) "<unk_" & i & ">0</unk_" & i & ">"))
+    End Function
+
+    ''' <summary>The positions, normals and texture sets of a vertex list: a triangle (0,0), (1,0), (0,1).</summary>
+    Private Shared Function TriangleVerts() As String
+        Return "<vert_offset_count>3</vert_offset_count>" & Elements("vert_x", {0, 1, 0}) & Elements("vert_y", {0, 0, 1}) & Elements("vert_z", {0, 0, 0}) & _
+            Elements("norm_x", {0, 0, 0}) & Elements("norm_y", {0, 0, 0}) & Elements("norm_z", {1, 1, 1}) & _
+            "<texturecoords>" & Elements("text_x", {0, 1, 0}) & Elements("text_y", {0, 0, 1}) & "</texturecoords>" & _
+            String.Concat(Enumerable.Repeat("<texturecoords></texturecoords>", 11))
+    End Function
+
+    Private Const TriList As String = "<TriListDescriptor ref=""0""><headname>tris</headname><version>1</version><unk_1>0</unk_1><unk_2>0</unk_2><vert_count>3</vert_count><vert>0</vert><vert>1</vert><vert>2</vert></TriListDescriptor>"
+
+    ''' <summary>A shape with an appearance (seven textures) and the given vertex list and triangles.</summary>
+    Private Shared Function Shape(ByVal name As String, Optional ByVal ref As Integer = 0, Optional ByVal verts As String = Nothing, Optional ByVal tris As String = TriList) As String
+        If verts Is Nothing Then verts = "<PlainVertexListDescriptor ref=""0""><headname>verts</headname><version>1</version><unk_1>0</unk_1>" & TriangleVerts() & "</PlainVertexListDescriptor>"
         Dim texture As String = "<TextureDescriptor ref=""0""><headname>tex</headname><version>1</version><filename>a.mip</filename><shared>0</shared></TextureDescriptor>"
-        Dim unks As String = String.Concat(Enumerable.Range(1, 10).Select(Function(i) "<unk_" & i & ">0</unk_" & i & ">"))
-        Dim appearance As String = "<AppearanceDescriptor ref=""0""><headname>app</headname><version>1</version>" & String.Concat(Enumerable.Repeat(texture, 7)) & _
-            "<red>1</red><green>1</green><blue>1</blue>" & unks & "</AppearanceDescriptor>"
-        Dim verts As String = "<PlainVertexListDescriptor ref=""0""><headname>verts</headname><version>1</version><unk_1>0</unk_1><vert_offset_count>3</vert_offset_count>" & _
-            "<vert_x>0</vert_x><vert_x>1</vert_x><vert_x>0</vert_x><vert_y>0</vert_y><vert_y>0</vert_y><vert_y>1</vert_y><vert_z>0</vert_z><vert_z>0</vert_z><vert_z>0</vert_z>" & _
-            "<norm_x>0</norm_x><norm_x>0</norm_x><norm_x>0</norm_x><norm_y>0</norm_y><norm_y>0</norm_y><norm_y>0</norm_y><norm_z>1</norm_z><norm_z>1</norm_z><norm_z>1</norm_z>" & _
-            "<texturecoords><text_x>0</text_x><text_x>1</text_x><text_x>0</text_x><text_y>0</text_y><text_y>0</text_y><text_y>1</text_y></texturecoords>" & _
-            String.Concat(Enumerable.Repeat("<texturecoords></texturecoords>", 11)) & "</PlainVertexListDescriptor>"
-        Dim tris As String = "<TriListDescriptor ref=""0""><headname>tris</headname><version>1</version><unk_1>0</unk_1><unk_2>0</unk_2><vert_count>3</vert_count><vert>0</vert><vert>1</vert><vert>2</vert></TriListDescriptor>"
-        Dim shape As String = "<ShapeDescriptor ref=""0""><headname>{0}</headname><version>1</version><unk_1>0</unk_1>" & appearance & _
+        Return "<ShapeDescriptor ref=""" & ref & """><headname>" & name & "</headname><version>1</version><unk_1>0</unk_1>" & _
+            "<AppearanceDescriptor ref=""0""><headname>app</headname><version>1</version>" & String.Concat(Enumerable.Repeat(texture, 7)) & _
+            "<red>1</red><green>1</green><blue>1</blue>" & Unks(10) & "</AppearanceDescriptor>" & _
             "<GeometryDescriptor ref=""0""><headname>geo</headname><version>1</version>" & verts & tris & "</GeometryDescriptor></ShapeDescriptor>"
+    End Function
+
+    ''' <summary>A model whose root is a group holding the given descriptors, by default two shapes.</summary>
+    Private Function MakeModel(ByVal name As String, Optional ByVal children As String = Nothing) As String
+        If children Is Nothing Then children = Shape("left") & Shape("right")
         Dim file As String = Path.Combine(dir, name)
         System.IO.File.WriteAllText(file, "<tdo xmlver=""2""><GroupDescriptor ref=""0""><headname>grp</headname><version>1</version>" & _
-            String.Concat(Enumerable.Range(1, 8).Select(Function(i) "<unk_" & i & ">0</unk_" & i & ">")) & "<childcount>2</childcount><children>" & _
-            String.Format(shape, "left") & String.Format(shape, "right") & "</children></GroupDescriptor></tdo>")
+            Unks(8) & "<childcount>0</childcount><children>" & children & "</children></GroupDescriptor></tdo>")
         Return file
     End Function
 

@@ -129,7 +129,9 @@ Public Class BillBoardDesc
     End Function
 
     Public Sub Save()
-
+        For i As Integer = 0 To childcnt - 1
+            children(i).Save()
+        Next
         xmlRef.Value = ref
 
     End Sub

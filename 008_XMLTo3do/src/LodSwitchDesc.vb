@@ -187,7 +187,7 @@ Public Class LodSwitchDesc
 						children(childcnt - 1) = New GroupDesc(temp)
 					Case "EmptyDescriptor"
 						children(childcnt - 1) = New EmptyDesc(temp)
-					Case "AnimatedTransmformDesriptor"
+					Case "AnimatedTransformDescriptor"
 						children(childcnt - 1) = New AnimatedTransformDesc(temp)
 					Case "TransformDescriptor"
 						children(childcnt - 1) = New TransformDesc(temp)
@@ -474,7 +474,7 @@ Public Class LodSwitchDesc
 						children(childcnt - 1) = New GroupDesc(localNode)
 					Case "EmptyDescriptor"
 						children(childcnt - 1) = New EmptyDesc(localNode)
-					Case "AnimatedTransmformDesriptor"
+					Case "AnimatedTransformDescriptor"
 						children(childcnt - 1) = New AnimatedTransformDesc(localNode)
 					Case "LinkDescriptor"
 						children(childcnt - 1) = New LinkDesc(localNode)

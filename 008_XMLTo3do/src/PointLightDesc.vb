@@ -131,9 +131,12 @@ Public Class PointLightDesc
     End Function
 
     ''' <summary>
-    ''' Writes only this node's ref. Children are not saved from here.
+    ''' Writes this node's ref and saves each child.
     ''' </summary>
     Public Sub Save()
+        For i As Integer = 0 To childcnt - 1
+            children(i).Save()
+        Next
         'Update the ref value
         xmlRef.Value = ref
 

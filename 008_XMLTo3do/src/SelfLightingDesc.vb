@@ -320,7 +320,7 @@ Public Class SelfLightingDesc
 
     ''' <summary>
     ''' Writes every field back into its existing element and ref into the attribute set up by init.
-    ''' Child objects are not saved from here.
+    ''' Each child is saved too.
     ''' </summary>
     Public Sub Save()
         Dim curNodeItem As Xml.XmlNode
@@ -377,6 +377,9 @@ Public Class SelfLightingDesc
         curNodeItem = xmlnode.SelectSingleNode("unk_20")
         utils.SetValue(curNodeItem, unk_20)
 
+        For i As Integer = 0 To childcnt - 1
+            children(i).Save()
+        Next
         xmlRef.Value = ref
     End Sub
 

@@ -270,6 +270,8 @@ Public Class StateSwitchDesc
                     unk_10 = _editValue
                 Case "Shared"
                     shared1 = _editValue
+                Case "statename"
+                    statename = _editValue
             End Select
         Catch ex As Exception
             MsgBox("Error Occured, check your values. :" & ex.Message)

@@ -123,6 +123,7 @@ Public Class TriFanDesc
         If Not childTri Is Nothing Then
             GetFaceCount = childTri.GetFaceCount()
         End If
+        GetFaceCount = GetFaceCount + (GetVertCount() - 2)
     End Function
 
     ''' <summary>

@@ -1131,6 +1131,7 @@ Public Class frmXMLToThreedo
         Me.Cursor = Cursors.WaitCursor
         If Not Me.tdo Is Nothing Then
             Me.tdo.Save()
+            bDirty = False
         Else
             MsgBox("Nothing to save.")
         End If
