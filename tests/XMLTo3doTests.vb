@@ -250,4 +250,273 @@ Public Class XMLTo3doTests
         Assert.Equal(Path.Combine(dir, "links"), utils.GetLinkDir())
     End Sub
 
+    ''' <summary>Opens the tree's context menu on the node, as a right-click does, and returns the item named, or Nothing where it isn't offered.</summary>
+    Private Function MenuItem(ByVal node As TreeNode, ByVal text As String) As MenuItem
+        window.tv1.SelectedNode = node
+        GetType(ContextMenu).GetField("src_control", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(window.ContextMenu1, window.tv1)
+        GetType(ContextMenu).GetMethod("OnPopup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(window.ContextMenu1, New Object() {EventArgs.Empty})
+        Return window.ContextMenu1.MenuItems.Cast(Of MenuItem).SingleOrDefault(Function(m) m.Text = text)
+    End Function
+
+    Private Function Group() As TreeNode
+        Return window.tv1.Nodes(0).Nodes(0)
+    End Function
+
+    Private Shared Function Labels(ByVal node As TreeNode) As String()
+        Return node.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
+    End Function
+
+    ''' <summary>File > Save, then the saved file.</summary>
+    Private Function Saved(ByVal file As String) As XmlDocument
+        window.FileSave.PerformClick()
+        Dim doc As New XmlDocument
+        doc.Load(file)
+        Return doc
+    End Function
+
+    Private Shared Function Texts(ByVal doc As XmlDocument, ByVal path As String) As String()
+        Return doc.SelectNodes(path).Cast(Of XmlNode).Select(Function(n) n.InnerText).ToArray()
+    End Function
+
+    ''' <summary>Compiles the open file from the toolbar into the .3do beside it and returns what the compiler said.</summary>
+    Private Function CompileSaved(ByVal file As String) As String()
+        Using driver As New ModalDriver(Sub(f)
+                                            If TypeOf f Is frmTalrerix Then
+                                                CType(f, frmTalrerix).txtShapePath.Text = dir & "/"
+                                                CType(f, frmTalrerix).txtSaveFile.Text = Path.ChangeExtension(file, ".3do")
+                                                CType(f, frmTalrerix).Command1.PerformClick()
+                                            End If
+                                            ModalDriver.Close(f)
+                                        End Sub)
+            GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(window.ToolBar1, New Object() {New ToolBarButtonClickEventArgs(window.tbbCompile)})
+            Return driver.Texts.Skip(1).ToArray()
+        End Using
+    End Function
+
+    Private Sub EditProperty(ByVal row As Integer, ByVal value As String)
+        window.lv1.Items(row).Selected = True
+        Using New ModalDriver(Sub(f)
+                                  CType(f, frmEditValue).tbValue.Text = value
+                                  CType(f, frmEditValue).btnOK.PerformClick()
+                              End Sub)
+            DoubleClick(window.lv1)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CopyAndPasteAddsTheShapeToTheGroup()
+        Dim file As String = MakeModel("model.xml")
+        OpenModel(file)
+        MenuItem(Group().Nodes(0), "Copy").PerformClick()
+        MenuItem(Group(), "Paste").PerformClick()
+
+        Assert.Equal(New String() {"Shape", "Shape", "Shape"}, Labels(Group()))
+        Assert.Equal(New String() {"left", "right", "left"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+        Assert.Equal(New String() {"done"}, CompileSaved(file))
+    End Sub
+
+    <Fact>
+    Public Sub PasteIsOfferedOnlyWhereTheParentTakesTheCopy()
+        OpenModel(MakeModel("model.xml"))
+        MenuItem(Group().Nodes(0), "Copy").PerformClick()
+
+        Assert.NotNull(MenuItem(Group(), "Paste"))
+        Assert.Null(MenuItem(Group().Nodes(1), "Paste"))
+        Assert.Null(MenuItem(window.tv1.Nodes(0), "Paste"))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteRemovesTheShape()
+        Dim file As String = MakeModel("model.xml")
+        OpenModel(file)
+        MenuItem(Group().Nodes(0), "Delete").PerformClick()
+
+        Assert.Equal(New String() {"Shape"}, Labels(Group()))
+        Assert.Equal(New String() {"right"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+    End Sub
+
+    <Fact>
+    Public Sub MoveUpAndDownReorderTheShapes()
+        Dim file As String = MakeModel("model.xml", Shape("a") & Shape("b") & Shape("c"))
+        OpenModel(file)
+        MenuItem(Group().Nodes(2), "Move Up").PerformClick()
+        Assert.Equal(New String() {"a", "c", "b"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+        MenuItem(Group().Nodes(0), "Move Down").PerformClick()
+        Assert.Equal(New String() {"c", "a", "b"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+        Assert.Equal(New String() {"done"}, CompileSaved(file))
+    End Sub
+
+    <Fact>
+    Public Sub NewDescriptorsAreAddedToTheGroup()
+        Dim file As String = MakeModel("model.xml")
+        System.IO.File.WriteAllText(Path.Combine(dir, "0.xml"), "<tdo xmlver=""2"">" & Shape("linked") & "</tdo>")
+        OpenModel(file)
+        For Each item As String In New String() {"New StateSwitch Descriptor", "New Lod Descriptor", "New Group Descriptor", "New Empty Descriptor", "New Link Descriptor"}
+            MenuItem(Group(), item).PerformClick()
+        Next
+
+        Assert.Equal(New String() {"Shape", "Shape", "State Switch", "Lod", "Group", "Empty", "Link"}, Labels(Group()))
+        Dim doc As XmlDocument = Saved(file)
+        Assert.Equal(New String() {"ShapeDescriptor", "ShapeDescriptor", "StateSwitchDescriptor", "LodSwitchDescriptor", "GroupDescriptor", "EmptyDescriptor", "LinkDescriptor"}, _
+                     doc.SelectSingleNode("/tdo/GroupDescriptor/children").ChildNodes.Cast(Of XmlNode).Select(Function(n) n.LocalName).ToArray())
+        Assert.Equal(New String() {"done"}, CompileSaved(file))
+    End Sub
+
+    <Fact>
+    Public Sub ImportShapeDescriptorCopiesTheShapeOfAnotherModel()
+        Dim file As String = MakeModel("model.xml")
+        Dim other As String = Path.Combine(dir, "other.xml")
+        System.IO.File.WriteAllText(other, "<tdo xmlver=""2"">" & Shape("imported") & "</tdo>")
+        OpenModel(file)
+        Using New ModalDriver(Sub(f) ModalDriver.ChooseFile(f, other))
+            MenuItem(Group(), "Import ShapeDescriptor").PerformClick()
+        End Using
+
+        Assert.Equal(New String() {"Shape", "Shape", "Shape"}, Labels(Group()))
+        Assert.Equal(New String() {"left", "right", "imported"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+        Assert.Equal(New String() {"done"}, CompileSaved(file))
+    End Sub
+
+    Private Function ExportX(ByVal shape As TreeNode, Optional ByVal name As String = "shape.x") As String
+        Dim xFile As String = Path.Combine(dir, name)
+        Using New ModalDriver(Sub(f) ModalDriver.ChooseFile(f, xFile))
+            MenuItem(shape, "Export to .x").PerformClick()
+        End Using
+        Return System.IO.File.ReadAllText(xFile)
+    End Function
+
+    <Fact>
+    Public Sub ExportXWritesTheShapesMesh()
+        OpenModel(MakeModel("model.xml"))
+        Dim x As String = ExportX(Group().Nodes(0))
+
+        Assert.StartsWith("xof 0302txt 0032", x)
+        Assert.Contains("Mesh {" & vbLf & "3;" & vbLf & "0.000000;0.000000;0.000000;," & vbLf & "1.000000;0.000000;0.000000;," & vbLf & "0.000000;1.000000;0.000000;;" & vbLf & "1;" & vbLf & "3;0,1,2;;", x.Replace(vbCr, ""))
+        Assert.Contains("TextureFilename {" & vbLf & """a.bmp"";", x.Replace(vbCr, ""))
+    End Sub
+
+    <Fact>
+    Public Sub DamageTogglesMoveTheMorphedVertices()
+        Dim morph As String = "<RegionMorphVertexListDescriptor ref=""0""><headname>morph</headname><version>1</version><unk_1>0</unk_1>" & TriangleVerts() & _
+            "<variable_count>1</variable_count><variable><name>rend_damage</name><unk_1>0</unk_1><value>24</value><vert_offset_count>1</vert_offset_count>" & _
+            "<morphedvert_x>5</morphedvert_x><morphedvert_y>0</morphedvert_y><morphedvert_z>0</morphedvert_z><morphednorm_x>0</morphednorm_x>" & _
+            "<morphednorm_y>0</morphednorm_y><morphednorm_z>0</morphednorm_z><morphedvert_index>1</morphedvert_index></variable></RegionMorphVertexListDescriptor>"
+        OpenModel(MakeModel("model.xml", Shape("car", verts:=morph)))
+        window.tv1.SelectedNode = Group().Nodes(0)
+        window.rend_damage.PerformClick()
+        window.damage_24.PerformClick()
+        Dim damaged As String = ExportX(Group().Nodes(0), "damaged.x")
+        window.rend_damage.PerformClick()
+        window.damage_24.PerformClick()
+
+        Assert.Contains("6.000000;0.000000;0.000000;,", damaged)
+        Assert.False(window.rend_damage.Checked)
+        Assert.Contains("1.000000;0.000000;0.000000;,", ExportX(Group().Nodes(0)))
+    End Sub
+
+    <Fact>
+    Public Sub StateAndSwitchValuesAreAdded()
+        Dim file As String = MakeModel("model.xml")
+        OpenModel(file)
+        MenuItem(Group(), "New StateSwitch Descriptor").PerformClick()
+        MenuItem(Group(), "New Lod Descriptor").PerformClick()
+        MenuItem(Group().Nodes(2), "Add State Value").PerformClick()
+        MenuItem(Group().Nodes(3), "Add Switch Value").PerformClick()
+        window.tv1.SelectedNode = Group().Nodes(2).Nodes(0).Nodes(0)
+        EditProperty(0, "2")
+
+        Assert.Equal(New String() {"State"}, Labels(Group().Nodes(2).Nodes(0)))
+        Assert.Equal(New String() {"Switch"}, Labels(Group().Nodes(3).Nodes(0)))
+        Dim doc As XmlDocument = Saved(file)
+        Assert.Equal(New String() {"2"}, Texts(doc, "//StateSwitchDescriptor/stateArray/*"))
+        Assert.Equal(New String() {"0"}, Texts(doc, "//LodSwitchDescriptor/lodArray/*"))
+        Assert.Equal(New String() {"done"}, CompileSaved(file))
+    End Sub
+
+    <Fact>
+    Public Sub LinksLoadAndUnloadTheLinkedModel()
+        Dim linkDir As String = Path.Combine(dir, "links")
+        Directory.CreateDirectory(linkDir)
+        System.IO.File.WriteAllText(Path.Combine(linkDir, "7.xml"), "<tdo xmlver=""2"">" & Shape("linked") & "</tdo>")
+        utils.setLinkDir(linkDir)
+        OpenModel(MakeModel("model.xml", "<LinkDescriptor ref=""7"" />"))
+        Dim link As LinkDesc = CType(Group().Nodes(0).Tag, LinkDesc)
+
+        Assert.Null(link.GetRadius())
+        MenuItem(Group().Nodes(0), "Refresh Link").PerformClick()
+        Assert.Equal(1.0, CDbl(link.GetRadius()))
+        MenuItem(Group(), "UnLoad All Child Links").PerformClick()
+        Assert.Null(link.GetRadius())
+        Using driver As New ModalDriver(Sub(f) ModalDriver.Close(f, DialogResult.Yes))
+            MenuItem(Group(), "Load All Child Links").PerformClick()
+            Assert.Equal(New String() {"This process may take quite a bit of memory. Are you sure?"}, driver.Texts.ToArray())
+        End Using
+        Assert.Equal(1.0, CDbl(link.GetRadius()))
+    End Sub
+
+    <Fact>
+    Public Sub SetAllSubnodeRefToZeroReachesBillboardAndLightChildren()
+        Dim file As String = MakeModel("model.xml", Shape("plain", 3) & _
+            "<BillboardDescriptor ref=""4""><child>" & Shape("board", 5) & "</child></BillboardDescriptor>" & _
+            "<PointLightingDescriptor ref=""6""><child>" & Shape("lamp", 7) & "</child></PointLightingDescriptor>" & _
+            "<SelfLightingDescriptor ref=""8""><headname>glow</headname><version>1</version>" & Unks(20) & "<child>" & Shape("glow", 9) & "</child></SelfLightingDescriptor>")
+        OpenModel(file)
+        MenuItem(Group(), "Set All Subnode To Ref=0").PerformClick()
+
+        Dim doc As XmlDocument = Saved(file)
+        Assert.Equal(Enumerable.Repeat("0", 7).ToArray(), Texts(doc, "//children//*[self::ShapeDescriptor or self::BillboardDescriptor or self::PointLightingDescriptor or self::SelfLightingDescriptor]/@ref"))
+    End Sub
+
+    <Fact>
+    Public Sub AnAnimatedTransformUnderALodSwitchIsLoaded()
+        OpenModel(MakeModel("model.xml", "<LodSwitchDescriptor ref=""0""><headname>lod</headname><version>1</version>" & Unks(8) & "<childcount>1</childcount>" & _
+            "<unk_9>0</unk_9><unk_10>0</unk_10><unk_11>0</unk_11><unk_12>0</unk_12><lodArray /><children><AnimatedTransformDescriptor ref=""0"" /></children></LodSwitchDescriptor>"))
+
+        Assert.Equal(New String() {"AnimatedTransform", "Switches"}, Labels(Group().Nodes(0)))
+    End Sub
+
+    <Fact>
+    Public Sub AFanCountsItsOwnTriangles()
+        Dim fan As String = "<TriFanDescriptor ref=""0""><headname>fan</headname><version>1</version><unk_1>0</unk_1><vert_count>3</vert_count><vert>0</vert><vert>1</vert><vert>2</vert></TriFanDescriptor>"
+        OpenModel(MakeModel("model.xml", Shape("fan", tris:=fan)))
+        window.tv1.SelectedNode = Group().Nodes(0).Nodes(1)
+
+        Assert.Equal("1", window.lv1.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "PolyGons").SubItems(1).Text)
+    End Sub
+
+    <Fact>
+    Public Sub AnEditedStateNameIsSaved()
+        Dim file As String = MakeModel("model.xml")
+        OpenModel(file)
+        MenuItem(Group(), "New StateSwitch Descriptor").PerformClick()
+        window.tv1.SelectedNode = Group().Nodes(2)
+        EditProperty(12, "doors")
+
+        Assert.Equal(New String() {"doors"}, Texts(Saved(file), "//StateSwitchDescriptor/statename"))
+    End Sub
+
+    <Fact>
+    Public Sub AnEditedAppearanceIsSaved()
+        Dim file As String = MakeModel("model.xml")
+        OpenModel(file)
+        window.tv1.SelectedNode = Group().Nodes(0).Nodes(0)
+        EditProperty(2, "0")
+
+        Assert.Equal(New String() {"0", "1"}, Texts(Saved(file), "//AppearanceDescriptor/red"))
+    End Sub
+
+    <Fact>
+    Public Sub ClosingAfterFileSaveAsksNothing()
+        Dim file As String = MakeModel("model.xml")
+        OpenModel(file)
+        window.tv1.SelectedNode = Group()
+        EditProperty(0, "body")
+        window.FileSave.PerformClick()
+        Using driver As New ModalDriver(Sub(f) ModalDriver.Close(f, DialogResult.Cancel))
+            window.Close()
+            Assert.Empty(driver.Texts)
+        End Using
+        Assert.True(window.IsDisposed)
+    End Sub
+
 End Class

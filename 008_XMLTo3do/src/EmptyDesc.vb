@@ -26,7 +26,7 @@ Public Class EmptyDesc
 
     Public Sub New(ByVal _xmlNode As Xml.XmlNode)
         xmlnode = _xmlNode
-        xmlRef = xmlnode.Attributes.Item("ref")
+        xmlRef = xmlnode.Attributes.ItemOf("ref")
         If xmlRef Is Nothing Then
             xmlRef = xmlnode.OwnerDocument.CreateAttribute("ref")
             xmlRef.Value = "0"
@@ -112,7 +112,7 @@ Public Class EmptyDesc
 
     End Sub
     Public Sub SetRefToZero()
-        xmlRef = xmlnode.Attributes.Item("ref")
+        xmlRef = xmlnode.Attributes.ItemOf("ref")
         If xmlRef Is Nothing Then
             xmlRef = xmlnode.OwnerDocument.CreateAttribute("ref")
             xmlRef.Value = "0"

@@ -24,7 +24,7 @@ Public Class PointLightDesc
         xmlnode = _xmlnode
 
         'handle ref
-        xmlRef = xmlnode.Attributes.Item("ref")
+        xmlRef = xmlnode.Attributes.ItemOf("ref")
         ' A missing ref is created as "0" and attached to the node, so xmlRef is never Nothing
         ' afterwards and Save can always write to it.
         If xmlRef Is Nothing Then
@@ -217,7 +217,7 @@ Public Class PointLightDesc
     ''' </summary>
     Public Sub SetRefToZero()
         'handle ref
-        xmlRef = xmlnode.Attributes.Item("ref")
+        xmlRef = xmlnode.Attributes.ItemOf("ref")
         If xmlRef Is Nothing Then
             xmlRef = xmlnode.OwnerDocument.CreateAttribute("ref")
             xmlRef.Value = "0"

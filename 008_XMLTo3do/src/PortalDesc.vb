@@ -31,7 +31,7 @@ Public Class PortalDesc
         xmlnode = _xmlnode
 
         'handle ref
-        xmlRef = xmlnode.Attributes.Item("ref")
+        xmlRef = xmlnode.Attributes.ItemOf("ref")
         If xmlRef Is Nothing Then
             xmlRef = xmlnode.OwnerDocument.CreateAttribute("ref")
             xmlRef.Value = "0"
@@ -243,7 +243,7 @@ Public Class PortalDesc
     ''' </summary>
     Public Sub SetRefToZero()
         'handle ref
-        xmlRef = xmlnode.Attributes.Item("ref")
+        xmlRef = xmlnode.Attributes.ItemOf("ref")
         If xmlRef Is Nothing Then
             xmlRef = xmlnode.OwnerDocument.CreateAttribute("ref")
             xmlRef.Value = "0"
