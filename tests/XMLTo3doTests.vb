@@ -68,25 +68,15 @@ Public Class ModalDriver
 End Class
 
 ' The program reads its templates and Ground.bmp from its start-up folder, which under the test
-' runner is the runner's folder: the files that ship beside the program are put there for the
-' tests (those that were missing) and taken away after them.
+' runner is the runner's folder: the files that ship beside the program are put there before the
+' tests. They are left there, since another run may be reading them.
 Public Class StartupFiles
-    Implements IDisposable
-
-    Private ReadOnly copied As New List(Of String)
-
     Public Sub New()
         For Each name As String In New String() {"tdo.dtf", "GroupDescriptor.dtf", "LodSwitchDescriptor.dtf", "StateSwitchDescriptor.dtf", "Ground.bmp"}
+            Dim source As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name)
             Dim target As String = Path.Combine(Application.StartupPath, name)
-            If Not File.Exists(target) Then
-                File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name), target)
-                copied.Add(target)
-            End If
+            If Not File.Exists(target) OrElse Not File.ReadAllBytes(target).SequenceEqual(File.ReadAllBytes(source)) Then File.Copy(source, target, True)
         Next
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        copied.ForEach(AddressOf File.Delete)
     End Sub
 End Class
 
