@@ -170,6 +170,20 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
+    Public Sub TheStatusBarShowsTheHintOfTheSelectedProperty()
+        OpenModel(MakeModel("model.xml"))
+        window.tv1.SelectedNode = Group().Nodes(0)
+        window.lv1.Items(0).Focused = True
+        window.lv1.Items(0).Selected = True
+        Assert.Equal("Hint headname: name of the shape.", window.SbHint.Text)
+
+        window.tv1.SelectedNode = Group().Nodes(0).Nodes(1)
+        window.lv1.Items(3).Focused = True
+        window.lv1.Items(3).Selected = True
+        Assert.Equal("", window.SbHint.Text)
+    End Sub
+
+    <Fact>
     Public Sub NewStartsAFileFromTheTemplate()
         Dim file As String = Path.Combine(dir, "new.xml")
         Using New ModalDriver(Sub(f) ModalDriver.ChooseFile(f, file))

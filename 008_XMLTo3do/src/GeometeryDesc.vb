@@ -155,4 +155,17 @@ Public Class GeometeryDesc
 
     End Sub
 
+    ''' <summary>
+    ''' The rows are counts read from the vertex list and the triangles; there is nothing to edit.
+    ''' </summary>
+    Sub UpdateProp(ByVal _prop As String, ByVal _editValue As String)
+    End Sub
+
+    Sub Save()
+    End Sub
+
+    Function SetHint(ByVal _prop As String) As String
+        Return ""
+    End Function
+
 End Class
