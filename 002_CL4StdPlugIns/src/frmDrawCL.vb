@@ -52,13 +52,22 @@ Partial Public Class frmDrawCL
 
     Private Sub frmDrawCL_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
 
-        ' This updates on every move, whether or not a button is held.
+        ' This updates on every move, whether or not a button is held; only a drag repaints.
         curx = e.X
         cury = e.Y
+        If e.Button <> MouseButtons.None Then
+            Me.Invalidate()
+        End If
 
     End Sub
 
     Private Sub frmDrawCL_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseUp
+
+        endx = e.X
+        endy = e.Y
+        curx = e.X
+        cury = e.Y
+        Me.Invalidate()
 
     End Sub
 
@@ -90,11 +99,20 @@ Partial Public Class frmDrawCL
                 ' This needs movement on both axes from the press point, so a purely horizontal or
                 ' vertical drag is skipped.
                 If curx <> startx And cury <> starty Then
-
-
+                    ' A quarter ellipse about (startx, cury): from the press point, straight up or
+                    ' down from the centre, round to the pointer, straight left or right of it.
+                    Dim startAngle, sweep As Single
+                    startAngle = IIf(starty < cury, 270, 90)
+                    sweep = (IIf(curx > startx, 360, 180) - startAngle) Mod 360
+                    If sweep = 270 Then sweep = -90
+                    g.DrawArc(penBlue, startx - Math.Abs(curx - startx), cury - Math.Abs(cury - starty), _
+                        2 * Math.Abs(curx - startx), 2 * Math.Abs(cury - starty), startAngle, sweep)
+                    g.FillRectangle(brush2, startx - 2, starty - 2, 4, 4)
                 End If
 
             Case 2 'Draw Line
+                g.DrawLine(penBlue, startx, starty, curx, cury)
+                g.FillRectangle(brush2, startx - 2, starty - 2, 4, 4)
 
             Case 3 'Select
 

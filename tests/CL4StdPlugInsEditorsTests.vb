@@ -1,0 +1,222 @@
+Imports System.IO
+Imports System.Reflection
+Imports System.Xml
+Imports Xunit
+
+' Acts once on each modal window that a handler under test opens (fills it, clicks its buttons).
+Friend Class ModalDriver
+    Implements IDisposable
+
+    Private WithEvents timer As New Timer With {.Interval = 50}
+    Private ReadOnly act As Action(Of Form)
+
+    Public Sub New(ByVal act As Action(Of Form))
+        Me.act = act
+        timer.Start()
+    End Sub
+
+    Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
+        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+            If f.Modal AndAlso f.Visible Then act(f)
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+    End Sub
+End Class
+
+' The X-, F-section, wizard, background-image and Draw CL plug-ins, called as the editor's menus call them.
+Public Class CL4StdPlugInsEditorsTests
+
+    ' Two straights of 100, each with one X-section (start lat, start alt, start slope, end lat,
+    ' end alt, end slope, freak bit 2, mid, freak bit 3) and one F-section (start lat, end lat,
+    ' unk 1, unk 2, surface type).
+    Private Shared Function Segment(ByVal sx As Integer, ByVal lat As Integer) As String
+        Dim x As String = String.Concat({lat, 0, 0, lat, 0, 0, 1, 0, 2}.Select(Function(v) "<v>" & v & "</v>"))
+        Dim fs As String = String.Concat({lat, lat + 5, 0, 3, 1}.Select(Function(v) "<v>" & v & "</v>"))
+        Return "<SegmentDescriptor><segment_type>0</segment_type><sx>" & sx & "</sx><sy>0</sy><so>0</so><ex>" & sx + 100 &
+            "</ex><ey>0</ey><eo>0</eo><b1>0</b1><b2>0</b2><X_SectionDescriptor>" & x & "</X_SectionDescriptor>" &
+            "<F_SectionDescriptor>" & fs & "</F_SectionDescriptor></SegmentDescriptor>"
+    End Function
+
+    Private Shared Function OpenSections(ByVal f As CL4Lib.CL4Mainform) As CL4Lib.ClTrkDocument
+        Dim file As String = Path.Combine(NewDir(), "sections.xtf")
+        IO.File.WriteAllText(file, "<Track><TrackDescription><gps>0</gps><night>0</night><red>0</red><green>0</green>" &
+            "<blue>0</blue><north>0</north><Segments>" & Segment(0, -10) & Segment(100, -20) & "</Segments></TrackDescription></Track>")
+        Dim plugIn As New CL4StdPlugIns.OpenTrackXTF
+        plugIn.OpenFile(file, f)
+        Show(f)
+        Return plugIn.GetDocument()
+    End Function
+
+    ' The main window shown with its file tabs filling it, as the editor lays it out.
+    Private Shared Sub Show(ByVal f As CL4Lib.CL4Mainform)
+        f.Controls.OfType(Of TabControl).Single().Dock = DockStyle.Fill
+        f.ClientSize = New Size(960, 800)
+        f.Show()
+    End Sub
+
+    ' The tab holding a T, brought to the front as the user clicks it.
+    Private Shared Function Editor(Of T As Form)(ByVal f As CL4Lib.CL4Mainform) As T
+        Dim tabs As TabControl = f.Controls.OfType(Of TabControl).Single()
+        tabs.SelectedTab = tabs.TabPages.Cast(Of TabPage).Single(Function(p) p.Controls.OfType(Of T).Any())
+        Return tabs.SelectedTab.Controls.OfType(Of T).Single()
+    End Function
+
+    Private Shared Sub Raise(ByVal c As Object, ByVal method As String, ByVal e As EventArgs)
+        c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
+    End Sub
+
+    ' What a right click on a control with a context menu does before the menu shows: the menu
+    ' learns its source control and raises Popup. Mono then keeps the open menu in a message loop
+    ' of its own that a test can't reach, so the item is clicked here instead.
+    Private Shared Sub RightClick(ByVal menu As ContextMenu, ByVal c As Control, ByVal item As String)
+        GetType(ContextMenu).GetField("src_control", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(menu, c)
+        Raise(menu, "OnPopup", EventArgs.Empty)
+        menu.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = item).PerformClick()
+    End Sub
+
+    Private Shared Function Values(ByVal node As XmlNode, ByVal name As String) As String()
+        Return node.SelectSingleNode(name).ChildNodes.Cast(Of XmlNode).Select(Function(n) n.InnerText).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub XSectionValueEditReachesTrackXml()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim doc As CL4Lib.ClTrkDocument = OpenSections(f)
+            Call New CL4StdPlugIns.XSectionEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmXSectionEdit = Editor(Of CL4StdPlugIns.frmXSectionEdit)(f)
+            ed.tvX.SelectedNode = ed.tvX.Nodes(0).Nodes(0)
+            ' Segment 1's section beside the previous (2, wrapping round) and the next segment's.
+            Assert.Equal({"End Lat:", "-10", "-20", "-20"}, ed.LVX.Items(1).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))
+            ed.LVX.Items(1).Selected = True
+            Using New ModalDriver(Sub(m)
+                                      Dim edit As CL4StdPlugIns.frmEditValue = m
+                                      edit.tbValue.Text = "-12"
+                                      edit.btnOK.PerformClick()
+                                  End Sub)
+                Raise(ed.LVX, "OnDoubleClick", EventArgs.Empty)
+            End Using
+            Assert.Equal("-12", ed.LVX.Items(1).SubItems(1).Text)
+            Assert.Equal("-12", Values(doc.segments(1).GetXMLNode(), "X_SectionDescriptor")(3))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FSectionLinkPrevTakesPreviousEnd()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim doc As CL4Lib.ClTrkDocument = OpenSections(f)
+            Call New CL4StdPlugIns.FSectionEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmFSectionEdit = Editor(Of CL4StdPlugIns.frmFSectionEdit)(f)
+            ed.bnSegUp.PerformClick()
+            ed.tvF.SelectedNode = ed.tvF.Nodes(0).Nodes(0)
+            RightClick(ed.ContextMenu1, ed.tvF, "Link Prev")
+            ' Segment 2's surface now starts where segment 1's ends (-10 + 5).
+            Assert.Equal("-5", Values(doc.segments(2).GetXMLNode(), "F_SectionDescriptor")(0))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TrackWizardBuildsTrackFromCentreLine()
+        Dim dir As String = NewDir()
+        Dim centreLine As String = Path.Combine(dir, "centre.xml")
+        File.WriteAllText(centreLine, "<CenterLine>" &
+            "<Segment><t>0</t><sx>0</sx><sy>0</sy><so>0</so><ex>100</ex><ey>0</ey><eo>0</eo></Segment>" &
+            "<Segment><t>0</t><sx>100</sx><sy>0</sy><so>0</so><ex>250</ex><ey>0</ey><eo>0</eo></Segment></CenterLine>")
+        CL4Lib.CenteLine.SaveFilePath(dir)
+        Dim cwd As String = Environment.CurrentDirectory
+        ' The shipped template list is read from the current folder, as beside the editor.
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Try
+            Using f As CL4Lib.CL4Mainform = NewMainform(), driver As New ModalDriver(
+                    Sub(m)
+                        If TypeOf m Is CL4StdPlugIns.frmTrackWiz1 Then CType(m, CL4StdPlugIns.frmTrackWiz1).btnNext.PerformClick()
+                        If TypeOf m Is CL4StdPlugIns.frmTrackWiz2 Then
+                            Dim wiz2 As CL4StdPlugIns.frmTrackWiz2 = m
+                            Assert.Equal("Plain track", wiz2.cbTemplates.Text)
+                            wiz2.tbCenterLineFile.Text = centreLine
+                            wiz2.btnNext.PerformClick()
+                        End If
+                        If TypeOf m Is CL4StdPlugIns.frmTrackWiz3 Then CType(m, CL4StdPlugIns.frmTrackWiz3).btnFinish.PerformClick()
+                    End Sub)
+                Show(f)
+                Call New CL4StdPlugIns.ImportTrackWiz().PerformAction(f)
+                Dim view As CL4StdPlugIns.TrackForm = Editor(Of CL4StdPlugIns.TrackForm)(f)
+                Assert.Equal(Path.Combine(dir, "trackwiz.xtf"), view.GetDocument().FileName.Replace("\", "/"))
+                Assert.Equal(2, view.GetDocument().segCount)
+                Assert.Equal(250.0, view.GetDocument().trkLen, 6)
+            End Using
+        Finally
+            Environment.CurrentDirectory = cwd
+        End Try
+    End Sub
+
+    Private Shared Function ImageDialog(ByVal f As CL4Lib.CL4Mainform, ByVal doc As CL4Lib.ClTrkDocument, ByVal ok As Boolean) As String
+        Dim image As String = Path.Combine(NewDir(), "ground.png")
+        Using bmp As New Bitmap(4, 4)
+            Graphics.FromImage(bmp).Clear(Color.Lime)
+            bmp.Save(image, Imaging.ImageFormat.Png)
+        End Using
+        Using New ModalDriver(Sub(m)
+                                  Dim dlg As CL4StdPlugIns.frmTrackImageLoad = m
+                                  dlg.tbImageFile.Text = image
+                                  dlg.tbLocX.Text = "-300"
+                                  dlg.tbLocY.Text = "-300"
+                                  dlg.tbSizX.Text = "600"
+                                  dlg.tbSizY.Text = "600"
+                                  dlg.tbRot.Text = "15"
+                                  If ok Then dlg.btnOK.PerformClick() Else dlg.btnCancel.PerformClick()
+                              End Sub)
+            Call New CL4StdPlugIns.TrackImageLoad().PerformAction(f)
+        End Using
+        Return image
+    End Function
+
+    <Fact>
+    Public Sub TrackImageShowsUnderTrack()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim doc As CL4Lib.ClTrkDocument = Open(f, NewDir())
+            Show(f)
+            Dim image As String = ImageDialog(f, doc, True)
+            Assert.Equal(image, doc.ImageFile)
+            Assert.Equal({-300, -300, 600, 600, 15}, {doc.trkLocX, doc.trklocY, doc.trkSizX, doc.trkSizY, doc.trkrot})
+            Dim view As CL4StdPlugIns.TrackForm = Editor(Of CL4StdPlugIns.TrackForm)(f)
+            Using shot As New Bitmap(view.Width, view.Height)
+                view.DrawToBitmap(shot, New Rectangle(0, 0, view.Width, view.Height))
+                Assert.Equal(Color.Lime.ToArgb(), shot.GetPixel(380, 380).ToArgb())
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TrackImageCancelLeavesDocument()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim doc As CL4Lib.ClTrkDocument = Open(f, NewDir())
+            Show(f)
+            ImageDialog(f, doc, False)
+            Assert.Null(doc.trkBMP)
+            Assert.Null(doc.ImageFile)
+            Assert.Equal(0, doc.trkSizX)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DrawCLLineFollowsDrag()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Show(f)
+            Call New CL4StdPlugIns.DrawCL().PerformAction(f)
+            Dim draw As CL4StdPlugIns.frmDrawCL = Editor(Of CL4StdPlugIns.frmDrawCL)(f)
+            Raise(draw.ToolBar1, "OnButtonClick", New ToolBarButtonClickEventArgs(draw.tbLine))
+            Raise(draw, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 50, 100, 0))
+            Raise(draw, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 250, 100, 0))
+            Raise(draw, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 250, 100, 0))
+            Using shot As New Bitmap(draw.Width, draw.Height)
+                draw.DrawToBitmap(shot, New Rectangle(0, 0, draw.Width, draw.Height))
+                Assert.Equal(Color.Blue.ToArgb(), shot.GetPixel(150, 100).ToArgb())
+                Assert.NotEqual(Color.Blue.ToArgb(), shot.GetPixel(150, 120).ToArgb())
+            End Using
+        End Using
+    End Sub
+
+End Class
