@@ -3,29 +3,6 @@ Imports System.Reflection
 Imports System.Xml
 Imports Xunit
 
-' Acts once on each modal window that a handler under test opens (fills it, clicks its buttons).
-Friend Class ModalDriver
-    Implements IDisposable
-
-    Private WithEvents timer As New Timer With {.Interval = 50}
-    Private ReadOnly act As Action(Of Form)
-
-    Public Sub New(ByVal act As Action(Of Form))
-        Me.act = act
-        timer.Start()
-    End Sub
-
-    Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-            If f.Modal AndAlso f.Visible Then act(f)
-        Next
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        timer.Dispose()
-    End Sub
-End Class
-
 ' The X-, F-section, wizard, background-image and Draw CL plug-ins, called as the editor's menus call them.
 Public Class CL4StdPlugInsEditorsTests
 
@@ -40,8 +17,8 @@ Public Class CL4StdPlugInsEditorsTests
             "<F_SectionDescriptor>" & fs & "</F_SectionDescriptor></SegmentDescriptor>"
     End Function
 
-    Private Shared Function OpenSections(ByVal f As CL4Lib.CL4Mainform) As CL4Lib.ClTrkDocument
-        Dim file As String = Path.Combine(NewDir(), "sections.xtf")
+    Private Shared Function OpenSections(ByVal f As CL4Lib.CL4Mainform, ByVal dir As String) As CL4Lib.ClTrkDocument
+        Dim file As String = Path.Combine(dir, "sections.xtf")
         IO.File.WriteAllText(file, "<Track><TrackDescription><gps>0</gps><night>0</night><red>0</red><green>0</green>" &
             "<blue>0</blue><north>0</north><Segments>" & Segment(0, -10) & Segment(100, -20) & "</Segments></TrackDescription></Track>")
         Dim plugIn As New CL4StdPlugIns.OpenTrackXTF
@@ -83,8 +60,9 @@ Public Class CL4StdPlugInsEditorsTests
 
     <Fact>
     Public Sub XSectionValueEditReachesTrackXml()
+        Dim dir As String = NewDir()
         Using f As CL4Lib.CL4Mainform = NewMainform()
-            Dim doc As CL4Lib.ClTrkDocument = OpenSections(f)
+            Dim doc As CL4Lib.ClTrkDocument = OpenSections(f, dir)
             Call New CL4StdPlugIns.XSectionEdit().PerformAction(f)
             Dim ed As CL4StdPlugIns.frmXSectionEdit = Editor(Of CL4StdPlugIns.frmXSectionEdit)(f)
             ed.tvX.SelectedNode = ed.tvX.Nodes(0).Nodes(0)
@@ -101,12 +79,14 @@ Public Class CL4StdPlugInsEditorsTests
             Assert.Equal("-12", ed.LVX.Items(1).SubItems(1).Text)
             Assert.Equal("-12", Values(doc.segments(1).GetXMLNode(), "X_SectionDescriptor")(3))
         End Using
+        Directory.Delete(dir, True)
     End Sub
 
     <Fact>
     Public Sub FSectionLinkPrevTakesPreviousEnd()
+        Dim dir As String = NewDir()
         Using f As CL4Lib.CL4Mainform = NewMainform()
-            Dim doc As CL4Lib.ClTrkDocument = OpenSections(f)
+            Dim doc As CL4Lib.ClTrkDocument = OpenSections(f, dir)
             Call New CL4StdPlugIns.FSectionEdit().PerformAction(f)
             Dim ed As CL4StdPlugIns.frmFSectionEdit = Editor(Of CL4StdPlugIns.frmFSectionEdit)(f)
             ed.bnSegUp.PerformClick()
@@ -115,6 +95,7 @@ Public Class CL4StdPlugInsEditorsTests
             ' Segment 2's surface now starts where segment 1's ends (-10 + 5).
             Assert.Equal("-5", Values(doc.segments(2).GetXMLNode(), "F_SectionDescriptor")(0))
         End Using
+        Directory.Delete(dir, True)
     End Sub
 
     <Fact>
@@ -150,10 +131,11 @@ Public Class CL4StdPlugInsEditorsTests
         Finally
             Environment.CurrentDirectory = cwd
         End Try
+        Directory.Delete(dir, True)
     End Sub
 
-    Private Shared Function ImageDialog(ByVal f As CL4Lib.CL4Mainform, ByVal doc As CL4Lib.ClTrkDocument, ByVal ok As Boolean) As String
-        Dim image As String = Path.Combine(NewDir(), "ground.png")
+    Private Shared Function ImageDialog(ByVal f As CL4Lib.CL4Mainform, ByVal dir As String, ByVal ok As Boolean) As String
+        Dim image As String = Path.Combine(dir, "ground.png")
         Using bmp As New Bitmap(4, 4)
             Graphics.FromImage(bmp).Clear(Color.Lime)
             bmp.Save(image, Imaging.ImageFormat.Png)
@@ -175,10 +157,11 @@ Public Class CL4StdPlugInsEditorsTests
 
     <Fact>
     Public Sub TrackImageShowsUnderTrack()
+        Dim dir As String = NewDir()
         Using f As CL4Lib.CL4Mainform = NewMainform()
-            Dim doc As CL4Lib.ClTrkDocument = Open(f, NewDir())
+            Dim doc As CL4Lib.ClTrkDocument = Open(f, dir)
             Show(f)
-            Dim image As String = ImageDialog(f, doc, True)
+            Dim image As String = ImageDialog(f, dir, True)
             Assert.Equal(image, doc.ImageFile)
             Assert.Equal({-300, -300, 600, 600, 15}, {doc.trkLocX, doc.trklocY, doc.trkSizX, doc.trkSizY, doc.trkrot})
             Dim view As CL4StdPlugIns.TrackForm = Editor(Of CL4StdPlugIns.TrackForm)(f)
@@ -187,18 +170,21 @@ Public Class CL4StdPlugInsEditorsTests
                 Assert.Equal(Color.Lime.ToArgb(), shot.GetPixel(380, 380).ToArgb())
             End Using
         End Using
+        Directory.Delete(dir, True)
     End Sub
 
     <Fact>
     Public Sub TrackImageCancelLeavesDocument()
+        Dim dir As String = NewDir()
         Using f As CL4Lib.CL4Mainform = NewMainform()
-            Dim doc As CL4Lib.ClTrkDocument = Open(f, NewDir())
+            Dim doc As CL4Lib.ClTrkDocument = Open(f, dir)
             Show(f)
-            ImageDialog(f, doc, False)
+            ImageDialog(f, dir, False)
             Assert.Null(doc.trkBMP)
             Assert.Null(doc.ImageFile)
             Assert.Equal(0, doc.trkSizX)
         End Using
+        Directory.Delete(dir, True)
     End Sub
 
     <Fact>
