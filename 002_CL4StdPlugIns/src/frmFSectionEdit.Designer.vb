@@ -167,9 +167,9 @@ Partial Class frmFSectionEdit
         '
         'frmFSectionEdit
         '
-        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(952, 746)
         Me.ControlBox = False
+        Me.Dock = System.Windows.Forms.DockStyle.Fill
         Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.pbSurfaces, Me.Panel1, Me.Panel2, Me.StatusBar1})
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.None
         Me.KeyPreview = True

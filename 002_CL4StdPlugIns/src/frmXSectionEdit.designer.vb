@@ -194,7 +194,7 @@ Partial Class frmXSectionEdit
         Me.bnLnkPrev.Name = "bnLnkPrev"
         Me.bnLnkPrev.Size = New System.Drawing.Size(40, 32)
         Me.bnLnkPrev.TabIndex = 4
-        Me.bnLnkPrev.Text = "Lnk Prv"
+        Me.bnLnkPrev.Text = "<Lnk"
         Me.ToolTip1.SetToolTip(Me.bnLnkPrev, "Link Prev")
         '
         'bnLinkAft
@@ -203,7 +203,7 @@ Partial Class frmXSectionEdit
         Me.bnLinkAft.Name = "bnLinkAft"
         Me.bnLinkAft.Size = New System.Drawing.Size(40, 32)
         Me.bnLinkAft.TabIndex = 5
-        Me.bnLinkAft.Text = "Lnk Aft"
+        Me.bnLinkAft.Text = "Lnk>"
         Me.ToolTip1.SetToolTip(Me.bnLinkAft, "Link After")
         '
         'PictureBox1
@@ -217,7 +217,6 @@ Partial Class frmXSectionEdit
         '
         'frmXSectionEdit
         '
-        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
         Me.ClientSize = New System.Drawing.Size(952, 746)
         Me.ControlBox = False
         Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.PictureBox1, Me.Panel1, Me.Panel2, Me.StatusBar1})
