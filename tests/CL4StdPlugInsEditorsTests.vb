@@ -98,6 +98,24 @@ Public Class CL4StdPlugInsEditorsTests
         Directory.Delete(dir, True)
     End Sub
 
+    ' Runs File > ImportTrackWiz in the folder of the shipped template list (as beside the editor),
+    ' with trackwiz.xtf going to the folder given; each wizard step is answered by the handler.
+    Private Shared Function RunWizard(ByVal dir As String, ByVal answer As Action(Of Form)) As CL4Lib.CL4Mainform
+        CL4Lib.CenteLine.SaveFilePath(dir)
+        Dim cwd As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
+        Dim f As CL4Lib.CL4Mainform = NewMainform()
+        Try
+            Using New ModalDriver(answer)
+                Show(f)
+                Call New CL4StdPlugIns.ImportTrackWiz().PerformAction(f)
+            End Using
+        Finally
+            Environment.CurrentDirectory = cwd
+        End Try
+        Return f
+    End Function
+
     <Fact>
     Public Sub TrackWizardBuildsTrackFromCentreLine()
         Dim dir As String = NewDir()
@@ -105,32 +123,42 @@ Public Class CL4StdPlugInsEditorsTests
         File.WriteAllText(centreLine, "<CenterLine>" &
             "<Segment><t>0</t><sx>0</sx><sy>0</sy><so>0</so><ex>100</ex><ey>0</ey><eo>0</eo></Segment>" &
             "<Segment><t>0</t><sx>100</sx><sy>0</sy><so>0</so><ex>250</ex><ey>0</ey><eo>0</eo></Segment></CenterLine>")
-        CL4Lib.CenteLine.SaveFilePath(dir)
-        Dim cwd As String = Environment.CurrentDirectory
-        ' The shipped template list is read from the current folder, as beside the editor.
-        Environment.CurrentDirectory = AppDomain.CurrentDomain.BaseDirectory
-        Try
-            Using f As CL4Lib.CL4Mainform = NewMainform(), driver As New ModalDriver(
-                    Sub(m)
-                        If TypeOf m Is CL4StdPlugIns.frmTrackWiz1 Then CType(m, CL4StdPlugIns.frmTrackWiz1).btnNext.PerformClick()
-                        If TypeOf m Is CL4StdPlugIns.frmTrackWiz2 Then
-                            Dim wiz2 As CL4StdPlugIns.frmTrackWiz2 = m
-                            Assert.Equal("Plain track", wiz2.cbTemplates.Text)
-                            wiz2.tbCenterLineFile.Text = centreLine
-                            wiz2.btnNext.PerformClick()
-                        End If
-                        If TypeOf m Is CL4StdPlugIns.frmTrackWiz3 Then CType(m, CL4StdPlugIns.frmTrackWiz3).btnFinish.PerformClick()
-                    End Sub)
-                Show(f)
-                Call New CL4StdPlugIns.ImportTrackWiz().PerformAction(f)
-                Dim view As CL4StdPlugIns.TrackForm = Editor(Of CL4StdPlugIns.TrackForm)(f)
-                Assert.Equal(Path.Combine(dir, "trackwiz.xtf"), view.GetDocument().FileName.Replace("\", "/"))
-                Assert.Equal(2, view.GetDocument().segCount)
-                Assert.Equal(250.0, view.GetDocument().trkLen, 6)
-            End Using
-        Finally
-            Environment.CurrentDirectory = cwd
-        End Try
+        Using f As CL4Lib.CL4Mainform = RunWizard(dir,
+                Sub(m)
+                    If TypeOf m Is CL4StdPlugIns.frmTrackWiz1 Then CType(m, CL4StdPlugIns.frmTrackWiz1).btnNext.PerformClick()
+                    If TypeOf m Is CL4StdPlugIns.frmTrackWiz2 Then
+                        Dim wiz2 As CL4StdPlugIns.frmTrackWiz2 = m
+                        Assert.Equal("Plain track", wiz2.cbTemplates.Text)
+                        wiz2.tbCenterLineFile.Text = centreLine
+                        wiz2.btnNext.PerformClick()
+                    End If
+                    If TypeOf m Is CL4StdPlugIns.frmTrackWiz3 Then CType(m, CL4StdPlugIns.frmTrackWiz3).btnFinish.PerformClick()
+                End Sub)
+            Dim view As CL4StdPlugIns.TrackForm = Editor(Of CL4StdPlugIns.TrackForm)(f)
+            Assert.Equal(Path.Combine(dir, "trackwiz.xtf"), view.GetDocument().FileName.Replace("\", "/"))
+            Assert.Equal(2, view.GetDocument().segCount)
+            Assert.Equal(250.0, view.GetDocument().trkLen, 6)
+        End Using
+        Directory.Delete(dir, True)
+    End Sub
+
+    <Fact>
+    Public Sub TrackWizardPreviousThenCancelBuildsNothing()
+        Dim dir As String = NewDir()
+        Dim steps As New List(Of String)
+        Using f As CL4Lib.CL4Mainform = RunWizard(dir,
+                Sub(m)
+                    steps.Add(m.Text)
+                    If TypeOf m Is CL4StdPlugIns.frmTrackWiz1 Then
+                        Dim wiz1 As CL4StdPlugIns.frmTrackWiz1 = m
+                        If steps.Count = 1 Then wiz1.btnNext.PerformClick() Else wiz1.btnCancel.PerformClick()
+                    End If
+                    If TypeOf m Is CL4StdPlugIns.frmTrackWiz2 Then CType(m, CL4StdPlugIns.frmTrackWiz2).Button1.PerformClick()
+                End Sub)
+            Assert.Equal({"Track Wizard 1/3", "Track Wizard 2/3", "Track Wizard 1/3"}, steps)
+            Assert.Empty(f.Controls.OfType(Of TabControl).Single().TabPages)
+            Assert.False(File.Exists(Path.Combine(dir, "trackwiz.xtf")))
+        End Using
         Directory.Delete(dir, True)
     End Sub
 
@@ -187,21 +215,36 @@ Public Class CL4StdPlugInsEditorsTests
         Directory.Delete(dir, True)
     End Sub
 
-    <Fact>
-    Public Sub DrawCLLineFollowsDrag()
+    ' Picks a Draw CL tool and drags with the left button held; returns what the form then draws.
+    Private Shared Function Drawn(ByVal tool As Integer, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer) As Bitmap
         Using f As CL4Lib.CL4Mainform = NewMainform()
             Show(f)
             Call New CL4StdPlugIns.DrawCL().PerformAction(f)
             Dim draw As CL4StdPlugIns.frmDrawCL = Editor(Of CL4StdPlugIns.frmDrawCL)(f)
-            Raise(draw.ToolBar1, "OnButtonClick", New ToolBarButtonClickEventArgs(draw.tbLine))
-            Raise(draw, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, 50, 100, 0))
-            Raise(draw, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 250, 100, 0))
-            Raise(draw, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, 250, 100, 0))
-            Using shot As New Bitmap(draw.Width, draw.Height)
-                draw.DrawToBitmap(shot, New Rectangle(0, 0, draw.Width, draw.Height))
-                Assert.Equal(Color.Blue.ToArgb(), shot.GetPixel(150, 100).ToArgb())
-                Assert.NotEqual(Color.Blue.ToArgb(), shot.GetPixel(150, 120).ToArgb())
-            End Using
+            Raise(draw.ToolBar1, "OnButtonClick", New ToolBarButtonClickEventArgs(draw.ToolBar1.Buttons(tool - 1)))
+            Raise(draw, "OnMouseDown", New MouseEventArgs(MouseButtons.Left, 1, x1, y1, 0))
+            Raise(draw, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, x2, y2, 0))
+            Raise(draw, "OnMouseUp", New MouseEventArgs(MouseButtons.Left, 1, x2, y2, 0))
+            Dim shot As New Bitmap(draw.Width, draw.Height)
+            draw.DrawToBitmap(shot, New Rectangle(0, 0, draw.Width, draw.Height))
+            Return shot
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub DrawCLLineFollowsDrag()
+        Using shot As Bitmap = Drawn(2, 50, 100, 250, 100)
+            Assert.Equal(Color.Blue.ToArgb(), shot.GetPixel(150, 100).ToArgb())
+            Assert.NotEqual(Color.Blue.ToArgb(), shot.GetPixel(150, 120).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DrawCLArcBendsFromPressPointToPointer()
+        ' A quarter ellipse about (100, 200): through (171, 129), clear of the straight chord at (150, 150).
+        Using shot As Bitmap = Drawn(1, 100, 100, 200, 200)
+            Assert.True(Enumerable.Range(127, 5).Any(Function(y) shot.GetPixel(171, y).ToArgb() = Color.Blue.ToArgb()))
+            Assert.NotEqual(Color.Blue.ToArgb(), shot.GetPixel(150, 150).ToArgb())
         End Using
     End Sub
 
