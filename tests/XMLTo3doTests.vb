@@ -67,21 +67,8 @@ Public Class ModalDriver
     End Sub
 End Class
 
-' The program reads its templates and Ground.bmp from its start-up folder, which under the test
-' runner is the runner's folder: the files that ship beside the program are put there before the
-' tests. They are left there, since another run may be reading them.
-Public Class StartupFiles
-    Public Sub New()
-        For Each name As String In New String() {"tdo.dtf", "GroupDescriptor.dtf", "LodSwitchDescriptor.dtf", "StateSwitchDescriptor.dtf", "Ground.bmp"}
-            Dim source As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, name)
-            Dim target As String = Path.Combine(Application.StartupPath, name)
-            If Not File.Exists(target) OrElse Not File.ReadAllBytes(target).SequenceEqual(File.ReadAllBytes(source)) Then File.Copy(source, target, True)
-        Next
-    End Sub
-End Class
-
 Public Class XMLTo3doTests
-    Implements IDisposable, IClassFixture(Of StartupFiles)
+    Implements IDisposable
 
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
     Private ReadOnly window As frmXMLToThreedo
