@@ -3,18 +3,26 @@ Imports System.Xml
 Imports CL4Lib
 Imports Xunit
 
+''' <summary>
+''' Gives each test a folder of its own, removed afterwards.
+''' </summary>
+Public MustInherit Class InTempFolder
+    Implements IDisposable
+
+    Protected ReadOnly dir As String = NewDir()
+
+    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(dir, True)
+    End Sub
+End Class
+
 Public Class CL4LibModelTests
+    Inherits InTempFolder
 
     ' A right-hand 90 degree curve of radius 40 from (10,-10) heading along +x: its centre is
     ' (10,-50), and the point 45 degrees into it at lateral offset 5 (left) is 45 from the centre.
     Private Shared ReadOnly LeftOfRightCurve As New PointF(10 + 45 * Math.Sin(Math.PI / 4), 50 - 45 * Math.Cos(Math.PI / 4))
     Private Shared ReadOnly HalfRightCurve As Double = 40 * 2 * CenteLine.pi / 8
-
-    Private Shared Function NewDir() As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
-        Directory.CreateDirectory(dir)
-        Return dir
-    End Function
 
     Private Shared Function TsdXml(ByVal dlong As Double, ByVal offset As Double) As String
         Dim s As String = "<TSD><Apperance>"
@@ -34,9 +42,9 @@ Public Class CL4LibModelTests
 
     ''' <summary>
     ''' Writes a track file holding the given TSDs and segcount segments (the first a right 90 of
-    ''' radius 40, the others straights) and loads it into a document as the track opener does.
+    ''' radius 40, the others straights) and loads it into a document as the track opener and view do.
     ''' </summary>
-    Private Shared Function NewTrack(ByVal dir As String, ByVal segcount As Integer, ByVal ParamArray tsds() As String) As ClTrkDocument
+    Friend Shared Function NewTrack(ByVal dir As String, ByVal segcount As Integer, ByVal ParamArray tsds() As String) As ClTrkDocument
         Dim s As String = "<Track><TrackDescriptor><GPS>0</GPS><Night>0</Night><Red>1</Red><Green>1</Green><Blue>1</Blue><North>0</North><TrackDetails>"
         s &= String.Join("", tsds) & "</TrackDetails><TSOReferences/><Segments>"
         s &= "<SegmentDescriptor><segment_type>1</segment_type><SX>10</SX><SY>-10</SY><SO>0</SO><EX>50</EX><EY>-50</EY><EO>" & CenteLine.Radians(270) & "</EO><B1>0</B1><B2>0</B2></SegmentDescriptor>"
@@ -63,6 +71,7 @@ Public Class CL4LibModelTests
         Next
         doc.segments(1).SetAll(10, -10, 0, CenteLine.Radians(270), 40, 2)
         doc.CL_Undo = New Undo(5, dir)
+        doc.zoom = 4 ' as the track view sets it
         Return doc
     End Function
 
@@ -91,14 +100,14 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub RightCurveAngleIsNegativeTurn()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 1)
+        Dim doc As ClTrkDocument = NewTrack(dir, 1)
         Assert.Equal(-CenteLine.Radians(90), CDbl(doc.segments(1).GetAngleRadians()), 6)
         Assert.Equal(-90.0, CDbl(doc.segments(1).GetAngleDegrees()), 6)
     End Sub
 
     <Fact>
     Public Sub RightCurvePlacesTsdAndLpRecordOnTheCurve()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 1, TsdXml(HalfRightCurve, 5))
+        Dim doc As ClTrkDocument = NewTrack(dir, 1, TsdXml(HalfRightCurve, 5))
         Using img As New Bitmap(2, 2)
             Using g As Graphics = Graphics.FromImage(img)
                 g.Clear(Color.Black)
@@ -112,7 +121,7 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub SaveWritesAddedTrackDetails()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 2, TsdXml(5, 0))
+        Dim doc As ClTrkDocument = NewTrack(dir, 2, TsdXml(5, 0))
         Dim added As XmlNode = doc.XmlDocument.ImportNode(LoadXml(TsdXml(7, 0)), True)
         doc.tsdcount = 2
         ReDim Preserve doc.tsds(1)
@@ -147,7 +156,7 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub UndoBringsBackTrackDetails()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 2, TsdXml(5, 0), TsdXml(7, 0))
+        Dim doc As ClTrkDocument = NewTrack(dir, 2, TsdXml(5, 0), TsdXml(7, 0))
         PushUndo(doc)
         doc.tsdcount = 1
         Assert.Equal(0, UndoInView(doc))
@@ -157,7 +166,7 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub UndoOnEmptyStackKeepsTheTrack()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 3, TsdXml(5, 0))
+        Dim doc As ClTrkDocument = NewTrack(dir, 3, TsdXml(5, 0))
         Dim segs() As Segment = doc.segments
         UndoInView(doc)
         Assert.Equal(3, doc.segCount)
@@ -168,7 +177,7 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub UndoHoldsAsManySegmentsAsTheDocument()
-        Dim doc As ClTrkDocument = NewTrack(NewDir(), 150)
+        Dim doc As ClTrkDocument = NewTrack(dir, 150)
         Dim capacity As Integer = doc.segments.Length
         PushUndo(doc)
         doc.segCount = 149
@@ -179,7 +188,6 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub LpFileOpensAndSavesUnchanged()
-        Dim dir As String = NewDir()
         CenteLine.setTrackDir(dir)
         Dim doc As ClTrkDocument = NewTrack(dir, 2)
         Dim ms As New MemoryStream

@@ -30,6 +30,47 @@ Public Class TrackViewForm
         Me.mainform = f
     End Sub
 
+    ''' <summary>
+    ''' Lays the editor out as the F- and X-section editors are: the tree and the property list in a
+    ''' panel across the top, the buttons down a panel on the right, the drawing below and the status
+    ''' bar at the bottom, in a borderless window that fills its tab.
+    ''' </summary>
+    Protected Sub Arrange(ByVal top As Panel, ByVal tv As TreeView, ByVal lv As ListView, ByVal columns() As ColumnHeader, _
+            ByVal side As Panel, ByVal buttons() As Button, ByVal pb As PictureBox, ByVal sb As StatusBar, ByVal panels() As StatusBarPanel)
+        Dim titles() As String = {"Property", "Value", "Prev Seg", "Aft Seg"}
+        Dim widths() As Integer = {125, 200, 125, 125}
+        For i As Integer = 0 To columns.Length - 1
+            columns(i).Text = titles(i)
+            columns(i).Width = widths(i)
+        Next
+        lv.Columns.AddRange(columns)
+        lv.Dock = DockStyle.Fill
+        lv.FullRowSelect = True
+        lv.View = View.Details
+        tv.Dock = DockStyle.Left
+        tv.Width = 200
+        tv.HideSelection = False
+        top.Controls.AddRange(New Control() {lv, tv})
+        top.Dock = DockStyle.Top
+        top.Height = 208
+        For i As Integer = 0 To buttons.Length - 1
+            buttons(i).SetBounds(4, 8 + 40 * i, 40, 32)
+        Next
+        side.Controls.AddRange(buttons)
+        side.Dock = DockStyle.Right
+        side.Width = 48
+        pb.BorderStyle = BorderStyle.FixedSingle
+        pb.SetBounds(0, 208, 904, 516)
+        pb.Anchor = AnchorStyles.Top Or AnchorStyles.Bottom Or AnchorStyles.Left Or AnchorStyles.Right
+        sb.Panels.AddRange(panels)
+        sb.ShowPanels = True
+        Me.ClientSize = New Size(952, 746)
+        Me.Controls.AddRange(New Control() {pb, top, side, sb})
+        Me.FormBorderStyle = FormBorderStyle.None
+        Me.ControlBox = False
+        Me.Dock = DockStyle.Fill
+    End Sub
+
     Protected Sub SetControls(ByVal tv As TreeView, ByVal lv As ListView, ByVal hint As StatusBarPanel, ByVal pb As PictureBox)
         tree = tv
         list = lv
@@ -40,7 +81,6 @@ Public Class TrackViewForm
     Private Sub TrackViewForm_Load(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.Load
         Me.Text = clDoc.FileName
         ReadDocument()
-        Me.Dock = DockStyle.Fill
     End Sub
 
     ''' <summary>The segment the editor stands on, kept with each undo snapshot.</summary>

@@ -21,8 +21,8 @@ Partial Class frmTSDEdit
         Me.Panel2 = New System.Windows.Forms.Panel
         Me.pbTSD = New System.Windows.Forms.PictureBox
         Me.StatusBar1 = New System.Windows.Forms.StatusBar
-        Me.sbHint = New System.Windows.Forms.StatusBarPanel With {.Width = 900}
-        SectionEditLayout.Arrange(Me, Panel1, tvTSD, LVTSD, New ColumnHeader() {chProp, chValue}, Panel2, _
+        Me.sbHint = New System.Windows.Forms.StatusBarPanel With {.AutoSize = StatusBarPanelAutoSize.Spring}
+        Arrange(Panel1, tvTSD, LVTSD, New ColumnHeader() {chProp, chValue}, Panel2, _
             New Button() {}, pbTSD, StatusBar1, New StatusBarPanel() {sbHint})
         Me.Name = "frmTSDEdit"
         Me.Text = "frmTSDEdit"

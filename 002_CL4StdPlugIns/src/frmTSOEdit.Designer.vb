@@ -20,8 +20,8 @@ Partial Class frmTSOEdit
         Me.Panel2 = New System.Windows.Forms.Panel
         Me.pbTSO = New System.Windows.Forms.PictureBox
         Me.StatusBar1 = New System.Windows.Forms.StatusBar
-        Me.sbHint = New System.Windows.Forms.StatusBarPanel With {.Width = 900}
-        SectionEditLayout.Arrange(Me, Panel1, tvTSO, LVTSO, New ColumnHeader() {chProp, chValue}, Panel2, _
+        Me.sbHint = New System.Windows.Forms.StatusBarPanel With {.AutoSize = StatusBarPanelAutoSize.Spring}
+        Arrange(Panel1, tvTSO, LVTSO, New ColumnHeader() {chProp, chValue}, Panel2, _
             New Button() {}, pbTSO, StatusBar1, New StatusBarPanel() {sbHint})
         Me.Name = "frmTSOEdit"
         Me.Text = "frmTSOEdit"

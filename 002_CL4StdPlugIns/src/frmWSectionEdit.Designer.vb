@@ -25,12 +25,12 @@ Partial Class frmWSectionEdit
         Me.chPrev = New System.Windows.Forms.ColumnHeader
         Me.chAft = New System.Windows.Forms.ColumnHeader
         Me.Panel2 = New System.Windows.Forms.Panel
-        Me.bnSegUp = New System.Windows.Forms.Button With {.Text = "^"}
-        Me.bnSegDn = New System.Windows.Forms.Button With {.Text = "v"}
+        Me.bnSegUp = New System.Windows.Forms.Button With {.Text = "Nxt"}
+        Me.bnSegDn = New System.Windows.Forms.Button With {.Text = "Prv"}
         Me.pbWalls = New System.Windows.Forms.PictureBox
         Me.StatusBar1 = New System.Windows.Forms.StatusBar
-        Me.sbHint = New System.Windows.Forms.StatusBarPanel With {.Width = 900}
-        SectionEditLayout.Arrange(Me, Panel1, tvW, LVW, New ColumnHeader() {chProp, chValue, chPrev, chAft}, Panel2, _
+        Me.sbHint = New System.Windows.Forms.StatusBarPanel With {.AutoSize = StatusBarPanelAutoSize.Spring}
+        Arrange(Panel1, tvW, LVW, New ColumnHeader() {chProp, chValue, chPrev, chAft}, Panel2, _
             New Button() {bnSegUp, bnSegDn}, pbWalls, StatusBar1, New StatusBarPanel() {sbHint})
         Me.Name = "frmWSectionEdit"
         Me.Text = "frmWSectionEdit"

@@ -24,7 +24,7 @@ Public Class PointLightDesc
         xmlnode = _xmlnode
 
         'handle ref
-        xmlRef = xmlnode.Attributes.Item("ref")
+        xmlRef = xmlnode.Attributes.ItemOf("ref")
         ' A missing ref is created as "0" and attached to the node, so xmlRef is never Nothing
         ' afterwards and Save can always write to it.
         If xmlRef Is Nothing Then
@@ -131,9 +131,12 @@ Public Class PointLightDesc
     End Function
 
     ''' <summary>
-    ''' Writes only this node's ref. Children are not saved from here.
+    ''' Writes this node's ref and saves each child.
     ''' </summary>
     Public Sub Save()
+        For i As Integer = 0 To childcnt - 1
+            children(i).Save()
+        Next
         'Update the ref value
         xmlRef.Value = ref
 
@@ -214,7 +217,7 @@ Public Class PointLightDesc
     ''' </summary>
     Public Sub SetRefToZero()
         'handle ref
-        xmlRef = xmlnode.Attributes.Item("ref")
+        xmlRef = xmlnode.Attributes.ItemOf("ref")
         If xmlRef Is Nothing Then
             xmlRef = xmlnode.OwnerDocument.CreateAttribute("ref")
             xmlRef.Value = "0"
