@@ -26,6 +26,7 @@ Partial Public Class frmTSDEdit
         LVTSD.Items.Clear()
         curTSD = -1
         curNode = Nothing
+        sbHint.Text = ""
         tvTSD.Nodes.Add(New TreeNode("TSDs"))
         For i As Integer = 1 To clDoc.tsdcount
             clDoc.tsds(i - 1).LoadTreeView(tvTSD.Nodes(0), i)

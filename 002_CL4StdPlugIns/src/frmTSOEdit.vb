@@ -21,6 +21,7 @@ Partial Public Class frmTSOEdit
         LVTSO.Items.Clear()
         curTSO = 0
         curNode = Nothing
+        sbHint.Text = ""
         tvTSO.Nodes.Add(New TreeNode("TSOs"))
         For i As Integer = 1 To clDoc.tsoCount
             clDoc.tsos(i).LoadTreeView(tvTSO.Nodes(0), i)

@@ -59,6 +59,7 @@ Partial Public Class frmWSectionEdit
         LVW.Items.Clear()
         curWall = 0
         curNode = Nothing
+        sbHint.Text = ""
         tvW.Nodes.Add(New TreeNode("W-Sections"))
         Dim wallCount As Integer = 0
         Dim node As Xml.XmlNode = segNode.FirstChild
