@@ -75,15 +75,19 @@ Public Class CL4SectionEditorsTests
 
     ''' <summary>
     ''' Selects the row of the property list and double-clicks it; the frmEditValue dialog that
-    ''' opens gets the value and OK.
+    ''' opens gets the value and OK. Any other modal window (an error message) is closed.
     ''' </summary>
     Private Shared Sub EditRow(ByVal lv As ListView, ByVal row As String, ByVal value As String)
         lv.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = row).Selected = True
         Using t As New Timer With {.Interval = 50}
             AddHandler t.Tick, Sub()
-                                   For Each d As CL4StdPlugIns.frmEditValue In Application.OpenForms.OfType(Of CL4StdPlugIns.frmEditValue).ToList()
-                                       d.tbValue.Text = value
-                                       d.btnOK.PerformClick()
+                                   For Each d As Form In Application.OpenForms.Cast(Of Form).Where(Function(m) m.Modal).ToList()
+                                       If TypeOf d Is CL4StdPlugIns.frmEditValue Then
+                                           CType(d, CL4StdPlugIns.frmEditValue).tbValue.Text = value
+                                           CType(d, CL4StdPlugIns.frmEditValue).btnOK.PerformClick()
+                                       Else
+                                           d.Close()
+                                       End If
                                    Next
                                End Sub
             t.Start()
