@@ -18,7 +18,9 @@ Partial Public Class frmTSDEdit
         MyBase.New()
         InitializeComponent()
         SetControls(tvTSD, LVTSD, sbHint, pbTSD)
-        Graphics.FromImage(noTexture).Clear(Color.Gray)
+        Using g As Graphics = Graphics.FromImage(noTexture)
+            g.Clear(Color.Gray)
+        End Using
     End Sub
 
     Protected Overrides Sub ReadDocument()
