@@ -30,22 +30,6 @@ Public Class CL4AppTests
         Return PlugInItems(f).Single(Function(i) i.ClassName = className)
     End Function
 
-    ' Clicks the item and answers the open-file dialog it shows: types the file name and clicks Open.
-    Friend Shared Sub ClickAnsweringFileDialog(ByVal item As MenuItem, ByVal fileName As String)
-        Dim field = Function(owner As Object, declaring As Type, name As String) declaring.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(owner)
-        Using t As New Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub()
-                                   Dim dialog As FileDialog = Application.OpenForms.Cast(Of Form).Select(Function(f) field(f, f.GetType(), "owner")).OfType(Of FileDialog).FirstOrDefault()
-                                   If dialog Is Nothing Then Exit Sub
-                                   t.Stop()
-                                   CType(field(dialog, GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = fileName
-                                   CType(field(dialog, GetType(FileDialog), "openSaveButton"), Button).PerformClick()
-                               End Sub
-            t.Start()
-            item.PerformClick()
-        End Using
-    End Sub
-
     Private Shared Function LastOutput(ByVal f As Mainform) As String
         Return CStr(f.lbOutput.Items(f.lbOutput.Items.Count - 1))
     End Function
@@ -84,7 +68,10 @@ Public Class CL4AppTests
     Public Sub OpenerItemOpensTrackTabAndZoomInZooms()
         Dim dir As String = TestTrack.NewDir()
         Using f As Mainform = Started()
-            ClickAnsweringFileDialog(PlugInItem(f, "CL4StdPlugIns.OpenTrackXTF"), TestTrack.Write(dir))
+            Dim file As String = TestTrack.Write(dir)
+            Using New ModalDriver(Sub(m) ModalDriver.ChooseFile(m, file))
+                PlugInItem(f, "CL4StdPlugIns.OpenTrackXTF").PerformClick()
+            End Using
             Dim view As CL4StdPlugIns.TrackForm = f.ftab.SelectedTab.Controls.OfType(Of CL4StdPlugIns.TrackForm).Single()
             Assert.Equal("test.xtf", f.ftab.SelectedTab.Text)
             Assert.Equal(2, view.GetDocument().segCount)

@@ -66,7 +66,9 @@ Public Class CL4ProjTests
         Using f As Mainform = CL4AppTests.Started()
             Dim w As CL4Proj = ProjWindow(f)
             Assert.Equal("CL Project:last", Tree(w))
-            CL4AppTests.ClickAnsweringFileDialog(MenuItemOf(w, "mnuProjOpen"), clp)
+            Using New ModalDriver(Sub(m) ModalDriver.ChooseFile(m, clp))
+                MenuItemOf(w, "mnuProjOpen").PerformClick()
+            End Using
             Assert.Equal("CL Project:oval|oval.xtf", Tree(w))
         End Using
     End Sub
@@ -76,7 +78,9 @@ Public Class CL4ProjTests
         NewProject(Path.Combine(dir, "oval.clp"), Path.Combine(dir, "oval.xtf"))
         Using f As Mainform = CL4AppTests.Started()
             Dim w As CL4Proj = ProjWindow(f)
-            CL4AppTests.ClickAnsweringFileDialog(MenuItemOf(w, "mnuProjNew"), Path.Combine(dir, "new.clp"))
+            Using New ModalDriver(Sub(m) ModalDriver.ChooseFile(m, Path.Combine(dir, "new.clp")))
+                MenuItemOf(w, "mnuProjNew").PerformClick()
+            End Using
             Assert.Equal("CL Project:", Tree(w))
         End Using
         Assert.Equal("", Saved(Path.Combine(dir, "new.clp")))
@@ -113,7 +117,9 @@ Public Class CL4ProjTests
                                          row = rows.Concat(rows.SelectMany(Function(c) c.GridItems.Cast(Of GridItem))).Single(Function(i) i.Label = "ProjName")
                                          row.GetType().GetMethod("SetValue").Invoke(row, {"Oval", Nothing})
                                      End Sub
-            CL4AppTests.ClickAnsweringFileDialog(rename, Path.Combine(dir, "oval.clp"))
+            Using New ModalDriver(Sub(m) ModalDriver.ChooseFile(m, Path.Combine(dir, "oval.clp")))
+                rename.PerformClick()
+            End Using
             Assert.Equal("CL Project:Oval", Tree(w))
         End Using
         Assert.Equal("Oval", Saved(Path.Combine(dir, "oval.clp")))
