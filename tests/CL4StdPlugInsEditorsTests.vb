@@ -123,17 +123,19 @@ Public Class CL4StdPlugInsEditorsTests
         File.WriteAllText(centreLine, "<CenterLine>" &
             "<Segment><t>0</t><sx>0</sx><sy>0</sy><so>0</so><ex>100</ex><ey>0</ey><eo>0</eo></Segment>" &
             "<Segment><t>0</t><sx>100</sx><sy>0</sy><so>0</so><ex>250</ex><ey>0</ey><eo>0</eo></Segment></CenterLine>")
+        Dim template As String = Nothing
         Using f As CL4Lib.CL4Mainform = RunWizard(dir,
                 Sub(m)
                     If TypeOf m Is CL4StdPlugIns.frmTrackWiz1 Then CType(m, CL4StdPlugIns.frmTrackWiz1).btnNext.PerformClick()
                     If TypeOf m Is CL4StdPlugIns.frmTrackWiz2 Then
                         Dim wiz2 As CL4StdPlugIns.frmTrackWiz2 = m
-                        Assert.Equal("Plain track", wiz2.cbTemplates.Text)
+                        template = wiz2.cbTemplates.Text
                         wiz2.tbCenterLineFile.Text = centreLine
                         wiz2.btnNext.PerformClick()
                     End If
                     If TypeOf m Is CL4StdPlugIns.frmTrackWiz3 Then CType(m, CL4StdPlugIns.frmTrackWiz3).btnFinish.PerformClick()
                 End Sub)
+            Assert.Equal("Plain track", template)
             Dim view As CL4StdPlugIns.TrackForm = Editor(Of CL4StdPlugIns.TrackForm)(f)
             Assert.Equal(Path.Combine(dir, "trackwiz.xtf"), view.GetDocument().FileName.Replace("\", "/"))
             Assert.Equal(2, view.GetDocument().segCount)

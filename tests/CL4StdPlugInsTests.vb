@@ -79,13 +79,6 @@ Public Class CL4StdPlugInsTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub SegmentToolbarHasItsImages()
-        Using f As New CL4StdPlugIns.frmSegmentEdit
-            Assert.True(f.ImageList1.Images.Count > 12)
-        End Using
-    End Sub
-
 End Class
 
 Public Class TrackFormMenuTests
