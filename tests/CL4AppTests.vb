@@ -3,6 +3,7 @@ Imports Xunit
 
 ' The editor's main window (005_part), set up by its Load as Sub Main starts it.
 Public Class CL4AppTests
+    Inherits InTempFolder
 
     ' The menu each plug-in contract belongs under.
     Private Shared ReadOnly menuOf As New Dictionary(Of Type, String) From {
@@ -66,7 +67,6 @@ Public Class CL4AppTests
 
     <Fact>
     Public Sub OpenerItemOpensTrackTabAndZoomInZooms()
-        Dim dir As String = TestTrack.NewDir()
         Using f As Mainform = Started()
             Dim file As String = TestTrack.Write(dir)
             Using New ModalDriver(Sub(m) ModalDriver.ChooseFile(m, file))
@@ -79,18 +79,15 @@ Public Class CL4AppTests
             f.mnuZoomIn.PerformClick()
             Assert.Equal(zoom + 1, view.GetDocument().zoom)
         End Using
-        IO.Directory.Delete(dir, True)
     End Sub
 
     <Fact>
     Public Sub SaveGoesToTheSelectedTrack()
-        Dim dir As String = TestTrack.NewDir()
         Using f As Mainform = Started()
             Dim doc As CL4Lib.ClTrkDocument = TestTrack.Open(f, dir)
             f.mnuSave.PerformClick()
             Assert.Equal(doc.FileName & " saved.", LastOutput(f))
         End Using
-        IO.Directory.Delete(dir, True)
     End Sub
 
     ' A document form that notes the tab changes it hears of.

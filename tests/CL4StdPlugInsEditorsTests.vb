@@ -5,6 +5,7 @@ Imports Xunit
 
 ' The X-, F-section, wizard, background-image and Draw CL plug-ins, called as the editor's menus call them.
 Public Class CL4StdPlugInsEditorsTests
+    Inherits InTempFolder
 
     ' Two straights of 100, each with one X-section (start lat, start alt, start slope, end lat,
     ' end alt, end slope, freak bit 2, mid, freak bit 3) and one F-section (start lat, end lat,
@@ -60,7 +61,6 @@ Public Class CL4StdPlugInsEditorsTests
 
     <Fact>
     Public Sub XSectionValueEditReachesTrackXml()
-        Dim dir As String = NewDir()
         Using f As CL4Lib.CL4Mainform = NewMainform()
             Dim doc As CL4Lib.ClTrkDocument = OpenSections(f, dir)
             Call New CL4StdPlugIns.XSectionEdit().PerformAction(f)
@@ -79,12 +79,10 @@ Public Class CL4StdPlugInsEditorsTests
             Assert.Equal("-12", ed.LVX.Items(1).SubItems(1).Text)
             Assert.Equal("-12", Values(doc.segments(1).GetXMLNode(), "X_SectionDescriptor")(3))
         End Using
-        Directory.Delete(dir, True)
     End Sub
 
     <Fact>
     Public Sub FSectionLinkPrevTakesPreviousEnd()
-        Dim dir As String = NewDir()
         Using f As CL4Lib.CL4Mainform = NewMainform()
             Dim doc As CL4Lib.ClTrkDocument = OpenSections(f, dir)
             Call New CL4StdPlugIns.FSectionEdit().PerformAction(f)
@@ -95,7 +93,6 @@ Public Class CL4StdPlugInsEditorsTests
             ' Segment 2's surface now starts where segment 1's ends (-10 + 5).
             Assert.Equal("-5", Values(doc.segments(2).GetXMLNode(), "F_SectionDescriptor")(0))
         End Using
-        Directory.Delete(dir, True)
     End Sub
 
     ' Runs File > ImportTrackWiz in the folder of the shipped template list (as beside the editor),
@@ -118,7 +115,6 @@ Public Class CL4StdPlugInsEditorsTests
 
     <Fact>
     Public Sub TrackWizardBuildsTrackFromCentreLine()
-        Dim dir As String = NewDir()
         Dim centreLine As String = Path.Combine(dir, "centre.xml")
         File.WriteAllText(centreLine, "<CenterLine>" &
             "<Segment><t>0</t><sx>0</sx><sy>0</sy><so>0</so><ex>100</ex><ey>0</ey><eo>0</eo></Segment>" &
@@ -141,12 +137,10 @@ Public Class CL4StdPlugInsEditorsTests
             Assert.Equal(2, view.GetDocument().segCount)
             Assert.Equal(250.0, view.GetDocument().trkLen, 6)
         End Using
-        Directory.Delete(dir, True)
     End Sub
 
     <Fact>
     Public Sub TrackWizardPreviousThenCancelBuildsNothing()
-        Dim dir As String = NewDir()
         Dim steps As New List(Of String)
         Using f As CL4Lib.CL4Mainform = RunWizard(dir,
                 Sub(m)
@@ -161,7 +155,6 @@ Public Class CL4StdPlugInsEditorsTests
             Assert.Empty(f.Controls.OfType(Of TabControl).Single().TabPages)
             Assert.False(File.Exists(Path.Combine(dir, "trackwiz.xtf")))
         End Using
-        Directory.Delete(dir, True)
     End Sub
 
     Private Shared Function ImageDialog(ByVal f As CL4Lib.CL4Mainform, ByVal dir As String, ByVal ok As Boolean) As String
@@ -187,7 +180,6 @@ Public Class CL4StdPlugInsEditorsTests
 
     <Fact>
     Public Sub TrackImageShowsUnderTrack()
-        Dim dir As String = NewDir()
         Using f As CL4Lib.CL4Mainform = NewMainform()
             Dim doc As CL4Lib.ClTrkDocument = Open(f, dir)
             Show(f)
@@ -200,12 +192,10 @@ Public Class CL4StdPlugInsEditorsTests
                 Assert.Equal(Color.Lime.ToArgb(), shot.GetPixel(380, 380).ToArgb())
             End Using
         End Using
-        Directory.Delete(dir, True)
     End Sub
 
     <Fact>
     Public Sub TrackImageCancelLeavesDocument()
-        Dim dir As String = NewDir()
         Using f As CL4Lib.CL4Mainform = NewMainform()
             Dim doc As CL4Lib.ClTrkDocument = Open(f, dir)
             Show(f)
@@ -214,7 +204,6 @@ Public Class CL4StdPlugInsEditorsTests
             Assert.Null(doc.ImageFile)
             Assert.Equal(0, doc.trkSizX)
         End Using
-        Directory.Delete(dir, True)
     End Sub
 
     ' Picks a Draw CL tool and drags with the left button held; returns what the form then draws.

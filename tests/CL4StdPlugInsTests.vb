@@ -46,11 +46,12 @@ Friend Module TestTrack
 End Module
 
 Public Class CL4StdPlugInsTests
+    Inherits InTempFolder
 
     <Fact>
     Public Sub OpenFileReadsTrackAndAddsTab()
         Using f As CL4Lib.CL4Mainform = NewMainform()
-            Dim doc As CL4Lib.ClTrkDocument = Open(f, NewDir())
+            Dim doc As CL4Lib.ClTrkDocument = Open(f, dir)
             Assert.Equal(2, doc.segCount)
             Assert.Equal(2, doc.tsoCount)
             Assert.Equal(350.0, doc.trkLen, 6)
@@ -82,6 +83,7 @@ Public Class CL4StdPlugInsTests
 End Class
 
 Public Class TrackFormMenuTests
+    Inherits InTempFolder
 
     ' The context menus open at this moment (Mono keeps every tool strip in ToolStripManager).
     Private Shared Function OpenMenus() As IEnumerable(Of ContextMenuStrip)
@@ -92,7 +94,7 @@ Public Class TrackFormMenuTests
     <Fact>
     Public Sub RightClickMenuTogglesXSections()
         Using f As CL4Lib.CL4Mainform = NewMainform()
-            Open(f, NewDir())
+            Open(f, dir)
             f.Show()
             Dim view As CL4StdPlugIns.TrackForm = f.Controls.OfType(Of TabControl).Single().TabPages(0).Controls.OfType(Of CL4StdPlugIns.TrackForm).Single()
             Assert.True(view.bDrawX)

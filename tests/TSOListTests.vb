@@ -3,6 +3,7 @@ Imports System.Text
 Imports Xunit
 
 Public Class TSOListTests
+    Inherits InTempFolder
 
     Private Shared Function OpenList(ByVal f As CL4Lib.CL4Mainform) As TSOList.frmTSOList
         Dim plugIn As New TSOList.TSOList
@@ -13,7 +14,7 @@ Public Class TSOListTests
     <Fact>
     Public Sub ListsModelsAndEchoesThem()
         Using f As CL4Lib.CL4Mainform = NewMainform()
-            Open(f, NewDir())
+            Open(f, dir)
             Using list As TSOList.frmTSOList = OpenList(f)
                 Assert.Equal({"tree.3do", "house.3do"}, list.lbTSOs.Items.Cast(Of String)())
                 Assert.Contains("house.3do", f.lbOutput.Items.Cast(Of String)())
@@ -23,7 +24,6 @@ Public Class TSOListTests
 
     <Fact>
     Public Sub ShowListsMipNamesOrMissingModel()
-        Dim dir As String = NewDir()
         ' A model file whose texture names each end in "mip" and stand after a zero byte.
         File.WriteAllBytes(Path.Combine(dir, "tree.3do"),
             Encoding.ASCII.GetBytes("3DO" & Chr(0) & "bark.mip" & Chr(0) & "xx" & Chr(0) & "leaf.mip" & Chr(0) & "bark.mip" & Chr(0) & "end"))
