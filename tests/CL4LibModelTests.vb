@@ -24,7 +24,7 @@ Public Class CL4LibModelTests
     Private Shared ReadOnly LeftOfRightCurve As New PointF(10 + 45 * Math.Sin(Math.PI / 4), 50 - 45 * Math.Cos(Math.PI / 4))
     Private Shared ReadOnly HalfRightCurve As Double = 40 * 2 * CenteLine.pi / 8
 
-    Private Shared Function TsdXml(ByVal dlong As Double, ByVal offset As Double) As String
+    Friend Shared Function TsdXml(ByVal dlong As Double, ByVal offset As Double) As String
         Dim s As String = "<TSD><Apperance>"
         For i As Integer = 1 To 7
             s &= "<Tex><File>road.tga</File></Tex>"

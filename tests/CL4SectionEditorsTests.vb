@@ -24,31 +24,10 @@ Public Class CL4SectionEditorsTests
         Return s & "<subsection><splitpoint></splitpoint><f/><f/><f/><f/><f/></subsection></W_SectionDescriptor>"
     End Function
 
-    Private Shared Function Straight(ByVal sx As Integer, ByVal ex As Integer, ByVal walls As String) As String
-        Return "<SegmentDescriptor><segment_type>0</segment_type><sx>" & sx & "</sx><sy>0</sy><so>0</so>" &
-            "<ex>" & ex & "</ex><ey>0</ey><eo>0</eo><b1>0</b1><b2>0</b2>" & walls & "</SegmentDescriptor>"
-    End Function
-
-    Private Shared Function Tsd() As String
-        Dim s As String = "<TSD><Apperance>"
-        For i As Integer = 1 To 7
-            s &= "<Tex><File>sign.tga</File></Tex>"
-        Next
-        s &= "<Red>1</Red><Green>1</Green><Blue>1</Blue>"
-        For i As Integer = 1 To 10
-            s &= "<U>0</U>"
-        Next
-        s &= "</Apperance><DLong>50</DLong><Offset>5</Offset><Length>4</Length><Width>2</Width><Rot>0</Rot>"
-        For i As Integer = 1 To 8
-            s &= "<c>0</c>"
-        Next
-        Return s & "</TSD>"
-    End Function
-
     ''' <summary>Opens the track in a new main window; the returned window shows it.</summary>
     Private Function OpenTrack() As CL4Lib.CL4Mainform
         IO.File.WriteAllText(file, "<Track><TrackDescription><gps>0</gps><night>0</night><red>1</red><green>2</green>" &
-            "<blue>3</blue><north>0</north><TrackDetails>" & Tsd() & "</TrackDetails><TSOReferences><TSO><x>1</x>" &
+            "<blue>3</blue><north>0</north><TrackDetails>" & CL4LibModelTests.TsdXml(50, 5) & "</TrackDetails><TSOReferences><TSO><x>1</x>" &
             "<y>2</y><z>0</z><zr>0</zr><yr>0</yr><xr>0</xr><File><Name>tree.3do</Name></File></TSO></TSOReferences>" &
             "<Segments>" & Straight(0, 100, Wall(5) & Wall(-5)) & Straight(100, 350, Wall(6)) & "</Segments>" &
             "</TrackDescription></Track>")
@@ -79,18 +58,11 @@ Public Class CL4SectionEditorsTests
     ''' </summary>
     Private Shared Sub EditRow(ByVal lv As ListView, ByVal row As String, ByVal value As String)
         lv.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = row).Selected = True
-        Using t As New Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub()
-                                   For Each d As Form In Application.OpenForms.Cast(Of Form).Where(Function(m) m.Modal).ToList()
-                                       If TypeOf d Is CL4StdPlugIns.frmEditValue Then
-                                           CType(d, CL4StdPlugIns.frmEditValue).tbValue.Text = value
-                                           CType(d, CL4StdPlugIns.frmEditValue).btnOK.PerformClick()
-                                       Else
-                                           d.Close()
-                                       End If
-                                   Next
-                               End Sub
-            t.Start()
+        Using New ModalDriver(Sub(m)
+                                  Dim edit As CL4StdPlugIns.frmEditValue = m
+                                  edit.tbValue.Text = value
+                                  edit.btnOK.PerformClick()
+                              End Sub)
             GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lv, {EventArgs.Empty})
         End Using
     End Sub
@@ -104,7 +76,7 @@ Public Class CL4SectionEditorsTests
     <Theory>
     <InlineData(GetType(CL4StdPlugIns.WSectionEdit), "Start Height", "7", "//SegmentDescriptor[1]/W_SectionDescriptor[1]/v[5]")>
     <InlineData(GetType(CL4StdPlugIns.TSOEdit), "X", "42", "//TSO[1]/x")>
-    <InlineData(GetType(CL4StdPlugIns.TSDEdit), "CL Offset", "-3", "//TSD[1]/Offset")>
+    <InlineData(GetType(CL4StdPlugIns.TSDEdit), "CL Offset", "-3", "//TSD[1]/V[2]")>
     Public Sub ValueEditReachesSavedTrack(ByVal plugIn As Type, ByVal row As String, ByVal value As String, ByVal xpath As String)
         Using f As CL4Lib.CL4Mainform = OpenTrack()
             CallByName(Activator.CreateInstance(plugIn), "PerformAction", CallType.Method, f)

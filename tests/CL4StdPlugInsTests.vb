@@ -5,9 +5,9 @@ Imports Xunit
 ' the SegmentDescriptor elements; two straights of 100 and 250 and two TSO models.
 Friend Module TestTrack
 
-    Private Function Straight(ByVal sx As Integer, ByVal ex As Integer) As String
+    Public Function Straight(ByVal sx As Integer, ByVal ex As Integer, Optional ByVal walls As String = "") As String
         Return "<SegmentDescriptor><segment_type>0</segment_type><sx>" & sx & "</sx><sy>0</sy><so>0</so>" &
-            "<ex>" & ex & "</ex><ey>0</ey><eo>0</eo><b1>0</b1><b2>0</b2></SegmentDescriptor>"
+            "<ex>" & ex & "</ex><ey>0</ey><eo>0</eo><b1>0</b1><b2>0</b2>" & walls & "</SegmentDescriptor>"
     End Function
 
     Private Function Tso(ByVal model As String) As String
