@@ -7,19 +7,6 @@ Public Class WinconvxTests
 
     Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
 
-    ' The converters go where the program looks for an installed DirectX 9 SDK.
-    Shared Sub New()
-        Dim sSdk As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "DXSDK")
-        Dim sTools As String = Path.Combine(sSdk, "Extras", "Direct3D", "Old DXUtilities")
-        Directory.CreateDirectory(sTools)
-        For Each sName As String In {"conv3ds.exe", "convx.exe", "convxof.exe"}
-            File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, sName), Path.Combine(sTools, sName), True)
-        Next
-        Using key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\Microsoft\DirectX SDK")
-            key.SetValue("DX9SDK Samples Path", Path.Combine(sSdk, "Samples"))
-        End Using
-    End Sub
-
     ' A 3D Studio file holding one triangle: main, editor, named object, mesh, vertices, faces.
     Private Shared Sub WriteTriangle3ds(ByVal sFile As String)
         Dim verts As Byte() = Chunk(&H4110, BitConverter.GetBytes(3S), _
