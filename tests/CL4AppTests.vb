@@ -3,6 +3,7 @@ Imports Xunit
 
 ' The editor's main window (005_part), set up by its Load as Sub Main starts it.
 Public Class CL4AppTests
+    Inherits InTempFolder
 
     ' The menu each plug-in contract belongs under.
     Private Shared ReadOnly menuOf As New Dictionary(Of Type, String) From {
@@ -29,22 +30,6 @@ Public Class CL4AppTests
     Private Shared Function PlugInItem(ByVal f As Mainform, ByVal className As String) As PluggableMenuItem
         Return PlugInItems(f).Single(Function(i) i.ClassName = className)
     End Function
-
-    ' Clicks the item and answers the open-file dialog it shows: types the file name and clicks Open.
-    Friend Shared Sub ClickAnsweringFileDialog(ByVal item As MenuItem, ByVal fileName As String)
-        Dim field = Function(owner As Object, declaring As Type, name As String) declaring.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(owner)
-        Using t As New Timer With {.Interval = 50}
-            AddHandler t.Tick, Sub()
-                                   Dim dialog As FileDialog = Application.OpenForms.Cast(Of Form).Select(Function(f) field(f, f.GetType(), "owner")).OfType(Of FileDialog).FirstOrDefault()
-                                   If dialog Is Nothing Then Exit Sub
-                                   t.Stop()
-                                   CType(field(dialog, GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = fileName
-                                   CType(field(dialog, GetType(FileDialog), "openSaveButton"), Button).PerformClick()
-                               End Sub
-            t.Start()
-            item.PerformClick()
-        End Using
-    End Sub
 
     Private Shared Function LastOutput(ByVal f As Mainform) As String
         Return CStr(f.lbOutput.Items(f.lbOutput.Items.Count - 1))
@@ -82,9 +67,11 @@ Public Class CL4AppTests
 
     <Fact>
     Public Sub OpenerItemOpensTrackTabAndZoomInZooms()
-        Dim dir As String = TestTrack.NewDir()
         Using f As Mainform = Started()
-            ClickAnsweringFileDialog(PlugInItem(f, "CL4StdPlugIns.OpenTrackXTF"), TestTrack.Write(dir))
+            Dim file As String = TestTrack.Write(dir)
+            Using New ModalDriver(Sub(m) ModalDriver.ChooseFile(m, file))
+                PlugInItem(f, "CL4StdPlugIns.OpenTrackXTF").PerformClick()
+            End Using
             Dim view As CL4StdPlugIns.TrackForm = f.ftab.SelectedTab.Controls.OfType(Of CL4StdPlugIns.TrackForm).Single()
             Assert.Equal("test.xtf", f.ftab.SelectedTab.Text)
             Assert.Equal(2, view.GetDocument().segCount)
@@ -92,18 +79,15 @@ Public Class CL4AppTests
             f.mnuZoomIn.PerformClick()
             Assert.Equal(zoom + 1, view.GetDocument().zoom)
         End Using
-        IO.Directory.Delete(dir, True)
     End Sub
 
     <Fact>
     Public Sub SaveGoesToTheSelectedTrack()
-        Dim dir As String = TestTrack.NewDir()
         Using f As Mainform = Started()
             Dim doc As CL4Lib.ClTrkDocument = TestTrack.Open(f, dir)
             f.mnuSave.PerformClick()
             Assert.Equal(doc.FileName & " saved.", LastOutput(f))
         End Using
-        IO.Directory.Delete(dir, True)
     End Sub
 
     ' A document form that notes the tab changes it hears of.

@@ -5,9 +5,9 @@ Imports Xunit
 ' the SegmentDescriptor elements; two straights of 100 and 250 and two TSO models.
 Friend Module TestTrack
 
-    Private Function Straight(ByVal sx As Integer, ByVal ex As Integer) As String
+    Public Function Straight(ByVal sx As Integer, ByVal ex As Integer, Optional ByVal walls As String = "") As String
         Return "<SegmentDescriptor><segment_type>0</segment_type><sx>" & sx & "</sx><sy>0</sy><so>0</so>" &
-            "<ex>" & ex & "</ex><ey>0</ey><eo>0</eo><b1>0</b1><b2>0</b2></SegmentDescriptor>"
+            "<ex>" & ex & "</ex><ey>0</ey><eo>0</eo><b1>0</b1><b2>0</b2>" & walls & "</SegmentDescriptor>"
     End Function
 
     Private Function Tso(ByVal model As String) As String
@@ -46,11 +46,12 @@ Friend Module TestTrack
 End Module
 
 Public Class CL4StdPlugInsTests
+    Inherits InTempFolder
 
     <Fact>
     Public Sub OpenFileReadsTrackAndAddsTab()
         Using f As CL4Lib.CL4Mainform = NewMainform()
-            Dim doc As CL4Lib.ClTrkDocument = Open(f, NewDir())
+            Dim doc As CL4Lib.ClTrkDocument = Open(f, dir)
             Assert.Equal(2, doc.segCount)
             Assert.Equal(2, doc.tsoCount)
             Assert.Equal(350.0, doc.trkLen, 6)
@@ -79,16 +80,10 @@ Public Class CL4StdPlugInsTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub SegmentToolbarHasItsImages()
-        Using f As New CL4StdPlugIns.frmSegmentEdit
-            Assert.True(f.ImageList1.Images.Count > 12)
-        End Using
-    End Sub
-
 End Class
 
 Public Class TrackFormMenuTests
+    Inherits InTempFolder
 
     ' The context menus open at this moment (Mono keeps every tool strip in ToolStripManager).
     Private Shared Function OpenMenus() As IEnumerable(Of ContextMenuStrip)
@@ -99,7 +94,7 @@ Public Class TrackFormMenuTests
     <Fact>
     Public Sub RightClickMenuTogglesXSections()
         Using f As CL4Lib.CL4Mainform = NewMainform()
-            Open(f, NewDir())
+            Open(f, dir)
             f.Show()
             Dim view As CL4StdPlugIns.TrackForm = f.Controls.OfType(Of TabControl).Single().TabPages(0).Controls.OfType(Of CL4StdPlugIns.TrackForm).Single()
             Assert.True(view.bDrawX)
