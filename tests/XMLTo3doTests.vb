@@ -467,12 +467,13 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
-    Public Sub AFanCountsItsOwnTriangles()
-        Dim fan As String = "<TriFanDescriptor ref=""0""><headname>fan</headname><version>1</version><unk_1>0</unk_1><vert_count>3</vert_count><vert>0</vert><vert>1</vert><vert>2</vert></TriFanDescriptor>"
+    Public Sub AFanCountsAndExportsItsOwnTriangles()
+        Dim fan As String = "<TriFanDescriptor ref=""0""><headname>fan</headname><version>1</version><unk_1>0</unk_1><vert_count>4</vert_count><vert>0</vert><vert>1</vert><vert>2</vert><vert>1</vert></TriFanDescriptor>"
         OpenModel(MakeModel("model.xml", Shape("fan", tris:=fan)))
         window.tv1.SelectedNode = Group().Nodes(0).Nodes(1)
 
-        Assert.Equal("1", window.lv1.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "PolyGons").SubItems(1).Text)
+        Assert.Equal("2", window.lv1.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "PolyGons").SubItems(1).Text)
+        Assert.Contains("0.000000;1.000000;0.000000;;" & vbLf & "2;" & vbLf & "3;0,1,2;," & vbLf & "3;0,2,1;;", ExportX(Group().Nodes(0)).Replace(vbCr, ""))
     End Sub
 
     <Fact>

@@ -127,21 +127,18 @@ Public Class TriFanDesc
     End Function
 
     ''' <summary>
-    ''' Writes "count;v0,...,vn;", then "," and a line break before the nested descriptor, or a
-    ''' closing ";". Vertices 1,2,3,4 with no child write "4;1,2,3,4;;".
+    ''' Writes the fan's n - 2 triangles "3;v0,vi,vi+1;" joined by "," and a line break, then ","
+    ''' and a line break before the nested descriptor, or a closing ";". Vertices 1,2,3,4 with no
+    ''' child write "3;1,2,3;," and "3;1,3,4;;".
     ''' </summary>
     Public Sub WriteFaceIndex(ByVal bw As System.IO.StreamWriter)
         Dim i As Integer
 
-        bw.Write(GetVertCount())
-        bw.Write(";")
-
-        For i = 0 To GetVertCount() - 1
-            bw.Write(verts(i))
+        For i = 2 To GetVertCount() - 1
+            bw.Write("3;" & verts(0) & "," & verts(i - 1) & "," & verts(i) & ";")
             If i < GetVertCount() - 1 Then
                 bw.Write(",")
-            Else
-                bw.Write(";")
+                bw.WriteLine()
             End If
         Next
 
