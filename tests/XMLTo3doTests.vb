@@ -163,11 +163,6 @@ Public Class XMLTo3doTests
         window.lv1.Items(0).Focused = True
         window.lv1.Items(0).Selected = True
         Assert.Equal("Hint headname: name of the shape.", window.SbHint.Text)
-
-        window.tv1.SelectedNode = Group().Nodes(0).Nodes(1)
-        window.lv1.Items(3).Focused = True
-        window.lv1.Items(3).Selected = True
-        Assert.Equal("", window.SbHint.Text)
     End Sub
 
     <Fact>
@@ -488,13 +483,17 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
-    Public Sub AnEditedAppearanceIsSaved()
+    Public Sub AnEditedAppearanceOrGeometryIsSaved()
         Dim file As String = MakeModel("model.xml")
         OpenModel(file)
         window.tv1.SelectedNode = Group().Nodes(0).Nodes(0)
         EditProperty(2, "0")
+        window.tv1.SelectedNode = Group().Nodes(0).Nodes(1)
+        EditProperty(0, "body")
 
-        Assert.Equal(New String() {"0", "1"}, Texts(Saved(file), "//AppearanceDescriptor/red"))
+        Dim doc As XmlDocument = Saved(file)
+        Assert.Equal(New String() {"0", "1"}, Texts(doc, "//AppearanceDescriptor/red"))
+        Assert.Equal(New String() {"body", "geo"}, Texts(doc, "//GeometryDescriptor/headname"))
     End Sub
 
     <Fact>

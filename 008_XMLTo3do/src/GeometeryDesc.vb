@@ -156,12 +156,26 @@ Public Class GeometeryDesc
     End Sub
 
     ''' <summary>
-    ''' The rows are counts read from the vertex list and the triangles; there is nothing to edit.
+    ''' Takes an edit of headname or version; the other rows are counts read from the vertex list
+    ''' and the triangles.
     ''' </summary>
     Sub UpdateProp(ByVal _prop As String, ByVal _editValue As String)
+        Try
+            Select Case _prop
+                Case "headname"
+                    headname = _editValue
+                Case "version"
+                    version = CInt(_editValue)
+            End Select
+        Catch ex As Exception
+            MsgBox("Error Occured, check your values. :" & ex.Message)
+        End Try
     End Sub
 
     Sub Save()
+        Dim node As System.Xml.XmlNode = xmlNode.FirstChild
+        utils.SetValue(node, headname)
+        utils.SetValue(node.NextSibling, CStr(version))
     End Sub
 
     Function SetHint(ByVal _prop As String) As String
