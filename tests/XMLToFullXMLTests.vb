@@ -3,9 +3,15 @@ Imports System.Xml
 Imports Xunit
 
 Public Class XMLToFullXMLTests
+    Implements IDisposable
 
-    Private Shared Function RunOn(ByVal xml As String, ByVal writeOriginal As Boolean, ByRef said As List(Of String)) As String
-        Dim dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+    Private ReadOnly dir As String = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName())
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(dir, True)
+    End Sub
+
+    Private Function RunOn(ByVal xml As String, ByVal writeOriginal As Boolean, ByRef said As List(Of String)) As String
         Directory.CreateDirectory(dir)
         Dim org As String = Path.Combine(dir, "org.xml")
         If writeOriginal Then File.WriteAllText(org, xml)
