@@ -75,8 +75,6 @@ Public Class XMLTo3doTests
 
     Public Sub New()
         Directory.CreateDirectory(dir)
-        ' File dialogs start in the folder last used, which an earlier test has deleted.
-        utils.SaveFilePath(dir)
         window = New frmXMLToThreedo()
         window.Show()
     End Sub
@@ -84,7 +82,6 @@ Public Class XMLTo3doTests
     Public Sub Dispose() Implements IDisposable.Dispose
         window.bMin = True
         window.Dispose()
-        Directory.Delete(dir, True)
     End Sub
 
     Private Shared Function Elements(ByVal name As String, ByVal values As IEnumerable(Of Integer)) As String
