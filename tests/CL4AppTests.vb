@@ -150,7 +150,7 @@ Public Class CL4AppTests
     <Fact>
     Public Sub AboutShowsAndExitCloses()
         Using f As Mainform = Started()
-            Using closer As New ModalCloser
+            Using closer As New ModalDriver
                 f.mnuAbout.PerformClick()
                 Assert.Equal({"About"}, closer.Texts)
             End Using

@@ -147,7 +147,7 @@ Public Class CL4LibModelTests
 
     ''' <summary>Undo in the track view; returns how many message boxes it opened.</summary>
     Private Shared Function UndoInView(ByVal doc As ClTrkDocument) As Integer
-        Using f As New CLTrkDocForm, closer As New ModalCloser
+        Using f As New CLTrkDocForm, closer As New ModalDriver
             f.SetDocument(doc)
             f.OnUndo()
             Return closer.Texts.Count

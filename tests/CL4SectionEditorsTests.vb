@@ -129,7 +129,7 @@ Public Class CL4SectionEditorsTests
             Assert.Equal({"Start Lat", "5", "6", "6"}, ed.LVW.Items(0).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))
             EditRow(ed.LVW, "Start Lat", "9")
             Assert.StartsWith("Where the wall starts", ed.sbHint.Text)
-            Using New ModalCloser
+            Using New ModalDriver
                 ed.OnUndo()
             End Using
             ed.tvW.SelectedNode = ed.tvW.Nodes(0).Nodes(0)

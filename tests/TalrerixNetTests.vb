@@ -109,7 +109,7 @@ Public Class TalrerixNetTests
     Private Function Convert(ByVal f As TalrerixNet.frmTalrerix, ByVal xml As String, ByVal tdo As String) As List(Of String)
         f.txtXmlFile.Text = xml
         f.txtSaveFile.Text = Path.Combine(dir, tdo)
-        Using closer As New ModalCloser
+        Using closer As New ModalDriver
             f.Command1.PerformClick()
             Return closer.Texts
         End Using

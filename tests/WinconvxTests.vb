@@ -58,7 +58,7 @@ Public Class WinconvxTests
 
     ' Clicks Convert (button or menu item) and returns the texts of the message boxes it showed.
     Private Shared Function ClickConvert(ByVal item As Object) As List(Of String)
-        Using closer As New ModalCloser
+        Using closer As New ModalDriver
             CallByName(item, "PerformClick", CallType.Method)
             Return closer.Texts
         End Using

@@ -15,7 +15,7 @@ Public Class XMLToFullXMLTests
         Directory.CreateDirectory(dir)
         Dim org As String = Path.Combine(dir, "org.xml")
         If writeOriginal Then File.WriteAllText(org, xml)
-        Using f As New XMLToFullXML.Form1, closer As New ModalCloser
+        Using f As New XMLToFullXML.Form1, closer As New ModalDriver
             f.Show()
             f.tbXMLOrg.Text = org
             f.tbXMLNew.Text = Path.Combine(dir, "new.xml")
