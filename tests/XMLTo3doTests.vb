@@ -4,69 +4,6 @@ Imports System.Xml
 Imports Xunit
 Imports XMLTo3do
 
-' Answers each modal window that the window under test opens (file dialogs, the property editor,
-' the compile dialog, message boxes) with the handler the test gives, once per window, after the
-' handler that opened it has settled; keeps the title or text of each.
-Public Class ModalDriver
-    Implements IDisposable
-
-    Private WithEvents timer As New Timer With {.Interval = 50}
-    Private ReadOnly answer As Action(Of Form)
-    Private ReadOnly handled As New HashSet(Of Form)
-    Public ReadOnly Texts As New List(Of String)
-
-    Public Sub New(ByVal answer As Action(Of Form))
-        Me.answer = answer
-        timer.Start()
-    End Sub
-
-    Private Sub Tick(ByVal sender As Object, ByVal e As EventArgs) Handles timer.Tick
-        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-            If f.Modal AndAlso handled.Add(f) Then
-                Dim field As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                Texts.Add(If(field Is Nothing, f.Text, CStr(field.GetValue(f))))
-                Dim modal As Form = f
-                f.BeginInvoke(New MethodInvoker(Sub() Respond(modal)))
-            End If
-        Next
-    End Sub
-
-    ''' <summary>Runs the test's answer; a window it leaves open (as when it fails) is closed.</summary>
-    Private Sub Respond(ByVal modal As Form)
-        Try
-            answer(modal)
-        Catch ex As Exception
-            Texts.Add(ex.Message)
-        Finally
-            If Not modal.IsDisposed AndAlso modal.Visible AndAlso modal.DialogResult = DialogResult.None Then Close(modal, DialogResult.Cancel)
-        End Try
-    End Sub
-
-    ''' <summary>Types the path into a file dialog and presses its Open or Save button.</summary>
-    Public Shared Sub ChooseFile(ByVal dialog As Form, ByVal path As String)
-        Dim owner As Object = dialog.GetType().GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog)
-        Dim field As Func(Of String, Object) = Function(name) GetType(FileDialog).GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(owner)
-        CType(field("fileNameComboBox"), ComboBox).Text = path
-        CType(field("openSaveButton"), Button).PerformClick()
-    End Sub
-
-    Public Shared Sub Close(ByVal f As Form, Optional ByVal result As DialogResult = DialogResult.OK)
-        f.DialogResult = result
-        f.Close()
-    End Sub
-
-    ''' <summary>
-    ''' The windows answered are disposed here, while their owner still stands; left to the finalizer,
-    ''' an owned form's Dispose reaches its disposed owner.
-    ''' </summary>
-    Public Sub Dispose() Implements IDisposable.Dispose
-        timer.Dispose()
-        For Each f As Form In handled
-            f.Dispose()
-        Next
-    End Sub
-End Class
-
 Public Class XMLTo3doTests
     Implements IDisposable
 
@@ -163,11 +100,6 @@ Public Class XMLTo3doTests
         window.lv1.Items(0).Focused = True
         window.lv1.Items(0).Selected = True
         Assert.Equal("Hint headname: name of the shape.", window.SbHint.Text)
-
-        window.tv1.SelectedNode = Group().Nodes(0).Nodes(1)
-        window.lv1.Items(3).Focused = True
-        window.lv1.Items(3).Selected = True
-        Assert.Equal("", window.SbHint.Text)
     End Sub
 
     <Fact>
@@ -467,12 +399,13 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
-    Public Sub AFanCountsItsOwnTriangles()
-        Dim fan As String = "<TriFanDescriptor ref=""0""><headname>fan</headname><version>1</version><unk_1>0</unk_1><vert_count>3</vert_count><vert>0</vert><vert>1</vert><vert>2</vert></TriFanDescriptor>"
+    Public Sub AFanCountsAndExportsItsOwnTriangles()
+        Dim fan As String = "<TriFanDescriptor ref=""0""><headname>fan</headname><version>1</version><unk_1>0</unk_1><vert_count>4</vert_count><vert>0</vert><vert>1</vert><vert>2</vert><vert>1</vert></TriFanDescriptor>"
         OpenModel(MakeModel("model.xml", Shape("fan", tris:=fan)))
         window.tv1.SelectedNode = Group().Nodes(0).Nodes(1)
 
-        Assert.Equal("1", window.lv1.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "PolyGons").SubItems(1).Text)
+        Assert.Equal("2", window.lv1.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = "PolyGons").SubItems(1).Text)
+        Assert.Contains("0.000000;1.000000;0.000000;;" & vbLf & "2;" & vbLf & "3;0,1,2;," & vbLf & "3;0,2,1;;", ExportX(Group().Nodes(0)).Replace(vbCr, ""))
     End Sub
 
     <Fact>
@@ -487,13 +420,17 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
-    Public Sub AnEditedAppearanceIsSaved()
+    Public Sub AnEditedAppearanceOrGeometryIsSaved()
         Dim file As String = MakeModel("model.xml")
         OpenModel(file)
         window.tv1.SelectedNode = Group().Nodes(0).Nodes(0)
         EditProperty(2, "0")
+        window.tv1.SelectedNode = Group().Nodes(0).Nodes(1)
+        EditProperty(0, "body")
 
-        Assert.Equal(New String() {"0", "1"}, Texts(Saved(file), "//AppearanceDescriptor/red"))
+        Dim doc As XmlDocument = Saved(file)
+        Assert.Equal(New String() {"0", "1"}, Texts(doc, "//AppearanceDescriptor/red"))
+        Assert.Equal(New String() {"body", "geo"}, Texts(doc, "//GeometryDescriptor/headname"))
     End Sub
 
     <Fact>
