@@ -61,18 +61,22 @@ Partial Public Class frmWSectionEdit
         curNode = Nothing
         sbHint.Text = ""
         tvW.Nodes.Add(New TreeNode("W-Sections"))
-        Dim wallCount As Integer = 0
-        Dim node As Xml.XmlNode = segNode.FirstChild
-        While node IsNot Nothing
-            If node.Name = "W_SectionDescriptor" Then
-                wallCount += 1
-                Dim w As New Wall(node)
-                w.LoadTreeView(tvW.Nodes(0), wallCount)
-            End If
-            node = node.NextSibling
-        End While
+        Dim walls As List(Of Xml.XmlNode) = WallNodes(segNode)
+        For i As Integer = 0 To walls.Count - 1
+            Dim w As New Wall(walls(i))
+            w.LoadTreeView(tvW.Nodes(0), i + 1)
+        Next
         tvW.Nodes(0).Expand()
     End Sub
+
+    ''' <summary>A segment's W_SectionDescriptor children, in document order.</summary>
+    Private Shared Function WallNodes(ByVal seg As Xml.XmlNode) As List(Of Xml.XmlNode)
+        Dim walls As New List(Of Xml.XmlNode)
+        For Each node As Xml.XmlNode In seg.ChildNodes
+            If node.Name = "W_SectionDescriptor" Then walls.Add(node)
+        Next
+        Return walls
+    End Function
 
     Protected Overrides Sub ItemSelected(ByVal index As Integer)
         ' The walls are numbered from 1 in tree order.
@@ -92,22 +96,15 @@ Partial Public Class frmWSectionEdit
     ''' seg has fewer walls.
     ''' </summary>
     Private Sub SetPrevAft(ByVal seg As Segment)
-        Dim n As Integer = 0
-        Dim node As Xml.XmlNode = seg.GetXMLNode().FirstChild
-        While node IsNot Nothing
-            If node.Name = "W_SectionDescriptor" Then
-                n += 1
-                If n = curWall Then
-                    Dim w As New Wall(node)
-                    w.SetPrevAft_ListView(LVW)
-                    Exit Sub
-                End If
-            End If
-            node = node.NextSibling
-        End While
-        For Each item As ListViewItem In LVW.Items
-            item.SubItems.Add("")
-        Next
+        Dim walls As List(Of Xml.XmlNode) = WallNodes(seg.GetXMLNode())
+        If curWall <= walls.Count Then
+            Dim w As New Wall(walls(curWall - 1))
+            w.SetPrevAft_ListView(LVW)
+        Else
+            For Each item As ListViewItem In LVW.Items
+                item.SubItems.Add("")
+            Next
+        End If
     End Sub
 
     Private Sub pbWalls_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pbWalls.Paint
