@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Xml
 Imports Xunit
 
@@ -63,7 +62,7 @@ Public Class CL4SectionEditorsTests
                                   edit.tbValue.Text = value
                                   edit.btnOK.PerformClick()
                               End Sub)
-            GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(lv, {EventArgs.Empty})
+            Raise(lv, "OnDoubleClick", EventArgs.Empty)
         End Using
     End Sub
 

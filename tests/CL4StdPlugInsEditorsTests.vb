@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Xml
 Imports Xunit
 
@@ -42,16 +41,8 @@ Public Class CL4StdPlugInsEditorsTests
         Return tabs.SelectedTab.Controls.OfType(Of T).Single()
     End Function
 
-    Private Shared Sub Raise(ByVal c As Object, ByVal method As String, ByVal e As EventArgs)
-        c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
-    End Sub
-
-    ' What a right click on a control with a context menu does before the menu shows: the menu
-    ' learns its source control and raises Popup. Mono then keeps the open menu in a message loop
-    ' of its own that a test can't reach, so the item is clicked here instead.
     Private Shared Sub RightClick(ByVal menu As ContextMenu, ByVal c As Control, ByVal item As String)
-        GetType(ContextMenu).GetField("src_control", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(menu, c)
-        Raise(menu, "OnPopup", EventArgs.Empty)
+        PopUp(menu, c)
         menu.MenuItems.Cast(Of MenuItem).Single(Function(m) m.Text = item).PerformClick()
     End Sub
 

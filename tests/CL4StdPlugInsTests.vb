@@ -98,7 +98,7 @@ Public Class TrackFormMenuTests
             f.Show()
             Dim view As CL4StdPlugIns.TrackForm = f.Controls.OfType(Of TabControl).Single().TabPages(0).Controls.OfType(Of CL4StdPlugIns.TrackForm).Single()
             Assert.True(view.bDrawX)
-            GetType(Control).GetMethod("OnMouseUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0)})
+            Raise(view, "OnMouseUp", New MouseEventArgs(MouseButtons.Right, 1, 10, 10, 0))
             Dim item As ToolStripMenuItem = OpenMenus().Single().Items.OfType(Of ToolStripMenuItem).First(Function(i) i.Text = "X-Sections")
             Assert.True(item.Checked)
             item.PerformClick()

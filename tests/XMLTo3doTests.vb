@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Reflection
 Imports System.Xml
 Imports Xunit
 Imports XMLTo3do
@@ -65,10 +64,6 @@ Public Class XMLTo3doTests
         End Using
     End Sub
 
-    Private Shared Sub DoubleClick(ByVal control As Control)
-        GetType(Control).GetMethod("OnDoubleClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(control, New Object() {EventArgs.Empty})
-    End Sub
-
     <Fact>
     Public Sub OpenEditAndSaveWritesTheEditToTheFile()
         Dim file As String = MakeModel("model.xml")
@@ -83,7 +78,7 @@ Public Class XMLTo3doTests
                                   CType(f, frmEditValue).tbValue.Text = "rear"
                                   CType(f, frmEditValue).btnOK.PerformClick()
                               End Sub)
-            DoubleClick(window.lv1)
+            Raise(window.lv1, "OnDoubleClick", EventArgs.Empty)
         End Using
         window.FileSave.PerformClick()
 
@@ -124,7 +119,6 @@ Public Class XMLTo3doTests
         SaveSetting("Talrerix", "settings", "xmlFilePath", Path.Combine(dir, "other.xml"))
         OpenModel(file)
         Dim shown As New List(Of String)
-        Dim compile As MethodInfo = GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance)
         For Each save As String In New String() {tdoFile, Nothing}
             Using New ModalDriver(Sub(f)
                                       If TypeOf f Is frmTalrerix Then
@@ -137,7 +131,7 @@ Public Class XMLTo3doTests
                                       End If
                                       ModalDriver.Close(f)
                                   End Sub)
-                compile.Invoke(window.ToolBar1, New Object() {New ToolBarButtonClickEventArgs(window.tbbCompile)})
+                Raise(window.ToolBar1, "OnButtonClick", New ToolBarButtonClickEventArgs(window.tbbCompile))
             End Using
         Next
 
@@ -176,8 +170,7 @@ Public Class XMLTo3doTests
     ''' <summary>Opens the tree's context menu on the node, as a right-click does, and returns the item named, or Nothing where it isn't offered.</summary>
     Private Function MenuItem(ByVal node As TreeNode, ByVal text As String) As MenuItem
         window.tv1.SelectedNode = node
-        GetType(ContextMenu).GetField("src_control", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(window.ContextMenu1, window.tv1)
-        GetType(ContextMenu).GetMethod("OnPopup", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(window.ContextMenu1, New Object() {EventArgs.Empty})
+        PopUp(window.ContextMenu1, window.tv1)
         Return window.ContextMenu1.MenuItems.Cast(Of MenuItem).SingleOrDefault(Function(m) m.Text = text)
     End Function
 
@@ -211,7 +204,7 @@ Public Class XMLTo3doTests
                                             End If
                                             ModalDriver.Close(f)
                                         End Sub)
-            GetType(ToolBar).GetMethod("OnButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(window.ToolBar1, New Object() {New ToolBarButtonClickEventArgs(window.tbbCompile)})
+            Raise(window.ToolBar1, "OnButtonClick", New ToolBarButtonClickEventArgs(window.tbbCompile))
             Return driver.Texts.Skip(1).ToArray()
         End Using
     End Function
@@ -222,7 +215,7 @@ Public Class XMLTo3doTests
                                   CType(f, frmEditValue).tbValue.Text = value
                                   CType(f, frmEditValue).btnOK.PerformClick()
                               End Sub)
-            DoubleClick(window.lv1)
+            Raise(window.lv1, "OnDoubleClick", EventArgs.Empty)
         End Using
     End Sub
 

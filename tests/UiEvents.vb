@@ -1,0 +1,19 @@
+Imports System.Reflection
+
+' What a user's click or key does to a control, for events that WinForms only raises from input.
+Public Module UiEvents
+
+    ' Calls the control's protected On<Event> method with the event's arguments, as the input would.
+    Public Sub Raise(ByVal c As Object, ByVal method As String, ByVal e As EventArgs)
+        c.GetType().GetMethod(method, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
+    End Sub
+
+    ' What a right click on a control with a context menu does before the menu shows: the menu
+    ' learns its source control and raises Popup. Mono then keeps the open menu in a message loop
+    ' of its own that a test can't reach, so the test clicks the item itself.
+    Public Sub PopUp(ByVal menu As ContextMenu, ByVal c As Control)
+        GetType(ContextMenu).GetField("src_control", BindingFlags.NonPublic Or BindingFlags.Instance).SetValue(menu, c)
+        Raise(menu, "OnPopup", EventArgs.Empty)
+    End Sub
+
+End Module
