@@ -51,19 +51,9 @@ Public Class CL4SectionEditorsTests
         Return ed.Controls.OfType(Of Panel).SelectMany(Function(p) p.Controls.OfType(Of T)).Single()
     End Function
 
-    ''' <summary>
-    ''' Selects the row of the property list and double-clicks it; the frmEditValue dialog that
-    ''' opens gets the value and OK. Any other modal window (an error message) is closed.
-    ''' </summary>
+    ' Edits the property list's row of that name in frmEditValue.
     Private Shared Sub EditRow(ByVal lv As ListView, ByVal row As String, ByVal value As String)
-        lv.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = row).Selected = True
-        Using New ModalDriver(Sub(m)
-                                  Dim edit As CL4StdPlugIns.frmEditValue = m
-                                  edit.tbValue.Text = value
-                                  edit.btnOK.PerformClick()
-                              End Sub)
-            Raise(lv, "OnDoubleClick", EventArgs.Empty)
-        End Using
+        UiEvents.EditRow(lv, lv.Items.Cast(Of ListViewItem).Single(Function(i) i.Text = row), value)
     End Sub
 
     Private Function Saved(ByVal xpath As String) As String

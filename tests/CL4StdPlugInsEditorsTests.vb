@@ -59,14 +59,7 @@ Public Class CL4StdPlugInsEditorsTests
             ed.tvX.SelectedNode = ed.tvX.Nodes(0).Nodes(0)
             ' Segment 1's section beside the previous (2, wrapping round) and the next segment's.
             Assert.Equal({"End Lat:", "-10", "-20", "-20"}, ed.LVX.Items(1).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))
-            ed.LVX.Items(1).Selected = True
-            Using New ModalDriver(Sub(m)
-                                      Dim edit As CL4StdPlugIns.frmEditValue = m
-                                      edit.tbValue.Text = "-12"
-                                      edit.btnOK.PerformClick()
-                                  End Sub)
-                Raise(ed.LVX, "OnDoubleClick", EventArgs.Empty)
-            End Using
+            EditRow(ed.LVX, ed.LVX.Items(1), "-12")
             Assert.Equal("-12", ed.LVX.Items(1).SubItems(1).Text)
             Assert.Equal("-12", Values(doc.segments(1).GetXMLNode(), "X_SectionDescriptor")(3))
         End Using

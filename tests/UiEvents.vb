@@ -16,4 +16,16 @@ Public Module UiEvents
         Raise(menu, "OnPopup", EventArgs.Empty)
     End Sub
 
+    ' Double-clicks a row of a property list; the frmEditValue dialog that opens (002's, or the
+    ' copy built into XMLTo3do) gets the value and OK. Any other modal window is closed.
+    Public Sub EditRow(ByVal lv As ListView, ByVal row As ListViewItem, ByVal value As String)
+        row.Selected = True
+        Using New ModalDriver(Sub(edit)
+                                  edit.Controls("tbValue").Text = value
+                                  CType(edit.Controls("btnOK"), Button).PerformClick()
+                              End Sub)
+            Raise(lv, "OnDoubleClick", EventArgs.Empty)
+        End Using
+    End Sub
+
 End Module

@@ -73,13 +73,7 @@ Public Class XMLTo3doTests
         window.tv1.SelectedNode = group.Nodes(1)
         Assert.Equal("right", window.lv1.Items(0).SubItems(1).Text)
 
-        window.lv1.Items(0).Selected = True
-        Using New ModalDriver(Sub(f)
-                                  CType(f, frmEditValue).tbValue.Text = "rear"
-                                  CType(f, frmEditValue).btnOK.PerformClick()
-                              End Sub)
-            Raise(window.lv1, "OnDoubleClick", EventArgs.Empty)
-        End Using
+        EditProperty(0, "rear")
         window.FileSave.PerformClick()
 
         Assert.Equal("rear", window.lv1.Items(0).SubItems(1).Text)
@@ -210,13 +204,7 @@ Public Class XMLTo3doTests
     End Function
 
     Private Sub EditProperty(ByVal row As Integer, ByVal value As String)
-        window.lv1.Items(row).Selected = True
-        Using New ModalDriver(Sub(f)
-                                  CType(f, frmEditValue).tbValue.Text = value
-                                  CType(f, frmEditValue).btnOK.PerformClick()
-                              End Sub)
-            Raise(window.lv1, "OnDoubleClick", EventArgs.Empty)
-        End Using
+        EditRow(window.lv1, window.lv1.Items(row), value)
     End Sub
 
     <Fact>
