@@ -211,4 +211,45 @@ Public Class CL4LibModelTests
         Assert.Equal(expected, File.ReadAllBytes(Path.Combine(dir, "race.lp")))
     End Sub
 
+    ''' <summary>
+    ''' Imports a telemetry file of the given samples (distance, lat offset) into an empty AI line and
+    ''' returns its records as the AI-line tree lists them.
+    ''' </summary>
+    Private Function ImportTel(ByVal lapLength As Double, ByVal interpol As Boolean, ByVal ParamArray samples() As Integer) As LPRec()
+        CenteLine.setTrackDir(dir)
+        Dim doc As ClTrkDocument = NewTrack(dir, 2)
+        File.WriteAllBytes(Path.Combine(dir, "race.lp"), New Byte(7) {})
+        Dim tel As New List(Of String) From {"telemetry", "dlong,latoffset,,,,,yaw,speed,,latspeed"}
+        For i As Integer = 0 To samples.Length - 1 Step 2
+            tel.Add(samples(i) & "," & samples(i + 1) & ",0,0,0,0,0,0,0,0")
+        Next
+        File.WriteAllLines(Path.Combine(dir, "lap.txt"), tel)
+        Dim lp As New LPFile("race.lp", doc.segments, doc.segCount)
+        lp.ImportTel(Path.Combine(dir, "lap.txt"), True, True, True, True, lapLength, interpol)
+        Dim root As New TreeNode
+        lp.LoadTreeView(root)
+        Return root.Nodes(0).Nodes.Cast(Of TreeNode).Select(Function(n) CType(n.Tag, LPRec)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub TelemetryWithoutInterpolationGivesOneRecordEachSample()
+        ' a 12 m lap gives 4 records of 3 m when interpolated; here 6 samples 2 m apart
+        Dim recs() As LPRec = ImportTel(12, False, 0, 1, 2, 2, 4, 3, 6, 4, 8, 5, 10, 6)
+        Assert.Equal(6, recs.Length)
+        Assert.Equal(6.0, CDbl(recs(5).getLatoffset))
+        Assert.Equal(2.0, CDbl(recs(5).getLength))
+    End Sub
+
+    <Fact>
+    Public Sub TelemetryInterpolatesEveryRecordBetweenItsSamples()
+        ' records every 3 m of a 30 m lap: the first at the first sample, the 8th between the last two
+        Using closer As New ModalDriver
+            Dim recs() As LPRec = ImportTel(30, True, 3, 1, 9, 2, 15, 3, 21, 4, 27, 5)
+            Assert.Empty(closer.Texts)
+            Assert.Equal(10, recs.Length)
+            Assert.Equal(1.0, CDbl(recs(0).getLatoffset))
+            Assert.Equal(4.5, CDbl(recs(7).getLatoffset), 4)
+        End Using
+    End Sub
+
 End Class

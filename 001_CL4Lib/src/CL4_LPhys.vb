@@ -277,6 +277,7 @@ Public Class LPFile
         milptel.Close()
 
         milp = New LPTelInterPol(midata, mirecnum, milplen)
+        If _interpol = False Then nRecLen = mirecnum
         ReDim Preserve lpRecs(nRecLen)
         If _interpol = True Then
             reclen = milplen / nRecLen

@@ -42,13 +42,13 @@ Public Class LPTelInterPol
 		Dim dif As Single
 		Dim perdif As Single
 
-		For i = 0 To reccount - 2
+		For i = 0 To reccount - 1
 			prevdlong = CSng(recs(i).getDlong())
 			If prevdlong >= curdlong Then
-				' The position must lie beyond the first record, since the record before the match
-				' is used.
-				prevrec = recs(i - 1)
-				prevdlong = CSng(recs(i - 1).getDlong())
+				' At or before the first record, the span wraps back from the last record, moved back
+				' by trkLen.
+				prevrec = recs((i + reccount - 1) Mod reccount)
+				prevdlong = CSng(prevrec.getDlong() - IIf(i = 0, trkLen, 0))
 				Exit For
 			End If
 		Next
@@ -68,8 +68,6 @@ Public Class LPTelInterPol
 			nextdlong = CSng(nextrec.getDlong() + trkLen)
 
 		End If
-		' prevrec stays Nothing when only the last record is at or past the position; the position
-		' then does not advance.
 		If prevrec Is Nothing Or nextrec Is Nothing Then
 			MsgBox("Error Interpolating")
 			Exit Sub
