@@ -83,12 +83,35 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
+    Public Sub AModelWithEmptyTextureSlotsIsSavedWithThem()
+        Dim file As String = MakeModel("model.xml", System.Text.RegularExpressions.Regex.Replace(Shape("left"), "<TextureDescriptor.*?</TextureDescriptor>", "<TextureDescriptor>[Empty texture]</TextureDescriptor>"))
+        OpenModel(file)
+        window.tv1.SelectedNode = Group().Nodes(0)
+        EditProperty(0, "rear")
+
+        Dim doc As XmlDocument = Saved(file)
+        Assert.Equal(New String() {"rear"}, Texts(doc, "//ShapeDescriptor/headname"))
+        Assert.Equal(Enumerable.Repeat("[Empty texture]", 7).ToArray(), Texts(doc, "//TextureDescriptor"))
+    End Sub
+
+    <Fact>
     Public Sub TheStatusBarShowsTheHintOfTheSelectedProperty()
         OpenModel(MakeModel("model.xml"))
         window.tv1.SelectedNode = Group().Nodes(0)
         window.lv1.Items(0).Focused = True
         window.lv1.Items(0).Selected = True
         Assert.Equal("Hint headname: name of the shape.", window.SbHint.Text)
+    End Sub
+
+    <Fact>
+    Public Sub AVertexListRowShowsAnEmptyHint()
+        OpenModel(MakeModel("model.xml", Shape("plain") & Shape("car", verts:=MorphVerts())))
+        For Each shape As TreeNode In Group().Nodes
+            window.tv1.SelectedNode = shape.Nodes(1).Nodes(0)
+            window.lv1.Items(0).Focused = True
+            window.lv1.Items(0).Selected = True
+            Assert.Equal("", window.SbHint.Text)
+        Next
     End Sub
 
     <Fact>
@@ -134,6 +157,18 @@ Public Class XMLTo3doTests
         ' Object 1, class 2, then the class name "GroupDescriptor" with its length and terminator.
         Assert.Equal(New Integer() {1, 2, 16}, Enumerable.Range(0, 3).Select(Function(i) BitConverter.ToInt32(bytes, i * 4)).ToArray())
         Assert.Equal("GroupDescriptor", System.Text.Encoding.ASCII.GetString(bytes, 12, 15))
+    End Sub
+
+    <Fact>
+    Public Sub CompileDisposesItsDialogWhenClosed()
+        Dim dialog As Form = Nothing
+        Using New ModalDriver(Sub(f)
+                                  dialog = f
+                                  ModalDriver.Close(f)
+                              End Sub)
+            Raise(window.ToolBar1, "OnButtonClick", New ToolBarButtonClickEventArgs(window.tbbCompile))
+            Assert.True(dialog.IsDisposed)
+        End Using
     End Sub
 
     <Fact>
@@ -240,6 +275,16 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
+    Public Sub DeleteOnTheRootLeavesTheTree()
+        OpenModel(MakeModel("model.xml"))
+        Using driver As New ModalDriver()
+            MenuItem(window.tv1.Nodes(0), "Delete").PerformClick()
+            Assert.Equal(New String() {"Can't delete tdo."}, driver.Texts.ToArray())
+        End Using
+        Assert.Equal(New String() {"Group"}, Labels(window.tv1.Nodes(0)))
+    End Sub
+
+    <Fact>
     Public Sub MoveUpAndDownReorderTheShapes()
         Dim file As String = MakeModel("model.xml", Shape("a") & Shape("b") & Shape("c"))
         OpenModel(file)
@@ -248,6 +293,27 @@ Public Class XMLTo3doTests
         MenuItem(Group().Nodes(0), "Move Down").PerformClick()
         Assert.Equal(New String() {"c", "a", "b"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
         Assert.Equal(New String() {"done"}, CompileSaved(file))
+    End Sub
+
+    <Fact>
+    Public Sub MoveUpMovesAPointLight()
+        Dim file As String = MakeModel("model.xml", Shape("plain") & "<PointLightingDescriptor ref=""6""><child>" & Shape("lamp") & "</child></PointLightingDescriptor>")
+        OpenModel(file)
+        MenuItem(Group().Nodes(1), "Move Up").PerformClick()
+
+        Assert.Equal(New String() {"PointLight", "Shape"}, Labels(Group()))
+        Assert.Equal(New String() {"lamp", "plain"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+    End Sub
+
+    <Fact>
+    Public Sub AnEditOfTheNeighbourAfterAMoveIsSaved()
+        Dim file As String = MakeModel("model.xml")
+        OpenModel(file)
+        MenuItem(Group().Nodes(0), "Move Down").PerformClick()
+        window.tv1.SelectedNode = Group().Nodes(0)
+        EditProperty(0, "rear")
+
+        Assert.Equal(New String() {"rear", "left"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
     End Sub
 
     <Fact>
@@ -299,13 +365,17 @@ Public Class XMLTo3doTests
         Assert.Contains("TextureFilename {" & vbLf & """a.bmp"";", x.Replace(vbCr, ""))
     End Sub
 
-    <Fact>
-    Public Sub DamageTogglesMoveTheMorphedVertices()
-        Dim morph As String = "<RegionMorphVertexListDescriptor ref=""0""><headname>morph</headname><version>1</version><unk_1>0</unk_1>" & TriangleVerts() & _
+    ''' <summary>A region-morph vertex list: the triangle, with rend_damage at 24 moving vertex 1 by 5 along x.</summary>
+    Private Shared Function MorphVerts() As String
+        Return "<RegionMorphVertexListDescriptor ref=""0""><headname>morph</headname><version>1</version><unk_1>0</unk_1>" & TriangleVerts() & _
             "<variable_count>1</variable_count><variable><name>rend_damage</name><unk_1>0</unk_1><value>24</value><vert_offset_count>1</vert_offset_count>" & _
             "<morphedvert_x>5</morphedvert_x><morphedvert_y>0</morphedvert_y><morphedvert_z>0</morphedvert_z><morphednorm_x>0</morphednorm_x>" & _
             "<morphednorm_y>0</morphednorm_y><morphednorm_z>0</morphednorm_z><morphedvert_index>1</morphedvert_index></variable></RegionMorphVertexListDescriptor>"
-        OpenModel(MakeModel("model.xml", Shape("car", verts:=morph)))
+    End Function
+
+    <Fact>
+    Public Sub DamageTogglesMoveTheMorphedVertices()
+        OpenModel(MakeModel("model.xml", Shape("car", verts:=MorphVerts())))
         window.tv1.SelectedNode = Group().Nodes(0)
         window.rend_damage.PerformClick()
         window.damage_24.PerformClick()

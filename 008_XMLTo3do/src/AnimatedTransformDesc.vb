@@ -416,31 +416,25 @@ Public Class AnimatedTransformDesc
     End Function
 
     ''' <summary>
-    ''' This swaps places with the previous sibling by removing it and re-inserting a copy after
-    ''' this element. Only the XML order changes; the tree and the parent's children array are not
-    ''' touched. On the first sibling nothing happens.
+    ''' This swaps places with the previous sibling by moving it after this element. Only the XML
+    ''' order changes; the tree and the parent's children array are not touched. On the first
+    ''' sibling nothing happens.
     ''' </summary>
     Public Sub MoveUp()
-        Dim clone As Xml.XmlNode
         Dim prevxmlnode As Xml.XmlNode = xmlnode.PreviousSibling
         If prevxmlnode Is Nothing Then Exit Sub
-        clone = prevxmlnode.Clone
-        xmlnode.ParentNode.RemoveChild(prevxmlnode)
-        xmlnode.ParentNode.InsertAfter(clone, xmlnode)
+        xmlnode.ParentNode.InsertAfter(prevxmlnode, xmlnode)
 
     End Sub
 
     ''' <summary>
-    ''' This mirrors MoveUp: the next sibling is re-inserted as a copy before this element.
+    ''' This mirrors MoveUp: the next sibling is moved before this element.
     ''' </summary>
     Public Sub MoveDn()
-        Dim clone As Xml.XmlNode
         Dim nextxmlnode As Xml.XmlNode = xmlnode.NextSibling
 
         If nextxmlnode Is Nothing Then Exit Sub
-        clone = nextxmlnode.Clone
-        xmlnode.ParentNode.RemoveChild(nextxmlnode)
-        xmlnode.ParentNode.InsertBefore(clone, xmlnode)
+        xmlnode.ParentNode.InsertBefore(nextxmlnode, xmlnode)
 
     End Sub
 

@@ -93,19 +93,14 @@ Public Class EmptyDesc
     Public Sub MoveUp()
         Dim tempNode As XmlNode = xmlnode.PreviousSibling
         If Not tempNode Is Nothing Then
-            ' The neighbour moves as a copy while this entry's node stays the same object, so the
-            ' tree tag and xmlRef still point at it.
-            Dim clone As XmlNode = tempNode.Clone
-            xmlnode.ParentNode.RemoveChild(tempNode)
-            xmlnode.ParentNode.InsertAfter(clone, xmlnode)
+            ' The neighbour itself moves, so both entries keep the nodes that are in the document.
+            xmlnode.ParentNode.InsertAfter(tempNode, xmlnode)
         End If
     End Sub
     Public Sub MoveDn()
         Dim tempNode As XmlNode = xmlnode.NextSibling
         If Not tempNode Is Nothing Then
-            Dim clone As XmlNode = tempNode.Clone
-            xmlnode.ParentNode.RemoveChild(tempNode)
-            xmlnode.ParentNode.InsertBefore(clone, xmlnode)
+            xmlnode.ParentNode.InsertBefore(tempNode, xmlnode)
         End If
     End Sub
     Public Sub LinkRefresh(ByVal _load As Boolean)

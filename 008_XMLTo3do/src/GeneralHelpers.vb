@@ -160,9 +160,7 @@ Public Class BillBoardDesc
         End If
     End Function
     ''' <summary>
-    ''' Moves this node up one place by taking the previous sibling out and putting a deep copy of
-    ''' it after this node. Any object still holding the old sibling node no longer points at the
-    ''' node in the document.
+    ''' Moves this node up one place by moving the previous sibling after this node.
     ''' </summary>
     Public Sub MoveUp()
 
@@ -170,14 +168,11 @@ Public Class BillBoardDesc
         Dim xsibup As Xml.XmlNode = xmlnode.PreviousSibling()
 
         If Not xsibup Is Nothing Then
-            Dim newNode As Xml.XmlNode = xsibup.Clone()
-            xmlnode.ParentNode.RemoveChild(xsibup)
-            xmlnode.ParentNode.InsertAfter(newNode, xmlnode)
+            xmlnode.ParentNode.InsertAfter(xsibup, xmlnode)
         End If
     End Sub
     ''' <summary>
-    ''' Mirror of MoveUp: a copy of the next sibling is put before this node, moving this node down
-    ''' one place.
+    ''' Mirror of MoveUp: the next sibling is put before this node, moving this node down one place.
     ''' </summary>
     Public Sub MoveDn()
 
@@ -185,9 +180,7 @@ Public Class BillBoardDesc
         Dim xsibdn As Xml.XmlNode = xmlnode.NextSibling()
 
         If Not xsibdn Is Nothing Then
-            Dim newNode As Xml.XmlNode = xsibdn.Clone()
-            xmlnode.ParentNode.RemoveChild(xsibdn)
-            xmlnode.ParentNode.InsertBefore(newNode, xmlnode)
+            xmlnode.ParentNode.InsertBefore(xsibdn, xmlnode)
         End If
 
     End Sub

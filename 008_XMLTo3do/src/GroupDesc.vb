@@ -392,31 +392,24 @@ Public Class GroupDesc
     End Sub
 
     ''' <summary>
-    ''' Swaps with the previous sibling by removing it and inserting a clone after this node. The
-    ''' children array order is not changed, and a descriptor holding the old sibling node keeps the
-    ''' detached original.
+    ''' Swaps with the previous sibling by moving it after this node. The children array order is
+    ''' not changed.
     ''' </summary>
     Public Sub MoveUp()
-        Dim newNode As XmlNode
         Dim n As XmlNode
         n = xmlNode.PreviousSibling
         If n Is Nothing Then Exit Sub
-        newNode = n.Clone()
-        xmlNode.ParentNode.RemoveChild(n)
-        xmlNode.ParentNode.InsertAfter(newNode, xmlNode)
+        xmlNode.ParentNode.InsertAfter(n, xmlNode)
     End Sub
 
     ''' <summary>
-    ''' Mirror of MoveUp: the next sibling's clone goes before this node.
+    ''' Mirror of MoveUp: the next sibling goes before this node.
     ''' </summary>
     Public Sub MoveDn()
-        Dim newNode As XmlNode
         Dim n As XmlNode
         n = xmlNode.NextSibling
         If n Is Nothing Then Exit Sub
-        newNode = n.Clone()
-        xmlNode.ParentNode.RemoveChild(n)
-        xmlNode.ParentNode.InsertBefore(newNode, xmlNode)
+        xmlNode.ParentNode.InsertBefore(n, xmlNode)
     End Sub
 
     ''' <summary>

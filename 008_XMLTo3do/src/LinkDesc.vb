@@ -124,23 +124,17 @@ Public Class LinkDesc
     End Sub
 
     Public Sub MoveUp()
-        Dim newNode As XmlNode
         Dim n As XmlNode
         n = xmlnode.PreviousSibling
         If n Is Nothing Then Exit Sub
-        newNode = n.Clone()
-        xmlnode.ParentNode.RemoveChild(n)
-        xmlnode.ParentNode.InsertAfter(newNode, xmlnode)
+        xmlnode.ParentNode.InsertAfter(n, xmlnode)
     End Sub
 
     Public Sub MoveDn()
-        Dim newNode As XmlNode
         Dim n As XmlNode
         n = xmlnode.NextSibling
         If n Is Nothing Then Exit Sub
-        newNode = n.Clone()
-        xmlnode.ParentNode.RemoveChild(n)
-        xmlnode.ParentNode.InsertBefore(newNode, xmlnode)
+        xmlnode.ParentNode.InsertBefore(n, xmlnode)
     End Sub
 
     Public Function CanPaste(ByVal _pasteNode As TreeNode) As Boolean

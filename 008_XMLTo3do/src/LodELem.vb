@@ -85,30 +85,24 @@ Public Class LodElem
     End Sub
 
     Public Sub MoveUp()
-        Dim preNode, newNode As XmlNode
+        Dim preNode As XmlNode
 
         preNode = xmlNode.PreviousSibling
         If Not preNode Is Nothing Then
 
-            ' The sibling is reinserted as a copy after this node, so this node moves up one place
-            ' and any reference to the old sibling node now points at a detached node.
-            newNode = preNode.Clone
-            xmlNode.ParentNode.RemoveChild(preNode)
-            xmlNode.ParentNode.InsertAfter(newNode, xmlNode)
+            ' The sibling is moved after this node, so this node moves up one place.
+            xmlNode.ParentNode.InsertAfter(preNode, xmlNode)
 
         End If
     End Sub
     Public Sub MoveDn()
-        Dim nxtNode, newNode As XmlNode
+        Dim nxtNode As XmlNode
 
         nxtNode = xmlNode.NextSibling
 
         If Not nxtNode Is Nothing Then
-            ' Same swap mirrored: a copy of the next sibling goes before this node.
-            newNode = nxtNode.Clone
-
-            xmlNode.ParentNode.RemoveChild(nxtNode)
-            xmlNode.ParentNode.InsertBefore(newNode, xmlNode)
+            ' Same swap mirrored: the next sibling goes before this node.
+            xmlNode.ParentNode.InsertBefore(nxtNode, xmlNode)
 
         End If
     End Sub

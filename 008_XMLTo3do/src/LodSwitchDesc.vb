@@ -499,22 +499,16 @@ Public Class LodSwitchDesc
 	''' </summary>
 	Public Sub MoveUp()
 		Dim sibling As Xml.XmlNode
-		Dim sibclone As Xml.XmlNode
 		sibling = xmlNode.PreviousSibling
 		If Not sibling Is Nothing Then
-			sibclone = sibling.Clone
-			xmlNode.ParentNode.RemoveChild(sibling)
-			xmlNode.ParentNode.InsertAfter(sibclone, xmlNode)
+			xmlNode.ParentNode.InsertAfter(sibling, xmlNode)
 		End If
 	End Sub
 	Public Sub MoveDn()
 		Dim sibling As Xml.XmlNode
-		Dim sibclone As Xml.XmlNode
 		sibling = xmlNode.NextSibling
 		If Not sibling Is Nothing Then
-			sibclone = sibling.Clone
-			xmlNode.ParentNode.RemoveChild(sibling)
-			xmlNode.ParentNode.InsertBefore(sibclone, xmlNode)
+			xmlNode.ParentNode.InsertBefore(sibling, xmlNode)
 		End If
 	End Sub
 	Public Sub LinkRefresh(ByVal _load As Boolean)

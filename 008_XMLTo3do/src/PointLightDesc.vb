@@ -205,6 +205,14 @@ Public Class PointLightDesc
         xmlnode.ParentNode.RemoveChild(xmlnode)
     End Sub
 
+    Public Sub MoveUp()
+        utils.MoveNode(xmlnode, True)
+    End Sub
+
+    Public Sub MoveDn()
+        utils.MoveNode(xmlnode, False)
+    End Sub
+
     Public Sub LinkRefresh(ByVal _load As Boolean)
         For i As Integer = 0 To childcnt - 1
             children(i).LinkRefresh(_load)

@@ -194,26 +194,19 @@ Public Class PortalDesc
     End Function
 
     ''' <summary>
-    ''' The neighbour is moved, not this node, so xmlnode stays attached. The sibling is reinserted
-    ''' as a copy and the original sibling node is removed.
+    ''' The neighbour is moved, not this node, so xmlnode stays attached.
     ''' </summary>
     Public Sub MoveUp()
         Dim prevNode As System.Xml.XmlNode = xmlnode.PreviousSibling
-        Dim newNode As System.Xml.XmlNode
         If Not prevNode Is Nothing Then
-            newNode = prevNode.Clone()
-            xmlnode.ParentNode.RemoveChild(prevNode)
-            xmlnode.ParentNode.InsertAfter(newNode, xmlnode)
+            xmlnode.ParentNode.InsertAfter(prevNode, xmlnode)
         End If
     End Sub
 
     Public Sub MoveDn()
         Dim followNode As System.Xml.XmlNode = xmlnode.NextSibling
-        Dim newNode As System.Xml.XmlNode
         If Not followNode Is Nothing Then
-            newNode = followNode.Clone()
-            xmlnode.ParentNode.RemoveChild(followNode)
-            xmlnode.ParentNode.InsertBefore(newNode, xmlnode)
+            xmlnode.ParentNode.InsertBefore(followNode, xmlnode)
         End If
     End Sub
 

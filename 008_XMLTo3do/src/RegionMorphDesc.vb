@@ -217,6 +217,10 @@ Public Class RegionMorphDesc
 
     End Sub
 
+    Public Function SetHint(ByVal _prop As String) As String
+        Return ""
+    End Function
+
     Public Sub Save()
 
     End Sub

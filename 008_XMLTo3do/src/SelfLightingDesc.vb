@@ -405,35 +405,26 @@ Public Class SelfLightingDesc
     End Function
 
     ''' <summary>
-    ''' This node swaps places with its previous sibling. The sibling is removed, and a deep clone
-    ''' of it is put back after this node. Because this node itself is never detached, xmlnode stays
-    ''' in the document.
+    ''' This node swaps places with its previous sibling, which is moved after this node.
     ''' </summary>
     Public Sub MoveUp()
-        Dim curNode As Xml.XmlNode
         Dim prevNode As Xml.XmlNode
 
         prevNode = xmlnode.PreviousSibling
         If Not prevNode Is Nothing Then
-            curNode = prevNode.Clone
-
-            xmlnode.ParentNode.RemoveChild(prevNode)
-            xmlnode.ParentNode.InsertAfter(curNode, xmlnode)
+            xmlnode.ParentNode.InsertAfter(prevNode, xmlnode)
         End If
     End Sub
 
     ''' <summary>
-    ''' Mirror of MoveUp. A deep clone of the next sibling is placed before this node.
+    ''' Mirror of MoveUp. The next sibling is moved before this node.
     ''' </summary>
     Public Sub MoveDn()
-        Dim curNode As Xml.XmlNode
         Dim nextNode As Xml.XmlNode
 
         nextNode = xmlnode.NextSibling
         If Not nextNode Is Nothing Then
-            curNode = nextNode.Clone
-            xmlnode.ParentNode.RemoveChild(nextNode)
-            xmlnode.ParentNode.InsertBefore(curNode, xmlnode)
+            xmlnode.ParentNode.InsertBefore(nextNode, xmlnode)
         End If
     End Sub
 

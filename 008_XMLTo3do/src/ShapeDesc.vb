@@ -147,7 +147,7 @@ Public Class ShapeDesc
     End Sub
 
     ''' <summary>
-    ''' Swaps with the previous sibling by putting a clone of it after this node.
+    ''' Swaps with the previous sibling by moving it after this node.
     ''' </summary>
     Public Sub MoveUp()
         utils.MoveNode(xmlNode, True)

@@ -61,7 +61,7 @@ Public Class StateElem
     End Sub
 
     ''' <summary>
-    ''' Swaps with the previous state by putting a copy of it after this one.
+    ''' Swaps with the previous state by moving it after this one.
     ''' </summary>
     Public Sub MoveUp()
         utils.MoveNode(xmlNode, True)

@@ -449,32 +449,26 @@ Public Class StateSwitchDesc
         End If
     End Function
     ''' <summary>
-    ''' Swaps this node with its previous sibling by reinserting a copy of that sibling after it.
+    ''' Swaps this node with its previous sibling by moving that sibling after it.
     ''' Only the XML order changes; arrays and tree nodes are untouched.
     ''' </summary>
     Public Sub MoveUp()
         Dim prevxmlNode As Xml.XmlNode
-        Dim tmpxmlNode As Xml.XmlNode
 
         prevxmlNode = xmlNode.PreviousSibling
         If Not prevxmlNode Is Nothing Then
-            tmpxmlNode = prevxmlNode.Clone
-            xmlNode.ParentNode.RemoveChild(prevxmlNode)
-            xmlNode.ParentNode.InsertAfter(tmpxmlNode, xmlNode)
+            xmlNode.ParentNode.InsertAfter(prevxmlNode, xmlNode)
         End If
     End Sub
     ''' <summary>
-    ''' Mirror of MoveUp: a copy of the next sibling is reinserted before this node.
+    ''' Mirror of MoveUp: the next sibling is moved before this node.
     ''' </summary>
     Public Sub MoveDn()
         Dim nextxmlnode As Xml.XmlNode
-        Dim tmpxmlNode As Xml.XmlNode
 
         nextxmlnode = xmlNode.NextSibling
         If Not nextxmlnode Is Nothing Then
-            tmpxmlNode = nextxmlnode.Clone
-            xmlNode.ParentNode.RemoveChild(nextxmlnode)
-            xmlNode.ParentNode.InsertBefore(tmpxmlNode, xmlNode)
+            xmlNode.ParentNode.InsertBefore(nextxmlnode, xmlNode)
         End If
     End Sub
 

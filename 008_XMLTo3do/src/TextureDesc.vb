@@ -160,6 +160,8 @@ Public Class TextureDesc
 
         Dim n As Xml.XmlNode
 
+        ' An empty slot holds only its text, so it is left as it was.
+        If empty Then Exit Sub
         n = xmlnode.FirstChild
         utils.SetValue(n, headname)
 

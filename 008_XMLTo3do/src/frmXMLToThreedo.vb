@@ -941,9 +941,9 @@ Public Class frmXMLToThreedo
         If Not curNode.Tag Is Nothing Then
             _object = curNode.Tag
             bDirty = True
-            ' The XML is removed first, then the tree node.
+            ' The XML is removed first, then the tree node; the root refuses and stays.
             _object.del()
-            curNode.Remove()
+            If Not TypeOf _object Is tdo Then curNode.Remove()
         End If
     End Sub
 
@@ -1238,6 +1238,7 @@ Public Class frmXMLToThreedo
 
         ' The output name is kept for the next compile, whichever way the dialog was closed.
         tdofilename = form.txtSaveFile.Text
+        form.Dispose()
     End Sub
     Private Sub mnuExportX_Click(ByVal sender As Object, ByVal e As System.EventArgs)
         ' output to DirectX .x format

@@ -272,18 +272,17 @@ Module utils
     End Function
 
     ''' <summary>
-    ''' Moves node one place up or down among its siblings by putting a copy of that sibling on its
+    ''' Moves node one place up or down among its siblings by putting that sibling itself on its
     ''' other side, as the descriptors' MoveUp and MoveDn do. At either end nothing changes.
     ''' </summary>
     Public Sub MoveNode(ByVal node As Xml.XmlNode, ByVal up As Boolean)
         Dim sibling As Xml.XmlNode = IIf(up, node.PreviousSibling, node.NextSibling)
         If sibling Is Nothing Then Exit Sub
         If up Then
-            node.ParentNode.InsertAfter(sibling.Clone(), node)
+            node.ParentNode.InsertAfter(sibling, node)
         Else
-            node.ParentNode.InsertBefore(sibling.Clone(), node)
+            node.ParentNode.InsertBefore(sibling, node)
         End If
-        node.ParentNode.RemoveChild(sibling)
     End Sub
 
 End Module

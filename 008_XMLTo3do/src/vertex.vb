@@ -340,6 +340,10 @@ Public Class PlainVertexListDesc
     Public Sub UpdateProp(ByVal _prop As String, ByVal _editValue As String)
     End Sub
 
+    Public Function SetHint(ByVal _prop As String) As String
+        Return ""
+    End Function
+
     Public Sub Save()
         ''not needed
     End Sub
