@@ -35,22 +35,32 @@ Public Class CL4AppTests
         Return CStr(f.lbOutput.Items(f.lbOutput.Items.Count - 1))
     End Function
 
-    <Fact>
-    Public Sub SubMainOffersEveryPlugInUnderItsMenu()
-        Dim menus As New List(Of String), plugs As New List(Of String)
+    ' Starts the editor by Sub Main; the step is done in its message loop, then the window closes.
+    Private Shared Sub InMain(ByVal [step] As Action(Of Mainform))
         Using t As New Timer With {.Interval = 50}
             AddHandler t.Tick, Sub()
                                    t.Stop()
                                    Dim f As Mainform = Application.OpenForms.OfType(Of Mainform).Single()
-                                   For Each item As PluggableMenuItem In PlugInItems(f)
-                                       menus.Add(CType(item.Parent, MenuItem).Text & ":" & item.ClassName & ":" & item.Text)
-                                   Next
-                                   plugs.AddRange(f.splash.lbPlugs.Items.Cast(Of String))
-                                   f.Close()
+                                   Try
+                                       [step](f)
+                                   Finally
+                                       f.Close()
+                                   End Try
                                End Sub
             t.Start()
             Mainform.Main()
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub SubMainOffersEveryPlugInUnderItsMenu()
+        Dim menus As New List(Of String), plugs As New List(Of String)
+        InMain(Sub(f)
+                   For Each item As PluggableMenuItem In PlugInItems(f)
+                       menus.Add(CType(item.Parent, MenuItem).Text & ":" & item.ClassName & ":" & item.Text)
+                   Next
+                   plugs.AddRange(f.splash.lbPlugs.Items.Cast(Of String))
+               End Sub)
         Dim expected As New List(Of String)
         For Each plugInAssembly As Assembly In {GetType(CL4StdPlugIns.OpenTrackXTF).Assembly, GetType(TSOList.TSOList).Assembly}
             For Each c As Type In plugInAssembly.GetExportedTypes()
@@ -129,6 +139,20 @@ Public Class CL4AppTests
             Assert.StartsWith("CL4StdPlugIns.SegmentEdit: ", LastOutput(f))
             Assert.True(f.Visible)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub ErrorInADialogGoesToOutputAndEditorStaysOpen()
+        Dim said As String = Nothing
+        InMain(Sub(f)
+                   ' The dialog of Tools > TrackImageDir, OK clicked with the Undo box empty.
+                   Dim dlg As New CL4StdPlugIns.frmTrackImageDir
+                   dlg.Show(f)
+                   dlg.tbUndoBuffer.Text = ""
+                   PostClick(dlg.Button1)
+                   said = LastOutput(f)
+               End Sub)
+        Assert.Equal("Conversion from string """" to type 'Integer' is not valid.", said)
     End Sub
 
     <Fact>

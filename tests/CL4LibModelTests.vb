@@ -107,11 +107,17 @@ Public Class CL4LibModelTests
 
     <Fact>
     Public Sub RightCurvePlacesTsdAndLpRecordOnTheCurve()
-        Dim doc As ClTrkDocument = NewTrack(dir, 1, TsdXml(HalfRightCurve, 5))
+        ' The TSD's texture road.bmp, black, is in the image folder; the placeholder given is clear,
+        ' so only the texture shows.
+        CenteLine.setImageDir(dir)
         Using img As New Bitmap(2, 2)
             Using g As Graphics = Graphics.FromImage(img)
                 g.Clear(Color.Black)
             End Using
+            img.Save(Path.Combine(dir, "road.bmp"), Imaging.ImageFormat.Bmp)
+        End Using
+        Dim doc As ClTrkDocument = NewTrack(dir, 1, TsdXml(HalfRightCurve, 5))
+        Using img As New Bitmap(2, 2)
             AssertNear(LeftOfRightCurve, MarkCentre(Sub(g) doc.tsds(0).DrawTSD(g, doc.segments, doc.segCount, img)))
         End Using
         Dim rec As New LPRec(0, 0, 5, 0, 0, 0, HalfRightCurve, doc.segments, doc.segCount)

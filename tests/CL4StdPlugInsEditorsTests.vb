@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Xml
 Imports Xunit
 
-' The X-, F-section, wizard, background-image and Draw CL plug-ins, called as the editor's menus call them.
+' The X-, F-section, AI-line, wizard, background-image and Draw CL plug-ins, called as the editor's menus call them.
 Public Class CL4StdPlugInsEditorsTests
     Inherits InTempFolder
 
@@ -74,8 +74,31 @@ Public Class CL4StdPlugInsEditorsTests
             ed.bnSegUp.PerformClick()
             ed.tvF.SelectedNode = ed.tvF.Nodes(0).Nodes(0)
             RightClick(ed.ContextMenu1, ed.tvF, "Link Prev")
-            ' Segment 2's surface now starts where segment 1's ends (-10 + 5).
+            ' Segment 2's surface now starts where segment 1's ends (-10 + 5); the list shows it,
+            ' and a later edit of the surface keeps it.
             Assert.Equal("-5", Values(doc.segments(2).GetXMLNode(), "F_SectionDescriptor")(0))
+            ed.tvF.SelectedNode = ed.tvF.Nodes(0).Nodes(0)
+            Assert.Equal("-5", ed.LVF.Items(0).SubItems(1).Text)
+            ed.LVF.Items(4).Focused = True ' as the click on the row does; the list shows its hint
+            EditRow(ed.LVF, ed.LVF.Items(4), "2")
+            Assert.Equal({"-5", "-15", "0", "3", "2"}, Values(doc.segments(2).GetXMLNode(), "F_SectionDescriptor"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub LpFileOfTooManyRecordsLeavesEditorWorking()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            OpenSections(f, dir)
+            CL4Lib.CenteLine.setTrackDir(dir)
+            File.WriteAllBytes(Path.Combine(dir, "race.lp"), New Byte() {1, 2, 3, 4}.Concat(BitConverter.GetBytes(6000)).ToArray())
+            Call New CL4StdPlugIns.LPEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmLPEdit = Editor(Of CL4StdPlugIns.frmLPEdit)(f)
+            Using closer As New ModalDriver
+                ed.cbRace.Checked = True
+                Assert.Equal({"Error in file"}, closer.Texts)
+            End Using
+            ed.Refresh()
+            Assert.Empty(ed.tvLP.Nodes(0).Nodes.Cast(Of TreeNode).Single().Nodes)
         End Using
     End Sub
 

@@ -16,6 +16,17 @@ Public Module UiEvents
         Raise(menu, "OnPopup", EventArgs.Empty)
     End Sub
 
+    ' A left click on the control as the X server's input brings it: posted to the message loop, which
+    ' runs the control's handler and gives what that throws to Application.ThreadException.
+    Public Sub PostClick(ByVal c As Control)
+        Dim forms As Assembly = GetType(Control).Assembly, msg As Type = forms.GetType("System.Windows.Forms.Msg")
+        Dim post As MethodInfo = forms.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage", BindingFlags.NonPublic Or BindingFlags.Static,
+            Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
+        post.Invoke(Nothing, {c.Handle, [Enum].ToObject(msg, &H201), New IntPtr(1), IntPtr.Zero}) ' WM_LBUTTONDOWN
+        post.Invoke(Nothing, {c.Handle, [Enum].ToObject(msg, &H202), IntPtr.Zero, IntPtr.Zero}) ' WM_LBUTTONUP
+        Application.DoEvents()
+    End Sub
+
     ' Double-clicks a row of a property list; the frmEditValue dialog that opens (002's, or the
     ' copy built into XMLTo3do) gets the value and OK. Any other modal window is closed.
     Public Sub EditRow(ByVal lv As ListView, ByVal row As ListViewItem, ByVal value As String)

@@ -40,9 +40,9 @@ Public Class LPFile
         ver1 = br.ReadBytes(2)
         ver2 = br.ReadBytes(2)
         lpRecCount = br.ReadInt32
-        ' Counts above 5000 are rejected with a message, and the constructor returns before any
-        ' record array is sized or read.
-        If lpRecCount > 5000 Then MsgBox("Error in file") : Exit Sub
+        ' Counts above 5000 are rejected with a message, and the constructor returns with no
+        ' records before any record array is sized or read.
+        If lpRecCount > 5000 Then MsgBox("Error in file") : lpRecCount = 0 : Exit Sub
         ReDim lpRecs(lpRecCount - 1)
 
         For lCounter = 1 To lpRecCount

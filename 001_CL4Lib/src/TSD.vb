@@ -72,7 +72,7 @@ Public Class TSD
         tmpString = tmpString + ".bmp"
         ' A missing or unreadable file is ignored and tsdBMP stays Nothing.
         Try
-            tsdBMP = New System.Drawing.Bitmap(system.Drawing.Image.FromFile(trkDir + "\" + tmpString))
+            tsdBMP = New System.Drawing.Bitmap(system.Drawing.Image.FromFile(IO.Path.Combine(trkDir, tmpString)))
         Catch
 
         End Try

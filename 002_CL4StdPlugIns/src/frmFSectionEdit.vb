@@ -421,9 +421,10 @@ Partial Public Class frmFSectionEdit
         End While
 
         ' The matching surface in the previous segment gives its end value, which is passed into
-        ' this surface's start and saved.
+        ' this surface's start and saved; the tree is reloaded so that its surfaces hold the value.
         srfSurface.getStartLat(lnSurface.getEndLat(999999.99))
         srfSurface.Save()
+        LoadTreeView()
     End Sub
     Private Sub Surface_LnkAft()
         Dim node As Xml.XmlNode = aftSeg.GetXMLNode().FirstChild
@@ -460,6 +461,7 @@ Partial Public Class frmFSectionEdit
         ' next segment.
         srfSurface.getEndLat(lnSurface.getStartLat(999999.99))
         srfSurface.Save()
+        LoadTreeView()
     End Sub
 
     Private Sub Surface_MipStart()

@@ -18,9 +18,15 @@ Public Class Mainform
     Private lastTab As TabPage
     Friend splash As splashThrough
 
+    ''' <summary>
+    ''' An exception that no handler catches in a window's event goes to the output pane, as a
+    ''' plug-in's own errors do, so that the editor stays open.
+    ''' </summary>
     <STAThread()> _
     Public Shared Sub Main()
-        Application.Run(New Mainform)
+        Dim f As New Mainform
+        AddHandler Application.ThreadException, Sub(sender, e) f.OutputLine(e.Exception.Message)
+        Application.Run(f)
     End Sub
 
     Public Sub New()
