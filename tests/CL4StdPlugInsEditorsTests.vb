@@ -85,20 +85,28 @@ Public Class CL4StdPlugInsEditorsTests
         End Using
     End Sub
 
+    ' A record of race.lp (two records) is selected, then maxrace.lp, of too many records, is
+    ' refused; the view draws on, and again once race.lp is back.
     <Fact>
     Public Sub LpFileOfTooManyRecordsLeavesEditorWorking()
         Using f As CL4Lib.CL4Mainform = NewMainform()
             OpenSections(f, dir)
             CL4Lib.CenteLine.setTrackDir(dir)
-            File.WriteAllBytes(Path.Combine(dir, "race.lp"), New Byte() {1, 2, 3, 4}.Concat(BitConverter.GetBytes(6000)).ToArray())
+            File.WriteAllBytes(Path.Combine(dir, "race.lp"), New Byte() {1, 2, 3, 4}.Concat(BitConverter.GetBytes(2)).Concat(New Byte(47) {}).ToArray())
+            File.WriteAllBytes(Path.Combine(dir, "maxrace.lp"), New Byte() {1, 2, 3, 4}.Concat(BitConverter.GetBytes(6000)).ToArray())
             Call New CL4StdPlugIns.LPEdit().PerformAction(f)
             Dim ed As CL4StdPlugIns.frmLPEdit = Editor(Of CL4StdPlugIns.frmLPEdit)(f)
+            ed.cbRace.Checked = True
+            ed.tvLP.SelectedNode = ed.tvLP.Nodes(0).Nodes(0).Nodes(1)
             Using closer As New ModalDriver
-                ed.cbRace.Checked = True
+                ed.cbMaxRace.Checked = True
                 Assert.Equal({"Error in file"}, closer.Texts)
             End Using
-            ed.Refresh()
+            ed.pbLP.DrawToBitmap(New Bitmap(10, 10), New Rectangle(0, 0, 10, 10))
             Assert.Empty(ed.tvLP.Nodes(0).Nodes.Cast(Of TreeNode).Single().Nodes)
+            ed.cbRace.Checked = True
+            ed.pbLP.DrawToBitmap(New Bitmap(10, 10), New Rectangle(0, 0, 10, 10))
+            Assert.Equal(2, ed.tvLP.Nodes(0).Nodes(0).Nodes.Count)
         End Using
     End Sub
 

@@ -53,6 +53,8 @@ Partial Public Class frmLPEdit
         Dim curSegNode As Xml.XmlNode
         tvLP.Nodes.Clear()
         LVLP.Items.Clear()
+        ' The rebuilt tree has no record selected, and the old number may lie past the new file.
+        curLPRec = 0
         ' The root node is added even when no file is loaded, so the tree is never empty.
         tvLP.Nodes.Add(New TreeNode("LP File"))
         If Not (LP Is Nothing) Then
