@@ -305,6 +305,35 @@ Public Class XMLTo3doTests
         Assert.Equal(New String() {"lamp", "plain"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
     End Sub
 
+    ''' <summary>A transform at the origin (or, by name, another kind with count unk fields) holding the given children element.</summary>
+    Private Shared Function Transform(ByVal children As String, Optional ByVal name As String = "Transform", Optional ByVal count As Integer = 14) As String
+        Return "<" & name & "Descriptor ref=""0""><headname>move</headname><version>1</version>" & Unks(count) & _
+            String.Concat({"trans_x", "trans_y", "trans_z", "rot_x", "rot_y", "rot_z"}.Select(Function(n) Elements(n, {0}))) & children & "</" & name & "Descriptor>"
+    End Function
+
+    <Fact>
+    Public Sub MoveUpMovesATransform()
+        Dim file As String = MakeModel("model.xml", Shape("plain") & Transform("<children>" & Shape("moved") & "</children>"))
+        OpenModel(file)
+        MenuItem(Group().Nodes(1), "Move Up").PerformClick()
+
+        Assert.Equal(New String() {"Transform", "Shape"}, Labels(Group()))
+        Assert.Equal(New String() {"moved", "plain"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+    End Sub
+
+    <Fact>
+    Public Sub ANewDescriptorOnAMovedGroupShowsUnderIt()
+        Dim file As String = MakeModel("model.xml", "<GroupDescriptor ref=""0""><headname>gE</headname><version>1</version>" & Unks(8) & _
+            "<childcount>0</childcount><children>" & Shape("inner") & "</children></GroupDescriptor>" & Shape("right"))
+        OpenModel(file)
+        MenuItem(Group().Nodes(0), "Move Down").PerformClick()
+        MenuItem(Group().Nodes(1), "New Group Descriptor").PerformClick()
+
+        Assert.Equal(New String() {"Shape", "Group"}, Labels(Group().Nodes(1)))
+        Assert.Equal(New String() {"ShapeDescriptor", "GroupDescriptor"}, _
+                     Saved(file).SelectNodes("/tdo/GroupDescriptor/children/GroupDescriptor/children/*").Cast(Of XmlNode).Select(Function(n) n.LocalName).ToArray())
+    End Sub
+
     <Fact>
     Public Sub AnEditOfTheNeighbourAfterAMoveIsSaved()
         Dim file As String = MakeModel("model.xml")
@@ -330,6 +359,23 @@ Public Class XMLTo3doTests
         Assert.Equal(New String() {"ShapeDescriptor", "ShapeDescriptor", "StateSwitchDescriptor", "LodSwitchDescriptor", "GroupDescriptor", "EmptyDescriptor", "LinkDescriptor"}, _
                      doc.SelectSingleNode("/tdo/GroupDescriptor/children").ChildNodes.Cast(Of XmlNode).Select(Function(n) n.LocalName).ToArray())
         Assert.Equal(New String() {"done"}, CompileSaved(file))
+    End Sub
+
+    <Fact>
+    Public Sub NewDescriptorsAreAddedUnderTransformsAndLights()
+        Dim file As String = MakeModel("model.xml", Transform("<children />") & Transform("<children />", "AnimatedTransform", 15) & _
+            "<BillboardDescriptor ref=""0""><child /></BillboardDescriptor><PointLightingDescriptor ref=""0""><child /></PointLightingDescriptor>" & _
+            "<SelfLightingDescriptor ref=""0""><headname>glow</headname><version>1</version>" & Unks(20) & "<child /></SelfLightingDescriptor>")
+        OpenModel(file)
+        Using driver As New ModalDriver()
+            For Each node As TreeNode In Group().Nodes
+                MenuItem(node, "New Empty Descriptor").PerformClick()
+            Next
+            Assert.Empty(driver.Texts)
+        End Using
+
+        Assert.Equal(Enumerable.Repeat("Empty", 5).ToArray(), Group().Nodes.Cast(Of TreeNode).Select(Function(n) String.Join("|", Labels(n))).ToArray())
+        Assert.Equal(5, Saved(file).SelectNodes("/tdo/GroupDescriptor/children/*/*/EmptyDescriptor").Count)
     End Sub
 
     <Fact>

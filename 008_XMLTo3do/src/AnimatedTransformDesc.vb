@@ -173,6 +173,10 @@ Public Class AnimatedTransformDesc
 
     End Sub
 
+    Public Function GetXmlNode()
+        Return xmlnode
+    End Function
+
     ''' <summary>
     ''' The fixed indices 0 to 23 assume the list is empty when this is called. Each row's index is
     ''' its place in this sequence.
@@ -448,6 +452,10 @@ Public Class AnimatedTransformDesc
     Public Sub Paste(ByVal _paste As TreeNode, ByVal _parent As TreeNode)
 
 
+    End Sub
+
+    Public Sub newChild(ByVal _child As Object)
+        utils.AddChild(xmlnode, children, childcnt, _child, curnode)
     End Sub
 
     ''' <summary>

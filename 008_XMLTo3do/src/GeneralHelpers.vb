@@ -101,6 +101,9 @@ Public Class BillBoardDesc
             children(i).LoadTreeView(curNode)
         Next
     End Sub
+    Public Function GetXmlNode()
+        Return xmlnode
+    End Function
 
     ''' <summary>
     ''' Expects an empty list view, because the value is added to item 0.
@@ -221,6 +224,9 @@ Public Class BillBoardDesc
             Save()
             children(childcnt - 1).LoadTreeView(curNode)
         End If
+    End Sub
+    Public Sub newChild(ByVal _child As Object)
+        utils.AddChild(xmlnode, children, childcnt, _child, curNode)
     End Sub
     ''' <summary>
     ''' Removes only the XML node. The children array and the tree view are left as they are.

@@ -104,6 +104,10 @@ Public Class PointLightDesc
         Next
     End Sub
 
+    Public Function GetXmlNode()
+        Return xmlnode
+    End Function
+
     Public Sub LoadListView(ByVal _lv As System.Windows.Forms.ListView)
         ' Writes to Items(0), so the list must be empty before this call.
         _lv.Items.Add("ref")
@@ -198,6 +202,10 @@ Public Class PointLightDesc
             ' Adds under curNode, so LoadTreeView must have run on this object first.
             children(childcnt - 1).LoadTreeView(curNode)
         End If
+    End Sub
+
+    Public Sub newChild(ByVal _child As Object)
+        utils.AddChild(xmlnode, children, childcnt, _child, curNode)
     End Sub
 
     Public Sub Del()

@@ -180,6 +180,10 @@ Public Class SelfLightingDesc
         Next
     End Sub
 
+    Public Function GetXmlNode()
+        Return xmlnode
+    End Function
+
     ''' <summary>
     ''' Rows are read back by absolute index 0 to 22, so the list view must be empty on entry.
     ''' Otherwise SubItems land on the wrong rows.
@@ -468,6 +472,10 @@ Public Class SelfLightingDesc
             Save()
             children(childcnt - 1).LoadTreeView(curNode)
         End If
+    End Sub
+
+    Public Sub newChild(ByVal _child As Object)
+        utils.AddChild(xmlnode, children, childcnt, _child, curNode)
     End Sub
 
     ''' <summary>

@@ -961,13 +961,13 @@ Public Class frmXMLToThreedo
             bDirty = True
             ' The XML order changes first, and the tree is then made to match it.
             _object.MoveUp()
-            ' Create a copy of the node.
-            Dim curNodeClone As TreeNode = CType(curNode.Clone(), TreeNode)
+            ' The node itself moves, so its descriptor keeps adding under the node that is shown.
+            Dim moved As TreeNode = curNode
             ' Remove the node from its current location.
-            parent.Nodes.Remove(curNode)
+            parent.Nodes.Remove(moved)
             ' Insert the node before the previous sibling.
             Dim index As Integer = parent.Nodes.IndexOf(above)
-            parent.Nodes.Insert(index, curNodeClone)
+            parent.Nodes.Insert(index, moved)
         End If
     End Sub
 
@@ -985,13 +985,12 @@ Public Class frmXMLToThreedo
             _object = curNode.Tag
             bDirty = True
             _object.MoveDn()
-            ' Create a copy of the node.
-            Dim curNodeClone As TreeNode = CType(curNode.Clone(), TreeNode)
+            Dim moved As TreeNode = curNode
             ' Remove the node from its current location.
-            parent.Nodes.Remove(curNode)
+            parent.Nodes.Remove(moved)
             ' Insert the node after the next sibling.
             Dim index As Integer = parent.Nodes.IndexOf(below)
-            parent.Nodes.Insert(index + 1, curNodeClone)
+            parent.Nodes.Insert(index + 1, moved)
         End If
     End Sub
 

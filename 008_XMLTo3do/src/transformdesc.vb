@@ -443,6 +443,18 @@ Public Class TransformDesc
         xmlnode.ParentNode.RemoveChild(xmlnode)
 
     End Sub
+
+    Public Sub MoveUp()
+        utils.MoveNode(xmlnode, True)
+    End Sub
+
+    Public Sub MoveDn()
+        utils.MoveNode(xmlnode, False)
+    End Sub
+
+    Public Sub newChild(ByVal _child As Object)
+        utils.AddChild(xmlnode, children, childcnt, _child, curNode)
+    End Sub
     Public Sub LinkRefresh(ByVal _load As Boolean)
         Dim i As Integer
         For i = 0 To childcnt - 1

@@ -285,4 +285,19 @@ Module utils
         End If
     End Sub
 
+    ''' <summary>
+    ''' Adds a new child descriptor as the descriptors' newChild do: its XML goes into node's
+    ''' children element (or child, where init found that), the child into the array, and its tree
+    ''' node under treeNode.
+    ''' </summary>
+    Public Sub AddChild(ByVal node As Xml.XmlNode, ByRef children() As Object, ByRef childcnt As Integer, ByVal child As Object, ByVal treeNode As TreeNode)
+        Dim kids As Xml.XmlNode = node.SelectSingleNode("children")
+        If kids Is Nothing Then kids = node.SelectSingleNode("child")
+        kids.AppendChild(child.GetXmlNode)
+        childcnt = childcnt + 1
+        ReDim Preserve children(childcnt - 1)
+        children(childcnt - 1) = child
+        child.LoadTreeView(treeNode)
+    End Sub
+
 End Module
