@@ -56,8 +56,11 @@ Public Class CLProjDocument
 
             Dim bformatter As New BinaryFormatter
 
-            ProjFile = bformatter.Deserialize(stream)
-            stream.Close()
+            Try
+                ProjFile = bformatter.Deserialize(stream)
+            Finally
+                stream.Close()
+            End Try
         End If
 
 
@@ -65,9 +68,10 @@ Public Class CLProjDocument
 
     Public Sub GetLastProject()
         Dim key As Microsoft.Win32.RegistryKey
-        key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
+        key = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             ProjFileName = key.GetValue("ProjFile", "")
+            key.Close()
         End If
     End Sub
 
@@ -76,6 +80,7 @@ Public Class CLProjDocument
         key = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             key.SetValue("ProjFile", ProjFileName)
+            key.Close()
         End If
     End Sub
 
