@@ -141,6 +141,7 @@ Public Class CLTrkDocForm
                         mtx.Translate(clDoc.tsos(i_n).getTransX(999999.99), -clDoc.tsos(i_n).getTransY(999999.99), Drawing2D.MatrixOrder.Append)
 
                         g.Transform = mtx
+                        mtx.Dispose()
                         g.DrawLine(borderPen, -2, 0, 2, 0)
                         g.DrawLine(borderPen, 0, -2, 0, 2)
                         g.DrawString(clDoc.tsos(i_n).getFileName("") + "(" + CStr(i_n) + ")", branding_font, gb, -10, 5)
@@ -154,6 +155,12 @@ Public Class CLTrkDocForm
                 End If
             End If
         End If
+        myPen.Dispose()
+        borderPen.Dispose()
+        r.Dispose()
+        gb.Dispose()
+        rb.Dispose()
+        branding_font.Dispose()
     End Sub
 
     Private Sub CLDocForm_MouseMove(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles MyBase.MouseMove
