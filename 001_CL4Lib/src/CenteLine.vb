@@ -3,7 +3,7 @@ Imports System.Xml
 
 Public Module CenteLine
 
-    Public Const pi As Double = 3.14159
+    Public Const pi As Double = Math.PI
 	Public Const AngImgIdx As Int32 = 0
 	Public Const CoordImgIdx As Int32 = 1
 	Public Const DegImgIdx As Int32 = 2
@@ -38,15 +38,18 @@ Public Module CenteLine
         Dim child As XmlNode = node.FirstChild
         If Not child Is Nothing Then
             child.Value = _val
+        Else
+            node.AppendChild(node.OwnerDocument.CreateTextNode(_val))
         End If
     End Sub
 
     Public Function GetImageDir() As String
         Dim key As RegistryKey
-        key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
-        Dim imageDir As String
+        key = Registry.LocalMachine.OpenSubKey("Software\LanveNor\CenterLine")
+        Dim imageDir As String = "c:\"
         If Not key Is Nothing Then
             imageDir = key.GetValue("ImageDir", "c:\")
+            key.Close()
         End If
         Return imageDir
     End Function
@@ -56,6 +59,7 @@ Public Module CenteLine
         key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             key.SetValue("ImageDir", _dir)
+            key.Close()
         End If
     End Function
 
@@ -64,25 +68,28 @@ Public Module CenteLine
         key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             key.SetValue("Undo", _undoBuffers)
+            key.Close()
         End If
     End Function
 
     Public Function GetUndoBuffer() As Integer
         Dim key As RegistryKey
-        key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
-        Dim undoBuffers As String
+        key = Registry.LocalMachine.OpenSubKey("Software\LanveNor\CenterLine")
+        Dim undoBuffers As String = "15"
         If Not key Is Nothing Then
             undoBuffers = key.GetValue("Undo", 15)
+            key.Close()
         End If
         Return CInt(undoBuffers)
     End Function
 
     Public Function getTrackDir() As String
         Dim key As RegistryKey
-        key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
-        Dim trackDir As String
+        key = Registry.LocalMachine.OpenSubKey("Software\LanveNor\CenterLine")
+        Dim trackDir As String = "c:\"
         If Not key Is Nothing Then
             trackDir = key.GetValue("TrackDir", "c:\")
+            key.Close()
         End If
         Return trackDir
     End Function
@@ -92,14 +99,17 @@ Public Module CenteLine
         key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             key.SetValue("TrackDir", _dir)
+            key.Close()
         End If
     End Function
 
     Public Function GetFilePath() As Object
         Dim key As RegistryKey
-        key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
+        key = Registry.LocalMachine.OpenSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
-            Return key.GetValue("FilePath", "C:\")
+            Dim filePath As Object = key.GetValue("FilePath", "C:\")
+            key.Close()
+            Return filePath
         End If
         Return "C:\"
     End Function
@@ -109,15 +119,17 @@ Public Module CenteLine
         key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             key.SetValue("FilePath", _filePath)
+            key.Close()
         End If
     End Sub
 
     Public Function getSharedDir() As String
         Dim key As RegistryKey
-        key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
-        Dim sharedDir As String
+        key = Registry.LocalMachine.OpenSubKey("Software\LanveNor\CenterLine")
+        Dim sharedDir As String = "c:\"
         If Not key Is Nothing Then
             sharedDir = key.GetValue("SharedDir", "c:\")
+            key.Close()
         End If
         Return sharedDir
     End Function
@@ -127,15 +139,17 @@ Public Module CenteLine
         key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             key.SetValue("SharedDir", _dir)
+            key.Close()
         End If
     End Function
 
     Public Function GetColor() As Color
         Dim key As RegistryKey
-        Dim bgColor As Color
-        key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
+        Dim bgColor As Color = Color.Blue
+        key = Registry.LocalMachine.OpenSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             Dim argb As String = key.GetValue("BGColor", CStr(Color.Blue.ToArgb()))
+            key.Close()
             bgColor = Color.FromArgb(CInt(argb))
         End If
         Return bgColor
@@ -146,15 +160,17 @@ Public Module CenteLine
         key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             key.SetValue("BGColor", CStr(_color.ToArgb()))
+            key.Close()
         End If
     End Function
 
     Public Function GetPlaneZ() As Double
         Dim key As RegistryKey
-        Dim planeZ As Double
-        key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
+        Dim planeZ As Double = -0.5
+        key = Registry.LocalMachine.OpenSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             Dim zmin As String = key.GetValue("Zmin", CStr(-0.5))
+            key.Close()
             planeZ = CDbl(zmin)
         End If
         Return planeZ
@@ -165,6 +181,7 @@ Public Module CenteLine
         key = Registry.LocalMachine.CreateSubKey("Software\LanveNor\CenterLine")
         If Not key Is Nothing Then
             key.SetValue("Zmin", CStr(_zmin))
+            key.Close()
         End If
     End Function
 End Module
