@@ -516,6 +516,7 @@ Public Class Face
         ' With no children this returns Nothing, and LoadTreeView then creates the node.
         treenode = _parent.FirstNode
         For i As Integer = 1 To num
+            If treenode Is Nothing Then Exit For
             treenode = treenode.NextNode
         Next i
         Return treenode
