@@ -168,6 +168,9 @@ Public Class SubSection
             End If
 
             'Redo object and refresh node.
+            ' LoadTreeView reuses the face's node in its slot and adds the new face's children to
+            ' it, so the old children go first.
+            _parent.Nodes(_faceNum - 1).Nodes.Clear()
             Select Case _faceNum
                 Case 1
                     rightface = New Face(cloneNode)
