@@ -193,6 +193,46 @@ Public Class CL4LibModelTests
     End Sub
 
     <Fact>
+    Public Sub UndoGoesOnPastTheFirstSlotOnceTheStackHasWrapped()
+        ' The undo store holds 5; the 6th push takes slot 1, so two undos give the 6th and 5th.
+        Dim doc As ClTrkDocument = NewTrack(dir, 2, TsdXml(5, 0), TsdXml(7, 0))
+        For i As Integer = 1 To 6
+            PushUndo(doc)
+        Next
+        doc.tsdcount = 1
+        Assert.Equal(0, UndoInView(doc))
+        doc.tsdcount = 1
+        Assert.Equal(0, UndoInView(doc))
+        Assert.Equal(2, doc.tsdcount)
+    End Sub
+
+    <Fact>
+    Public Sub BoundsBoxOfAModelBesideItsOriginLeavesTheOriginOut()
+        ' A model whose x and y run from 20 to 30, placed at (50, -50): its box spans 70 to 80 on the canvas.
+        CenteLine.setTrackDir(dir)
+        Using w As New BinaryWriter(File.Create(Path.Combine(dir, "box.3do")))
+            w.Write(New Byte() {80, 108}) : w.Write(New Byte(39) {}) : w.Write(2) : w.Write(0)
+            For Each v As Double In {20, 30}
+                w.Write(v)
+            Next
+            w.Write(0)
+            For Each v As Double In {20, 30}
+                w.Write(v)
+            Next
+            w.Write(0) : w.Write(0.0) : w.Write(0.0) : w.Write(0)
+        End Using
+        Dim tso As New TSO(LoadXml("<TSO><x>50</x><y>-50</y><z>0</z><zr>0</zr><yr>0</yr><xr>0</xr><File><Name>box.3do</Name></File></TSO>"))
+        Using bmp As New Bitmap(100, 100)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.Clear(Color.White)
+                tso.DrawTS0(g, 1)
+            End Using
+            Assert.NotEqual(Color.White.ToArgb, bmp.GetPixel(75, 70).ToArgb)
+            Assert.Equal(Color.White.ToArgb, bmp.GetPixel(60, 50).ToArgb)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub LpFileOpensAndSavesUnchanged()
         CenteLine.setTrackDir(dir)
         Dim doc As ClTrkDocument = NewTrack(dir, 2)

@@ -11,6 +11,7 @@ Public Class TSO
     Private filename, shared1, unk_1 As String
 
     Private xmin, xmax, ymin, ymax As Double
+    Private boundsKnown As Boolean = False
 
     Public TDObject As TDObject = Nothing
 
@@ -213,13 +214,13 @@ Public Class TSO
         rotTransMatrix.Translate(xtrans, -ytrans, Drawing2D.MatrixOrder.Append)
         _myGraphics.Transform = rotTransMatrix
 
+        Try
         If _boundsbox = True Then
 
             GetBoundsBox()
-            ' xmin doubles as the flag for known bounds. Bounds start at 0, so the box always
-            ' includes the origin: x values from 3 to 8 give xmin 0 and xmax 8. With no negative
-            ' x, xmin stays 0 and the small cross is drawn instead.
-            If xmin <> 0 Then
+            ' The box is drawn once the model's bounds have been read; until then the small
+            ' cross is drawn instead.
+            If boundsKnown Then
                 _myGraphics.DrawLine(currentpen, CSng(xmin), CSng(ymin), CSng(xmax), CSng(ymin))
                 _myGraphics.DrawLine(currentpen, CSng(xmax), CSng(ymin), CSng(xmax), CSng(ymax))
                 _myGraphics.DrawLine(currentpen, CSng(xmax), CSng(ymax), CSng(xmin), CSng(ymax))
@@ -241,13 +242,17 @@ Public Class TSO
 
         ' Drawn inside the container, so the label moves and turns with the object.
         _myGraphics.DrawString("(" & _tsonum & ")", boxFont, currentfontbrush, -10, 5)
+        Finally
         _myGraphics.EndContainer(mycontainer)
+        myPen.Dispose() : boxPen.Dispose() : boxFont.Dispose()
+        boxFontBrush.Dispose() : highlightfontbrush.Dispose() : rotTransMatrix.Dispose()
+        End Try
     End Sub
 
     Public Sub GetBoundsBox()
 
-        ' While xmin is still 0, the file is read again on every call.
-        If xmin <> 0 Then Exit Sub
+        ' While the bounds are not yet known, the file is read again on every call.
+        If boundsKnown Then Exit Sub
 
         Dim trackDir As String = CenteLine.getTrackDir()
 
@@ -255,6 +260,7 @@ Public Class TSO
 
             Dim fs As IO.FileStream = IO.File.OpenRead(trackDir & "\" & filename)
             Dim br As New IO.BinaryReader(fs)
+            Try
 
             Dim headernums() As Byte
 
@@ -274,6 +280,7 @@ Public Class TSO
             Dim numvertices As Integer = br.ReadInt32()
             Dim datafilefooter As Integer = br.ReadInt32()
             Dim curvertex As Double
+            xmin = Double.MaxValue : xmax = Double.MinValue : ymin = Double.MaxValue : ymax = Double.MinValue
 
             For rloop = 1 To numvertices
                 curvertex = br.ReadDouble() ' x axis
@@ -291,7 +298,10 @@ Public Class TSO
                 curvertex = br.ReadDouble() ' z axis
             Next rloop
             datafilefooter = br.ReadInt32()
+            boundsKnown = numvertices > 0
+            Finally
             br.Close()
+            End Try
         End If
 
     End Sub
@@ -505,7 +515,9 @@ Public Class Undo
             curTSO = curTsoArr(StackCount)
             ' Reached only after a full load. On an error the count stays as it was, but the
             ' arrays and counts may be partly filled.
+            files(StackCount) = Nothing
             StackCount -= 1
+            If StackCount < 1 Then StackCount = maxStack
         Catch
             MsgBox("Error on Undo")
             Return False
