@@ -135,6 +135,7 @@ Public Class TDObject
     Public Sub Draw(ByVal _graphics As Graphics)
 
         Dim drawpen As New Pen(Color.Black)
+        Try
 
         Dim i As Integer
         Dim j As Integer
@@ -188,7 +189,7 @@ Public Class TDObject
             Next
         Next
         For i = 0 To triStripVerts - 1
-            For j = 0 To 1
+            For j = 0 To 2
                 If j < 2 Then
 
 
@@ -221,6 +222,9 @@ Public Class TDObject
                 _graphics.DrawLine(drawpen, CInt(200 + finalmodelpoint_old), CInt(200 + finalmodelpoint), CInt(200 + px2), CInt(200 + py2))
             Next
         Next
+        Finally
+            drawpen.Dispose()
+        End Try
 
     End Sub
 
@@ -300,47 +304,47 @@ Public Class TDObject
                 vertcount = vertcount + newVerts
                 ' ReDim takes an upper bound, so there are vertcount + 1 slots. Only the first
                 ' vertcount are filled.
-                ReDim tdshape(vertcount)
-                For i = 0 To vertcount - 1
+                ReDim Preserve tdshape(vertcount)
+                For i = vertoff To vertcount - 1
                     tdshape(i) = New Tdpoint
                 Next
 
                 ' Every per-vertex block is preceded by an Int32 that is read but not used. The
-                ' loop length comes from vertcount.
+                ' loop length comes from this file's vertex count.
                 nsize = br.ReadInt32
-                For i = 0 To vertcount - 1
+                For i = vertoff To vertcount - 1
                     tdshape(i).x = br.ReadDouble
                 Next
                 nsize = br.ReadInt32
-                For i = 0 To vertcount - 1
+                For i = vertoff To vertcount - 1
                     tdshape(i).y = br.ReadDouble
                 Next
                 nsize = br.ReadInt32
-                For i = 0 To vertcount - 1
+                For i = vertoff To vertcount - 1
                     tdshape(i).z = br.ReadDouble
                 Next
                 br.ReadInt32()
                 ' Three normal blocks are read only to move the stream past them.
                 nsize = br.ReadInt32
-                For i = 0 To vertcount - 1
+                For i = vertoff To vertcount - 1
                     norm = br.ReadDouble
                 Next
                 nsize = br.ReadInt32
-                For i = 0 To vertcount - 1
+                For i = vertoff To vertcount - 1
                     norm = br.ReadDouble
                 Next
                 nsize = br.ReadInt32
-                For i = 0 To vertcount - 1
+                For i = vertoff To vertcount - 1
                     norm = br.ReadDouble
                 Next
                 ' Texture-coordinate blocks are likewise read and discarded.
                 nsize = br.ReadInt32
                 nsize = br.ReadInt32
-                For i = 0 To vertcount - 1
+                For i = vertoff To vertcount - 1
                     text = br.ReadDouble
                 Next
                 nsize = br.ReadInt32
-                For i = 0 To vertcount - 1
+                For i = vertoff To vertcount - 1
                     norm = br.ReadDouble
                 Next
                 nsize = br.ReadInt32
@@ -366,14 +370,15 @@ Public Class TDObject
                     bytes = br.ReadBytes(16)
                     ReadTriStrip()
 
-                End If
-                If bytes(1) = 76 Then
+                ElseIf bytes(1) = 76 Then
                     ReadTriList()
 
                 End If
             End If
         Catch ex As Exception
             MsgBox("Error loading file: " & filename & vbCr & vbLf & ex.ToString, MsgBoxStyle.Information)
+        Finally
+            If br IsNot Nothing Then br.Close()
         End Try
     End Sub
 
