@@ -130,6 +130,7 @@ Public Class OpenTrackXTF
             Next
 
             ' TrackForm shows this sum divided by 1000 as km.
+            trklen = 0
             For i = 1 To CLDoc.segCount
                 trklen += CLDoc.segments(i).GetSegLength
             Next
