@@ -221,6 +221,28 @@ Public Class CL4StdPlugInsEditorsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TrackWizardLeavesOutATemplateWithNoText()
+        File.WriteAllText(Path.Combine(dir, "CLTrackTemplates.xml"), "<CLTrackTemplates><TrackTemplate><TrackTTF>a.xtf</TrackTTF></TrackTemplate>" &
+            "<TrackTemplate><Text>Plain track</Text><TrackTTF>PlainTrack.xtf</TrackTTF></TrackTemplate></CLTrackTemplates>")
+        Dim offered As Object() = Nothing
+        Dim cwd As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = dir
+        Try
+            Using f As CL4Lib.CL4Mainform = NewMainform(), driver As New ModalDriver(
+                    Sub(m)
+                        If TypeOf m Is CL4StdPlugIns.frmTrackWiz1 Then CType(m, CL4StdPlugIns.frmTrackWiz1).btnNext.PerformClick()
+                        If TypeOf m Is CL4StdPlugIns.frmTrackWiz2 Then offered = CType(m, CL4StdPlugIns.frmTrackWiz2).cbTemplates.Items.Cast(Of Object).ToArray()
+                    End Sub)
+                Show(f)
+                Call New CL4StdPlugIns.ImportTrackWiz().PerformAction(f)
+            End Using
+        Finally
+            Environment.CurrentDirectory = cwd
+        End Try
+        Assert.Equal({"Plain track"}, offered)
+    End Sub
+
     ' Picks a Draw CL tool and drags with the left button held; returns what the form then draws.
     Private Shared Function Drawn(ByVal tool As Integer, ByVal x1 As Integer, ByVal y1 As Integer, ByVal x2 As Integer, ByVal y2 As Integer) As Bitmap
         Using f As CL4Lib.CL4Mainform = NewMainform()

@@ -105,16 +105,20 @@ Public Class ImportTrackWiz
             ' The column index is one less than the count, e.g. the third row gives
             ' templatecount 3 and fills templates(0, 2) and templates(1, 2).
             ReDim Preserve templates(2, templatecount - 1)
-            ' A row without a "Text" or "TrackTTF" column still counts as a template, and its
-            ' entry stays Nothing.
+            ' A row without a "Text" or "TrackTTF" column is not counted as a template, and its
+            ' column is reused by the next row.
             Try
                 templates(0, templatecount - 1) = row("Text")
                 templates(1, templatecount - 1) = row("TrackTTF")
             Catch
-
+                templatecount = templatecount - 1
             End Try
 
         Next
+
+        If (templatecount = 0) Then
+            Exit Sub
+        End If
 
         trkWizardStep = 1
 
@@ -249,6 +253,7 @@ Public Class ImportTrackWiz
                     Else
                         trkWizardStep = 2
                     End If
+                    firstStep.Dispose()
                 Case 2 'Second Prompt:
                     Dim secondStep As frmTrackWiz2 = New frmTrackWiz2()
                     ' Only the centre-line path is kept when returning by Back; the template
@@ -271,6 +276,7 @@ Public Class ImportTrackWiz
                             ' must match the order templates was filled in.
                             templatefile = templates(1, secondStep.cbTemplates.SelectedIndex)
                     End Select
+                    secondStep.Dispose()
                 Case 3
                     Dim thirdStep As frmTrackWiz3 = New frmTrackWiz3()
                     thirdStep.ShowDialog(mainform)
@@ -282,6 +288,7 @@ Public Class ImportTrackWiz
                         Case 2
                             trkWizardStep = 4
                     End Select
+                    thirdStep.Dispose()
                 Case 4
                     Return
             End Select
@@ -478,8 +485,9 @@ Public Class OpenTrackXTF
                 CLDoc.maxflevel = cnt
             End If
         Next
-        ' trklen is a field, so the sum starts from its current value, which is 0 on a new
-        ' OpenTrackXTF; e.g. segments of 100 and 250 give 350.
+        ' trklen is a field, so it is reset before each file's sum; e.g. segments of 100 and 250
+        ' give 350.
+        trklen = 0
         For i = 1 To CLDoc.segCount
             trklen = trklen + CLDoc.segments(i).GetSegLength()
         Next
