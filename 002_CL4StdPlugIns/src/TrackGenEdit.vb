@@ -18,5 +18,6 @@ Public Class TrackGenEdit
             TDEdit.SetDocument(inDoc)
             TDEdit.ShowDialog(f)
         End If
+        TDEdit.Dispose()
     End Sub
 End Class
