@@ -8,9 +8,10 @@ Public Class TrackImageDir
     ''' Opens a modal dialog without looking at the current document, unlike the other tools.
     ''' </summary>
     Public Overrides Sub PerformAction(ByVal f As CL4Lib.CL4Mainform)
-        Dim TIDDlg As New frmTrackImageDir
-        TIDDlg.SetProp(f)
-        TIDDlg.ShowDialog(f)
+        Using TIDDlg As New frmTrackImageDir
+            TIDDlg.SetProp(f)
+            TIDDlg.ShowDialog(f)
+        End Using
     End Sub
 
 End Class
