@@ -41,6 +41,9 @@ Public Class frmBankEdit
         ' Y is subtracted because screen y grows downward.
         g.DrawLine(p, 2, 102.0F, 2 + x, 102 - y)
         g.DrawString(CType(tbAngle.Value, String) & "°", prefFont, predBrush, 25.0F, 25.0F)
+        p.Dispose()
+        predBrush.Dispose()
+        prefFont.Dispose()
 
     End Sub
 
