@@ -238,7 +238,8 @@ Partial Public Class frmBankTransEdit
             mainform.OutputLine("Transition completed.")
 
         Catch e1 As Exception
-            mainform.OutputLine("An error occurred.")
+            clDoc.bDirty = True
+            mainform.OutputLine("An error occurred: " & e1.Message)
         End Try
 
         Me.Close()
