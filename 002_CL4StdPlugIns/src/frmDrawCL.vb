@@ -118,6 +118,13 @@ Partial Public Class frmDrawCL
 
         End Select
 
+        penBlue.Dispose()
+        pen2.Dispose()
+        pen3.Dispose()
+        oBrush.Dispose()
+        brush2.Dispose()
+        drawFont.Dispose()
+
     End Sub
 
 
