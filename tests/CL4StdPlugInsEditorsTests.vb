@@ -27,6 +27,13 @@ Public Class CL4StdPlugInsEditorsTests
         Return plugIn.GetDocument()
     End Function
 
+    ' The same track with a copy of the first section of that kind added to one segment's XML.
+    Private Shared Function OpenWithSecond(ByVal f As CL4Lib.CL4Mainform, ByVal dir As String, ByVal seg As Integer, ByVal kind As String) As XmlNode
+        Dim node As XmlNode = OpenSections(f, dir).segments(seg).GetXMLNode()
+        node.AppendChild(node.SelectSingleNode(kind).Clone())
+        Return node
+    End Function
+
     ' The main window shown with its file tabs filling it, as the editor lays it out.
     Private Shared Sub Show(ByVal f As CL4Lib.CL4Mainform)
         f.Controls.OfType(Of TabControl).Single().Dock = DockStyle.Fill
@@ -82,6 +89,24 @@ Public Class CL4StdPlugInsEditorsTests
             ed.LVF.Items(4).Focused = True ' as the click on the row does; the list shows its hint
             EditRow(ed.LVF, ed.LVF.Items(4), "2")
             Assert.Equal({"-5", "-15", "0", "3", "2"}, Values(doc.segments(2).GetXMLNode(), "F_SectionDescriptor"))
+        End Using
+    End Sub
+
+    ' A right click before any surface is chosen offers nothing. Segment 2 gets a second surface,
+    ' which both neighbours lack: linking it changes nothing.
+    <Fact>
+    Public Sub FSectionLinkToNeighbourLackingSurfaceChangesNothing()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim seg As XmlNode = OpenWithSecond(f, dir, 2, "F_SectionDescriptor")
+            Call New CL4StdPlugIns.FSectionEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmFSectionEdit = Editor(Of CL4StdPlugIns.frmFSectionEdit)(f)
+            PopUp(ed.ContextMenu1, ed.tvF)
+            Assert.Empty(ed.ContextMenu1.MenuItems)
+            ed.bnSegUp.PerformClick()
+            ed.tvF.SelectedNode = ed.tvF.Nodes(0).Nodes(1)
+            RightClick(ed.ContextMenu1, ed.tvF, "Link Prev")
+            RightClick(ed.ContextMenu1, ed.tvF, "Link Aft")
+            Assert.Equal({"-20", "-15", "0", "3", "1"}, seg.SelectNodes("F_SectionDescriptor")(1).ChildNodes.Cast(Of XmlNode).Select(Function(n) n.InnerText))
         End Using
     End Sub
 

@@ -143,7 +143,7 @@ Partial Public Class frmFSectionEdit
         While Not node Is Nothing
             If node.Name = "F_SectionDescriptor" Then
                 surfaceCount += 1
-                ReDim surfaces(surfaceCount)
+                ReDim Preserve surfaces(surfaceCount)
                 surfaces(surfaceCount) = New Surface(node)
                 surfaces(surfaceCount).LoadTreeView(tvF.Nodes(0), surfaceCount)
             End If
@@ -250,6 +250,7 @@ Partial Public Class frmFSectionEdit
         f.setProperties(objListItem.Item(0).Text, objListItem.Item(0).SubItems(1).Text)
         f.ShowDialog()
         Dim newValue As String = f.getProperites()
+        f.Dispose()
         ' An empty result is treated as no change.
         If (newValue <> "") Then
             objListItem.Item(0).SubItems(1).Text = newValue
@@ -422,6 +423,7 @@ Partial Public Class frmFSectionEdit
 
         ' The matching surface in the previous segment gives its end value, which is passed into
         ' this surface's start and saved; the tree is reloaded so that its surfaces hold the value.
+        If lnSurface Is Nothing Then Exit Sub
         srfSurface.getStartLat(lnSurface.getEndLat(999999.99))
         srfSurface.Save()
         LoadTreeView()
@@ -459,6 +461,7 @@ Partial Public Class frmFSectionEdit
 
         ' Mirror of Link Prev: this surface's end takes the start of the matching surface in the
         ' next segment.
+        If lnSurface Is Nothing Then Exit Sub
         srfSurface.getEndLat(lnSurface.getStartLat(999999.99))
         srfSurface.Save()
         LoadTreeView()
@@ -611,6 +614,7 @@ Partial Public Class frmFSectionEdit
         If ContextMenu1.SourceControl Is tvF Then
 
             Dim selNode As TreeNode = tvF.SelectedNode()
+            If selNode Is Nothing Then Exit Sub
             curNode = selNode
             Dim obj As Object = selNode.Tag
             If obj Is Nothing = False Then
@@ -728,12 +732,14 @@ Partial Public Class frmFSectionEdit
                 g.DrawLine(drawPen, CInt(segments(curseg).GetSX(999999.99)), CInt(-segments(curseg).GetSY(999999.99)), CInt(segments(curseg).GetEX(999999.99)), CInt(-segments(curseg).GetEY(999999.99)))
             End If
         End If
+        thinblue.Dispose()
+        thinred.Dispose()
     End Sub
 
     Private Sub LVF_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LVF.SelectedIndexChanged
         Dim obj As Object = curNode.Tag
         Dim info As ListViewItem = LVF.FocusedItem
-        If Not obj Is Nothing Then
+        If Not obj Is Nothing AndAlso Not info Is Nothing Then
             sbHint.Text = obj.SetHint(info.Text)
         Else
             sbHint.Text = ""
