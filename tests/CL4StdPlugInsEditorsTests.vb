@@ -110,6 +110,31 @@ Public Class CL4StdPlugInsEditorsTests
         End Using
     End Sub
 
+    ' A value of race.lp is edited, then raceline.lp is chosen and the save declined; choosing
+    ' race.lp again asks no more.
+    <Fact>
+    Public Sub LpSwitchAsksToSaveOnlyOnce()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            OpenSections(f, dir)
+            CL4Lib.CenteLine.setTrackDir(dir)
+            Dim lp As Byte() = New Byte() {1, 2, 3, 4}.Concat(BitConverter.GetBytes(2)).Concat(New Byte(47) {}).ToArray()
+            File.WriteAllBytes(Path.Combine(dir, "race.lp"), lp)
+            File.WriteAllBytes(Path.Combine(dir, "raceline.lp"), lp)
+            Call New CL4StdPlugIns.LPEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmLPEdit = Editor(Of CL4StdPlugIns.frmLPEdit)(f)
+            ed.cbRace.Checked = True
+            ed.tvLP.SelectedNode = ed.tvLP.Nodes(0).Nodes(0).Nodes(0)
+            Dim row As ListViewItem = ed.LVLP.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Speed")
+            row.Focused = True ' as the click on the row does
+            EditRow(ed.LVLP, row, "7")
+            Using closer As New ModalDriver(DialogResult.No)
+                ed.cbRaceLine.Checked = True
+                ed.cbRace.Checked = True
+                Assert.Equal({"Do you want to save changes first?"}, closer.Texts)
+            End Using
+        End Using
+    End Sub
+
     ' A record of race.lp (two records) is selected, then maxrace.lp, of too many records, is
     ' refused; the view draws on, and again once race.lp is back.
     <Fact>

@@ -140,6 +140,7 @@ Partial Public Class frmLPEdit
         d.setProperties(sel(0).Text, sel(0).SubItems(1).Text)
         d.ShowDialog()
         s = CType(d.getProperites(), String)
+        d.Dispose()
         ' An empty result counts as cancel, so a value cannot be set to an empty string.
         If (s <> "") Then
             sel(0).SubItems(1).Text = s
@@ -206,12 +207,14 @@ Partial Public Class frmLPEdit
             ' is drawn.
             If (curLPRec > 0) Then LP.Draw(g, curLPRec - 1)
         End If
+        pencup.Dispose()
+        penred.Dispose()
     End Sub
 
     Private Sub lvLP_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles LVLP.SelectedIndexChanged
         Dim tag As Object = curNode.Tag
         Dim item As ListViewItem = LVLP.FocusedItem
-        If Not (tag Is Nothing) Then
+        If Not (tag Is Nothing) AndAlso Not (item Is Nothing) Then
             sbHint.Text = tag.SetHint(item.Text)
         Else
             sbHint.Text = ""
@@ -240,6 +243,7 @@ Partial Public Class frmLPEdit
                 LP.saveFile()
             End If
         End If
+        dirty = False
         ' Only the checked box's file is loaded. If none is checked, or the constructor throws, LP
         ' keeps its previous file and the tree is rebuilt from that.
         Try
@@ -417,8 +421,9 @@ Partial Public Class frmLPEdit
     End Sub
 
     Private Sub bnLPSave_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnLPSave.Click
-        LP.saveFile()
-        ' Cleared only after an explicit save, so later switches and closes stop prompting.
+        If Not (LP Is Nothing) Then LP.saveFile()
+        ' Cleared after an explicit save (and when another file is loaded), so later switches and
+        ' closes stop prompting.
         dirty = False
     End Sub
 
