@@ -118,6 +118,16 @@ Public Class frmSegmentEdit
             nodeText = nodeText.Substring(8, nodeText.Length - 8)
             iSegNum = Val(nodeText)
             curseg = iSegNum
+            If (curseg > 1) Then
+                prevSeg = segments(curseg - 1)
+            Else
+                prevSeg = segments(segcount)
+            End If
+            If (curseg = segcount) Then
+                aftSeg = segments(1)
+            Else
+                aftSeg = segments(curseg + 1)
+            End If
             chPrev.Width = 125
             chAft.Width = 125
         End If
@@ -243,6 +253,12 @@ Public Class frmSegmentEdit
                 Next
             End If
         End If
+        penBlue.Dispose()
+        penBlack.Dispose()
+        penOutline.Dispose()
+        lgb.Dispose()
+        lgbO.Dispose()
+        lblFont.Dispose()
     End Sub
 
     Public Overrides Sub OnLeft()
@@ -387,9 +403,10 @@ Public Class frmSegmentEdit
             ToolBar1.Buttons(0).ImageIndex = 11
         End If
         Dim tn As TreeNode
-        ' Requires a selected tree node.
+        ' With no selected tree node the list is left empty.
         tn = tvS.SelectedNode
-        Dim any As Object = tn.Tag
+        Dim any As Object = Nothing
+        If Not (tn Is Nothing) Then any = tn.Tag
         LVS.Items.Clear()
 
         LVS.BeginUpdate()
@@ -538,6 +555,8 @@ Public Class frmSegmentEdit
                     End If
                 Next
                 segcount = iSegCount
+                clDoc.segments = segments
+                clDoc.segCount = segcount
                 curseg = curseg - 1
                 If (segcount < 1) Then curseg = 0
                 ' When the first segment is deleted, the selection stays on the new first segment.
@@ -614,6 +633,7 @@ Public Class frmSegmentEdit
             ' Right-clicking a TreeView does not change its selection, so the menu acts on the
             ' node selected before the click.
             nd = tvS.SelectedNode
+            If nd Is Nothing Then Exit Sub
             curNode = nd
             any = nd.Tag
             If Not any Is Nothing Then
