@@ -148,11 +148,14 @@ Public Class CL4AppTests
                    ' The dialog of Tools > TrackImageDir, OK clicked with the Undo box empty.
                    Dim dlg As New CL4StdPlugIns.frmTrackImageDir
                    dlg.Show(f)
+                   dlg.tbImageDir.Text = dir
                    dlg.tbUndoBuffer.Text = ""
                    PostClick(dlg.Button1)
                    said = LastOutput(f)
                End Sub)
         Assert.Equal("Conversion from string """" to type 'Integer' is not valid.", said)
+        ' Nothing of the dialog is saved.
+        Assert.NotEqual(dir, CL4Lib.CenteLine.GetImageDir())
     End Sub
 
     <Fact>

@@ -26,10 +26,11 @@ Public Class frmTrackImageDir
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        ' The undo size is converted before anything is saved, so empty or non-numeric text
+        ' throws (the editor reports it) with every setting unsaved and the form open.
+        Dim undoSize As Integer = CInt(Me.tbUndoBuffer.Text)
         C4d.setImageDir(Me.tbImageDir.Text)
-        ' CInt throws on empty or non-numeric text; the image dir is then already saved, while the
-        ' undo size and other dirs are not.
-        C4d.setUndoBuffer(CInt(Me.tbUndoBuffer.Text))
+        C4d.setUndoBuffer(undoSize)
         C4d.setTrackDir(Me.tbTrkDir.Text)
         C4d.setSharedDir(Me.tbSharedDir.Text)
         Me.Close()
