@@ -92,6 +92,28 @@ Public Class CL4StdPlugInsEditorsTests
         End Using
     End Sub
 
+    ' In the other X-section editor: Copy empties the list, then the links; then section 2, which
+    ' the neighbour lacks. Neither section changes.
+    <Fact>
+    Public Sub XSectionAltLinksAfterCopyOrToAMissingSectionChangeNothing()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim doc As CL4Lib.ClTrkDocument = OpenSections(f, dir)
+            Call New CL4StdPlugIns.XSectionAltEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmXSectionAltEdit = Editor(Of CL4StdPlugIns.frmXSectionAltEdit)(f)
+            Dim press As Action(Of ToolBarButton) = Sub(b) Raise(ed.ToolBar2, "OnButtonClick", New ToolBarButtonClickEventArgs(b))
+            ed.tvX.SelectedNode = ed.tvX.Nodes(0).Nodes(0)
+            press(ed.tbCopy)
+            press(ed.tbLnkPrv)
+            press(ed.tbLnkAft)
+            ed.tvX.SelectedNode = ed.tvX.Nodes(0).Nodes(1)
+            press(ed.tbLnkPrv)
+            press(ed.tbLnkAft)
+            For Each section As XmlNode In doc.segments(1).GetXMLNode().SelectNodes("X_SectionDescriptor")
+                Assert.Equal({"-10", "0", "0", "-10", "0", "0", "1", "0", "2"}, section.ChildNodes.Cast(Of XmlNode).Select(Function(n) n.InnerText))
+            Next
+        End Using
+    End Sub
+
     ' A right click before any surface is chosen offers nothing. Segment 2 gets a second surface,
     ' which both neighbours lack: linking it changes nothing.
     <Fact>

@@ -297,6 +297,7 @@ Public Class frmXSectionAltEdit
         ' The current segment is drawn last, over the copies drawn in the loop, so the selected
         ' section stays visible.
         segment.DrawXSection(loc, curLat, True)
+        pen.Dispose()
 
 
     End Sub
@@ -427,6 +428,7 @@ Public Class frmXSectionAltEdit
         Dim tstr As String
 
         tstr = form.getProperites()
+        form.Dispose()
         ' An empty result is taken to mean no change, so a value can never be set to an empty
         ' string from here.
         If Not tstr = "" Then
@@ -826,9 +828,10 @@ Public Class frmXSectionAltEdit
         ' With curLat 0 there is no list to update. The previous segment's end values for the same
         ' section number become this section's start values, and list rows 0, 2 and 4 are the
         ' Start rows built in tvX_AfterSelect.
-        If curLat > 0 Then
+        If curLat > 0 And LVX.Items.Count > 0 Then
             Dim Value As String
             Value = getPrevXValue(curLat, "End Lat:")
+            If Value Is Nothing Then Exit Sub
             UpdateNode("Start Lat:", Value)
             LVX.Items(0).SubItems(1).Text = Value
 
@@ -853,10 +856,11 @@ Public Class frmXSectionAltEdit
 
         ' This mirrors LinkPrev: the following segment's start values for the same section number
         ' become this section's end values, in rows 1, 3 and 5.
-        If curLat > 0 Then
+        If curLat > 0 And LVX.Items.Count > 0 Then
 
             Dim Value As String
             Value = getAftXValue(curLat, "Start Lat:")
+            If Value Is Nothing Then Exit Sub
             UpdateNode("End Lat:", Value)
             LVX.Items(1).SubItems(1).Text = Value
 
@@ -942,6 +946,14 @@ Public Class frmXSectionAltEdit
             End If
             selnode = selnode.NextSibling
         End While
+
+        ' With no matching section in the previous segment, blank cells keep the aft values in
+        ' their own column.
+        If selnode Is Nothing And curLat > 0 Then
+            For Each item As ListViewItem In LVX.Items
+                item.SubItems.Add("")
+            Next
+        End If
 
         'Now get AFT!
 
@@ -1324,6 +1336,24 @@ Public Class frmXSectionAltEdit
     Public Function InitializeGraphics() As Boolean
 
 
+        ' Resources of any earlier device are released before a new one is made.
+        If Not drawingFont Is Nothing Then
+            drawingFont.Dispose(Me, Nothing)
+            drawingFont = Nothing
+        End If
+        If Not groundVertexBuffer Is Nothing Then
+            groundVertexBuffer.Dispose()
+            groundVertexBuffer = Nothing
+        End If
+        If Not groundIndexBuffer Is Nothing Then
+            groundIndexBuffer.Dispose()
+            groundIndexBuffer = Nothing
+        End If
+        If Not device Is Nothing Then
+            device.Dispose()
+            device = Nothing
+        End If
+
         ' Initialize the font's internal textures
         drawingFont = New GraphicsFont("Arial", System.Drawing.FontStyle.Bold)
 
@@ -1496,7 +1526,11 @@ Public Class frmXSectionAltEdit
         ' Update camera
         UpdateCamera()
 
-
+        ' After the main window is restored from a minimize, the device released then is rebuilt.
+        If Me.bMin AndAlso Me.mainform.WindowState <> FormWindowState.Minimized Then
+            Me.bMin = False
+            InitializeGraphics()
+        End If
 
         If Me.bMin Then
 
@@ -1516,6 +1550,8 @@ Public Class frmXSectionAltEdit
 
                 End If
             End If
+
+            If device Is Nothing Then Exit Sub
 
             ' Begin the scene
             device.BeginScene()
