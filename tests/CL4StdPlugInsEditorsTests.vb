@@ -92,6 +92,22 @@ Public Class CL4StdPlugInsEditorsTests
         End Using
     End Sub
 
+    ' Section 2 of segment 1, which its neighbour (segment 2, both ways round) lacks: both neighbour
+    ' columns are blank, and neither link writes anything into it.
+    <Fact>
+    Public Sub XSectionLinksSkipANeighbourLackingTheSection()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim seg As XmlNode = OpenWithSecond(f, dir, 1, "X_SectionDescriptor")
+            Call New CL4StdPlugIns.XSectionEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmXSectionEdit = Editor(Of CL4StdPlugIns.frmXSectionEdit)(f)
+            ed.tvX.SelectedNode = ed.tvX.Nodes(0).Nodes(1)
+            Assert.Equal({"End Lat:", "-10", ""}, ed.LVX.Items(1).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))
+            ed.bnLnkPrev.PerformClick()
+            ed.bnLinkAft.PerformClick()
+            Assert.Equal({"-10", "0", "0", "-10", "0", "0", "1", "0", "2"}, seg.SelectNodes("X_SectionDescriptor")(1).ChildNodes.Cast(Of XmlNode).Select(Function(n) n.InnerText))
+        End Using
+    End Sub
+
     ' In the other X-section editor: Copy empties the list, then the links; then section 2, which
     ' the neighbour lacks. Neither section changes.
     <Fact>

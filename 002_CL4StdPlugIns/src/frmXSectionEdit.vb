@@ -222,6 +222,7 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
         ' The current segment is drawn again last, after every other segment, so its selected
         ' section sits on top.
         segment.DrawXSection(g, curLat, True)
+        myPen.Dispose()
 
     End Sub
 
@@ -289,6 +290,7 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
         editform.setProperties(z(0).Text, z(0).SubItems(1).Text)
         editform.ShowDialog()
         propName = editform.getProperites()
+        editform.Dispose()
         ' An empty result from the dialog leaves the row and the XML unchanged.
         If Not propName = "" Then
             z(0).SubItems(1).Text = propName
@@ -587,7 +589,7 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
         ' Joins this section's start to the end of the same-numbered section in the previous
         ' segment. Rows 0, 2 and 4 are the Start Lat, Start Alt and Start Slope rows in the order
         ' tvX_AfterSelect adds them, so the two must stay in step.
-        If curLat > 0 Then
+        If curLat > 0 AndAlso LVX.Items.Count > 0 AndAlso getPrevXValue(curLat, "End Lat:") IsNot Nothing Then
             s = getPrevXValue(curLat, "End Lat:")
             UpdateNode("Start Lat:", s)
             LVX.Items(0).SubItems(1).Text = s
@@ -605,7 +607,7 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
         Dim s As String
         ' Mirror of bnLnkPrev_Click: this section's end takes the start of the same-numbered
         ' section in the next segment, rows 1, 3 and 5 being the End rows.
-        If curLat > 0 Then
+        If curLat > 0 AndAlso LVX.Items.Count > 0 AndAlso getAftXValue(curLat, "Start Lat:") IsNot Nothing Then
             s = getAftXValue(curLat, "Start Lat:")
             UpdateNode("End Lat:", s)
             LVX.Items(1).SubItems(1).Text = s
@@ -676,6 +678,12 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
             tmpxNode = tmpxNode.NextSibling
         Loop
 
+        If tmpxNode Is Nothing AndAlso curLat > 0 Then
+            ' The previous segment lacks this section, so its column is left blank.
+            For i = 0 To 7
+                LVX.Items(i).SubItems.Add("")
+            Next i
+        End If
         i = 0
         prevNode = aftSeg.GetXMLNode()
         tmpxNode = prevNode.FirstChild
