@@ -40,4 +40,19 @@ Public Class TSOListTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ShowListsMipNameAtStartOfFile()
+        ' The first texture name stands at the very start, with no zero byte before it.
+        File.WriteAllBytes(Path.Combine(dir, "tree.3do"), Encoding.ASCII.GetBytes("leaf.mip" & Chr(0) & "end"))
+        CL4Lib.CenteLine.setTrackDir(dir)
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Open(f, dir)
+            Using list As TSOList.frmTSOList = OpenList(f)
+                list.lbTSOs.SetSelected(0, True)
+                list.btnShow.PerformClick()
+                Assert.Equal({"leaf.mip"}, list.lbMIPs.Items.Cast(Of String)())
+            End Using
+        End Using
+    End Sub
+
 End Class

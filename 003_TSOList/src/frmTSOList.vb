@@ -61,6 +61,7 @@ Public Class frmTSOList
             If IO.File.Exists(tsoDir & "\" & tsoHandle) Then
                 ms = IO.File.OpenRead(tsoDir & "\" & tsoHandle)
                 reader = New IO.BinaryReader(ms)
+                Try
                 Do
 
                     'find mips name
@@ -81,6 +82,10 @@ Public Class frmTSOList
                                     Do
                                         byt = reader.ReadByte()
                                         If byt = 0 Then
+                                            Exit Do
+                                        End If
+                                        If ms.Position = 1 Then
+                                            ms.Seek(0, IO.SeekOrigin.Begin)
                                             Exit Do
                                         End If
                                         ms.Seek(-2, IO.SeekOrigin.Current)
@@ -109,7 +114,9 @@ Public Class frmTSOList
                     End If
                 Loop
 
-                reader.Close()
+                Finally
+                    reader.Close()
+                End Try
             Else
                 lbMIPs.Items.Add("Couldn't find " & tsoHandle & ". Maybe it's shared?")
             End If
