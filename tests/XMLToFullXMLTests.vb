@@ -55,4 +55,19 @@ Public Class XMLToFullXMLTests
         Assert.Empty(said)
     End Sub
 
+    <Fact>
+    Public Sub RunKeepsOriginalChosenAsOutputToo()
+        Directory.CreateDirectory(dir)
+        Dim org As String = Path.Combine(dir, "org.xml")
+        File.WriteAllText(org, "<tdo><ShapeDescriptor ref=""5""/></tdo>")
+        Using f As New XMLToFullXML.Form1, closer As New ModalDriver
+            f.Show()
+            f.tbXMLOrg.Text = org
+            f.tbXMLNew.Text = org
+            f.Button3.PerformClick()
+            Assert.Equal({"The output file must differ from the original file."}, closer.Texts)
+        End Using
+        Assert.Equal("<tdo><ShapeDescriptor ref=""5""/></tdo>", File.ReadAllText(org))
+    End Sub
+
 End Class

@@ -75,6 +75,10 @@ Public Class Form1
 
         'Make a copy to alter
         If File.Exists(tbXMLOrg.Text) Then
+            If String.Compare(Path.GetFullPath(tbXMLOrg.Text), Path.GetFullPath(tbXMLNew.Text), True) = 0 Then
+                MsgBox("The output file must differ from the original file.")
+                Exit Sub
+            End If
             If File.Exists(tbXMLNew.Text) Then
                 File.Delete(tbXMLNew.Text)
             End If
