@@ -388,6 +388,7 @@ Public Class ApperanceDesc
 	Private Function ReadMip(ByVal _textfile As String) As String
 		Dim file As System.IO.FileStream
 		file = System.IO.File.OpenRead(_textfile)
+		Try
 		Dim filelen As Integer = CInt(file.Length)
 
 		Dim br As New System.IO.BinaryReader(file)
@@ -398,26 +399,17 @@ Public Class ApperanceDesc
 
 		Dim c As Integer = 0
 		Dim c2 As Byte
+		Dim window As Integer
 		Dim start As Integer
 		' Scans the whole file for a four-byte marker. The scan does not stop at a match, so
 		' start ends at the last one found.
 		Do
 			c2 = br.ReadByte()
 			c = c + 1
-			If c2 = 65 Then
-				c2 = br.ReadByte()
-				c = c + 1
-				If c2 = 84 Then
-					c2 = br.ReadByte()
-					c = c + 1
-					If c2 = 65 Then
-						c2 = br.ReadByte()
-						c = c + 1
-						If c2 = 68 Then
-							start = c - 4
-						End If
-					End If
-				End If
+			' rolling window of the last four bytes read, compared to "ATAD"
+			window = (window << 8) Or c2
+			If window = &H41544144 Then
+				start = c - 4
 			End If
 			If c >= filelen Then
 				Exit Do
@@ -460,6 +452,9 @@ Public Class ApperanceDesc
 		fnDecompress2File(outfilename, ddsDataStream, ddsDataSize, mipMapCount, height, compressed, flags)
 		br.Close()
 		Return outfilename
+		Finally
+			file.Close()
+		End Try
 	End Function
 
 	Private Sub BackGroundCreated(ByVal sender As Object, ByVal e As System.EventArgs)
