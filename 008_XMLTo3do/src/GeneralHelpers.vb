@@ -49,8 +49,8 @@ Public Class BillBoardDesc
             Dim chld As Xml.XmlNode = childnode.FirstChild
             Do While Not chld Is Nothing
                 childcnt = childcnt + 1
-                ' The array grows by one slot per XML child. Element names not listed below leave
-                ' that slot Nothing.
+                ' The array grows by one slot per XML child. Element names not listed below are
+                ' reported and that slot is not counted.
                 ReDim Preserve children(childcnt - 1)
                 Dim chldname As String = chld.LocalName
                 Select Case chldname
@@ -81,6 +81,7 @@ Public Class BillBoardDesc
                 End Select
                 If children(childcnt - 1) Is Nothing Then
                     MsgBox("Error child not processed")
+                    childcnt = childcnt - 1
                 End If
 
                 chld = chld.NextSibling
@@ -210,6 +211,13 @@ Public Class BillBoardDesc
             xmnode = childxml.Clone()
             'append to children of us
             Dim xmlchld As Xml.XmlNode = xmlnode.SelectSingleNode("children")
+            If xmlchld Is Nothing Then
+                xmlchld = xmlnode.SelectSingleNode("child")
+            End If
+            If xmlchld Is Nothing Then
+                xmlchld = xmlnode.OwnerDocument.CreateElement("child")
+                xmlnode.AppendChild(xmlchld)
+            End If
             xmlchld.AppendChild(xmnode)
             'add a new child to our childern
             childcnt = childcnt + 1
