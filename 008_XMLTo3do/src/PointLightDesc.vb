@@ -50,8 +50,8 @@ Public Class PointLightDesc
             childNode = kids.FirstChild
             Dim tagname As String
             While Not childNode Is Nothing
-                ' Every sibling counts, text and comment nodes included. The array grows by one
-                ' slot per sibling.
+                ' Every sibling gets a slot first, text and comment nodes included. The array grows
+                ' by one slot per sibling.
                 childcnt = childcnt + 1
                 ReDim Preserve children(childcnt - 1)
                 tagname = childNode.LocalName
@@ -80,10 +80,12 @@ Public Class PointLightDesc
                 ElseIf tagname = "LinkDescriptor" Then
                     children(childcnt - 1) = New LinkDesc(childNode)
                 End If
-                ' A tag not listed above leaves this slot Nothing. The slot still counts in
-                ' childcnt.
+                ' A tag not listed above leaves this slot Nothing. The slot is then removed
+                ' and does not count in childcnt.
                 If children(childcnt - 1) Is Nothing Then
                     MsgBox("Error child not processed")
+                    childcnt = childcnt - 1
+                    ReDim Preserve children(childcnt - 1)
                 End If
                 childNode = childNode.NextSibling
             End While
