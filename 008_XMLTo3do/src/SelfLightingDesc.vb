@@ -129,8 +129,8 @@ Public Class SelfLightingDesc
                 ' childcnt slots, in document order.
                 childcnt = childcnt + 1
                 ReDim Preserve children(childcnt - 1)
-                ' A node whose LocalName matches no case leaves its slot Nothing. That slot still
-                ' counts in childcnt.
+                ' A node whose LocalName matches no case leaves its slot Nothing. That slot is
+                ' not counted in childcnt and is reused.
                 Select Case curchild.LocalName
                     Case "ShapeDescriptor"
                         children(childcnt - 1) = New ShapeDesc(curchild)
@@ -161,6 +161,7 @@ Public Class SelfLightingDesc
 
                 If children(childcnt - 1) Is Nothing Then
                     MsgBox("Error child not processed")
+                    childcnt = childcnt - 1
                 End If
                 curchild = curchild.NextSibling
             Loop
@@ -441,7 +442,8 @@ Public Class SelfLightingDesc
     End Function
 
     ''' <summary>
-    ''' Appends a deep copy of the pasted object's XML to this node's "children" element and wraps
+    ''' Appends a deep copy of the pasted object's XML to this node's "children" or "child" element
+    ''' (a "child" element, which the compiler reads, is created if neither exists) and wraps
     ''' it in a new LinkDesc. LoadTreeView must have run first, because the new entry is added under
     ''' curNode.
     ''' </summary>
@@ -459,6 +461,8 @@ Public Class SelfLightingDesc
             thisNode = pastexmlnode.Clone
             Dim childxmlnode As Xml.XmlNode
             childxmlnode = xmlnode.SelectSingleNode("children")
+            If childxmlnode Is Nothing Then childxmlnode = xmlnode.SelectSingleNode("child")
+            If childxmlnode Is Nothing Then childxmlnode = xmlnode.AppendChild(xmlnode.OwnerDocument.CreateElement("child"))
             childxmlnode.AppendChild(thisNode)
 
             childcnt = childcnt + 1
