@@ -141,9 +141,12 @@ Public Class StateSwitchDesc
                     Case Is = "LinkDescriptor"
                         children(childcnt - 1) = New LinkDesc(xmlNode1)
                 End Select 'Select case
-                ' An element name not listed above leaves this slot empty but still counted in
+                ' An element name not listed above leaves this slot empty and not counted in
                 ' childcnt.
-                If children(childcnt - 1) Is Nothing Then MsgBox("Error child not processed")
+                If children(childcnt - 1) Is Nothing Then
+                    MsgBox("Error child not processed")
+                    childcnt -= 1
+                End If
                 xmlNode1 = xmlNode1.NextSibling                         'move to next xmlnode
             Loop
         End If
