@@ -282,12 +282,14 @@ Public Class TextureDesc
         Dim br As BinaryReader
         Dim junk() As Byte
         Dim temp As Byte
+        Dim window As Integer
         Dim pos As Integer
         Dim subType As Integer
         Dim texturetype As Byte
         Dim outFilename As String
 
         fs = File.OpenRead(_textfile)
+        Try
 
         filelen = fs.Length
         br = New BinaryReader(fs)
@@ -298,28 +300,11 @@ Public Class TextureDesc
             temp = br.ReadByte
             i = i + 1
 
-            If temp = Asc("A") Then
+            ' rolling window of the last four bytes read, compared to "ATAD"
+            window = (window << 8) Or temp
+            If window = &H41544144 Then
 
-                temp = br.ReadByte
-                i = i + 1
-                If temp = Asc("T") Then
-
-                    temp = br.ReadByte
-                    i = i + 1
-
-                    If temp = Asc("A") Then
-
-                        temp = br.ReadByte
-                        i = i + 1
-                        If temp = Asc("D") Then
-
-                            pos = i - 4
-
-                        End If
-
-                    End If
-
-                End If
+                pos = i - 4
 
             End If
 
@@ -359,6 +344,9 @@ Public Class TextureDesc
         fnDecompress2File(outFilename, dds, ddssize, width, height, texturetype, subType)
 
         br.Close()
+        Finally
+            fs.Close()
+        End Try
 
         Return (outFilename)
 
