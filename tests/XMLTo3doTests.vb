@@ -196,6 +196,24 @@ Public Class XMLTo3doTests
         Assert.Equal(Path.Combine(dir, "links"), utils.GetLinkDir())
     End Sub
 
+    <Fact>
+    Public Sub OptionsWithANonNumericPlaneZStayOpenAndSaveNothing()
+        Dim imageDir As String = utils.GetImageDir()
+        Dim stayedOpen As Boolean = False
+        Using New ModalDriver(Sub(f)
+                                  Dim options As frmOptions = CType(f, frmOptions)
+                                  options.tbImageDir.Text = Path.Combine(dir, "images")
+                                  options.tbZPlane.Text = "abc"
+                                  options.btnOk.PerformClick()
+                                  stayedOpen = options.Visible
+                              End Sub)
+            window.ToolsOptions.PerformClick()
+        End Using
+
+        Assert.True(stayedOpen)
+        Assert.Equal(imageDir, utils.GetImageDir())
+    End Sub
+
     ''' <summary>Opens the tree's context menu on the node, as a right-click does, and returns the item named, or Nothing where it isn't offered.</summary>
     Private Function MenuItem(ByVal node As TreeNode, ByVal text As String) As MenuItem
         window.tv1.SelectedNode = node

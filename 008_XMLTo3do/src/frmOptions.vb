@@ -14,15 +14,19 @@ Public Class frmOptions
     End Sub
 
     Private Sub btnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOk.Click
+        ' Empty or non-numeric text leaves the form open with nothing saved.
+        Dim planeZ As Double
+        If Not Double.TryParse(tbZPlane.Text, planeZ) Then
+            tbZPlane.Focus()
+            Return
+        End If
         utils.setImageDir(tbImageDir.Text)
         utils.setLinkDir(tbLinkDir.Text)
         utils.SetColor(pnlColor.BackColor)
         ' CInt(True) is -1 in VB, not 1; the load path turns any nonzero value back into True.
         utils.SetPreview(CInt(cbPreview.Checked))
         utils.SetGroundPlane(CInt(cbGroundPlane.Checked))
-        ' Empty or non-numeric text throws here, after the earlier settings are already saved and
-        ' before the form closes.
-        utils.SetPlaneZ(CType(tbZPlane.Text, Double))
+        utils.SetPlaneZ(planeZ)
         Me.Close()
     End Sub
 
