@@ -90,9 +90,11 @@ Friend Class frmTalrerix
 
             'make supposed to be top node???
             ' PRAY THAT GROUP IS THE TOP NODE!!!!!!!!!!!!!!!!!!! please!!!!!
-            grabDescriptor(currNode)
-
-            FileClose(three2)
+            Try
+                grabDescriptor(currNode)
+            Finally
+                FileClose(three2)
+            End Try
 
             yy = Nothing
             currNode = Nothing
