@@ -130,6 +130,16 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
+    Public Sub AFileWithoutAnyObjectOpens()
+        Dim file As String = Path.Combine(dir, "new.xml")
+        System.IO.File.WriteAllText(file, "<tdo xmlver=""2"" />")
+        OpenModel(file)
+
+        Assert.Equal("3do", window.tv1.Nodes(0).Text)
+        Assert.Empty(window.tv1.Nodes(0).Nodes)
+    End Sub
+
+    <Fact>
     Public Sub CompileWritesTheOpenFilesTdoUnderTheNamesHandedIn()
         Dim file As String = MakeModel("model.xml")
         Dim tdoFile As String = Path.Combine(dir, "model.3do")

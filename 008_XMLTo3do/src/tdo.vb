@@ -88,6 +88,7 @@ Public Class tdo
         End If
 
         tempnode = xmlnode.FirstChild
+        If tempnode Is Nothing Then Exit Sub
 
         Select Case tempnode.LocalName
             Case "ShapeDescriptor"
