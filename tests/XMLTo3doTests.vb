@@ -516,6 +516,36 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
+    Public Sub ACommentBeforeAChildIsPassedOver()
+        Dim note As String = "<!-- note -->"
+        Dim file As String = MakeModel("model.xml", Transform("<child>" & note & Shape("moved") & "</child>") & _
+            "<BillboardDescriptor ref=""0""><child>" & note & Shape("board") & "</child></BillboardDescriptor>" & _
+            "<PointLightingDescriptor ref=""0""><child>" & note & Shape("lamp") & "</child></PointLightingDescriptor>" & _
+            "<SelfLightingDescriptor ref=""0""><headname>glow</headname><version>1</version>" & Unks(20) & "<child>" & note & Shape("glow") & "</child></SelfLightingDescriptor>")
+        OpenModel(file)
+
+        Assert.Equal(Enumerable.Repeat("Shape", 4).ToArray(), Group().Nodes.Cast(Of TreeNode).Select(Function(n) String.Join("|", Labels(n))).ToArray())
+        Assert.Equal(New String() {"moved", "board", "lamp", "glow"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+    End Sub
+
+    <Fact>
+    Public Sub ALinkIsPastedIntoAChildElement()
+        Dim file As String = MakeModel("model.xml", "<LinkDescriptor ref=""7"" />" & Transform("<child />") & "<BillboardDescriptor ref=""0""><child /></BillboardDescriptor>" & _
+            "<SelfLightingDescriptor ref=""0""><headname>glow</headname><version>1</version>" & Unks(20) & "<child /></SelfLightingDescriptor>")
+        OpenModel(file)
+        MenuItem(Group().Nodes(0), "Copy").PerformClick()
+        Using driver As New ModalDriver()
+            For i As Integer = 1 To 3
+                MenuItem(Group().Nodes(i), "Paste").PerformClick()
+            Next
+            Assert.Empty(driver.Texts)
+        End Using
+
+        Assert.Equal(Enumerable.Repeat("Link", 3).ToArray(), Group().Nodes.Cast(Of TreeNode).Skip(1).Select(Function(n) String.Join("|", Labels(n))).ToArray())
+        Assert.Equal(3, Saved(file).SelectNodes("/tdo/GroupDescriptor/children/*/child/LinkDescriptor").Count)
+    End Sub
+
+    <Fact>
     Public Sub AnAnimatedTransformUnderALodSwitchIsLoaded()
         OpenModel(MakeModel("model.xml", "<LodSwitchDescriptor ref=""0""><headname>lod</headname><version>1</version>" & Unks(8) & "<childcount>1</childcount>" & _
             "<unk_9>0</unk_9><unk_10>0</unk_10><unk_11>0</unk_11><unk_12>0</unk_12><lodArray /><children><AnimatedTransformDescriptor ref=""0"" /></children></LodSwitchDescriptor>"))

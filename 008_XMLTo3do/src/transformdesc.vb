@@ -116,7 +116,7 @@ Public Class TransformDesc
         rot_z = GetValue(valueNode)
 
         valueNode = xmlnode.SelectSingleNode("children")
-        ' The container may be named children or child. Paste only looks for children.
+        ' The container may be named children or child. Paste looks for both.
         If valueNode Is Nothing Then valueNode = xmlnode.SelectSingleNode("child")
         If Not (valueNode Is Nothing) Then
             childnode = valueNode.FirstChild
@@ -150,10 +150,11 @@ Public Class TransformDesc
                     Case "LinkDescriptor"
                         children(childcnt - 1) = New LinkDesc(childnode)
                 End Select
-                ' A node whose name is not listed above leaves its slot Nothing. The loop still
-                ' goes on to the next sibling.
+                ' A node whose name is not listed above is not counted, so its slot is reused.
+                ' The loop still goes on to the next sibling.
                 If children(childcnt - 1) Is Nothing Then
                     MsgBox("Error child not processed")
+                    childcnt = childcnt - 1
                 End If
 
                 childnode = childnode.NextSibling
@@ -420,6 +421,7 @@ Public Class TransformDesc
             ' The source node stays where it was.
             Dim newNode As Xml.XmlNode = xmlnode_template.Clone()
             Dim tmpNode As Xml.XmlNode = xmlnode.SelectSingleNode("children")
+            If tmpNode Is Nothing Then tmpNode = xmlnode.SelectSingleNode("child")
             tmpNode.AppendChild(newNode)
             childcnt = childcnt + 1
             ReDim Preserve children(childcnt - 1)
