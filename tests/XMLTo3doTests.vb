@@ -463,6 +463,21 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
+    Public Sub AMorphedVariableWithoutVerticesLeavesTheOthersApplied()
+        Dim empty As String = "<variable><name>rend_damage</name><unk_1>0</unk_1><value>24</value><vert_offset_count>0</vert_offset_count></variable>"
+        OpenModel(MakeModel("model.xml", Shape("car", verts:=MorphVerts().Replace("<variable_count>1</variable_count>", "<variable_count>2</variable_count>" & empty))))
+        window.tv1.SelectedNode = Group().Nodes(0)
+        Try
+            window.rend_damage.PerformClick()
+            window.damage_24.PerformClick()
+            Assert.Contains("6.000000;0.000000;0.000000;,", ExportX(Group().Nodes(0)))
+        Finally
+            window.rend_damage.PerformClick()
+            window.damage_24.PerformClick()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StateAndSwitchValuesAreAdded()
         Dim file As String = MakeModel("model.xml")
         OpenModel(file)

@@ -164,6 +164,9 @@ Public Class MorphedVar
         ' applied. If no entry matches, _vert is left unchanged.
         If bUpdate Then
             Dim count As Integer = 0
+            If vertcnt = 0 Then
+                Exit Sub
+            End If
             While vertIndex(count) <> _vertNum
                 count = count + 1
                 ' The bound is tested right after the step, so vertIndex is never read past
