@@ -787,6 +787,7 @@ Public Class Segment
             End If
             node = node.NextSibling
         End While
+        segPen.Dispose() : drawPen.Dispose()
         Return retVal
 
     End Function
@@ -1179,6 +1180,7 @@ Public Class Segment
             End If
             node = node.NextSibling
         End While
+        segPen.Dispose() : drawPen.Dispose()
 
         Return retVal
 
@@ -1204,7 +1206,6 @@ Public Class Segment
         Dim rEndLat As Double
         Dim st2, st3 As Integer
         Dim drawGrid As Boolean
-        Dim drawPen1 As New Pen(System.Drawing.Color.White)
         ' The section index is the last dimension because ReDim Preserve can only grow that one.
         ReDim rotate(8, 0)
         Dim pt1, pt2, pt3, pt4, pt5, pt6, pt7, pt8, pt9 As PointF
@@ -1800,15 +1801,15 @@ Public Class Segment
     End Sub
 
     ''' <summary>
-    ''' Arc length = |degrees| x 2 x 3.14159 x R / 360. Example: a right 90 (GetAngleDegrees returns
-    ''' -90) with R = 10 gives 15.70795. Straights return Radius.
+    ''' Arc length = |degrees| x 2 x pi x R / 360. Example: a right 90 (GetAngleDegrees returns
+    ''' -90) with R = 10 gives 15.70796. Straights return Radius.
     ''' </summary>
     Public Function GetSegLength()
         'returns the length of the Segment
         Dim rv As Double
         If type = 1 Or type = 2 Then
             Dim ang As Double = GetAngleDegrees()
-            rv = (Math.Sqrt(ang ^ 2) * 2 * 3.14159 * Math.Sqrt(Radius ^ 2)) / 360
+            rv = (Math.Sqrt(ang ^ 2) * 2 * CenteLine.pi * Math.Sqrt(Radius ^ 2)) / 360
         Else
             rv = Radius
         End If
@@ -1851,9 +1852,9 @@ Public Class Segment
             ang = GetAngleDegrees()
 
             If Angle < CenteLine.Radians(180.0) Then 'left
-                rv = (Math.Sqrt(ang ^ 2) * 2 * 3.14159 * Math.Sqrt((Radius - keepLat) ^ 2)) / 360
+                rv = (Math.Sqrt(ang ^ 2) * 2 * CenteLine.pi * Math.Sqrt((Radius - keepLat) ^ 2)) / 360
             Else 'right
-                rv = (Math.Sqrt(ang ^ 2) * 2 * 3.14159 * Math.Sqrt((Radius + keepAlt) ^ 2)) / 360
+                rv = (Math.Sqrt(ang ^ 2) * 2 * CenteLine.pi * Math.Sqrt((Radius + keepAlt) ^ 2)) / 360
             End If
         Else
             rv = Radius
