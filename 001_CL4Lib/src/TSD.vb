@@ -253,7 +253,7 @@ Public Class TSD
                     ' places the point across the track.
                     tmpD *= 360
                     tmpD /= 2
-                    tmpD /= 3.14159
+                    tmpD /= pi
                     tmpD /= _segments(q + 1).GetRadius(999999.99)
                     tmpD = Radians(tmpD)
 
@@ -268,7 +268,7 @@ Public Class TSD
                     ' angle runs the other way and a left (+) CL Offset moves away from the centre.
                     tmpD *= 360
                     tmpD /= 2
-                    tmpD /= 3.14159
+                    tmpD /= pi
                     tmpD /= _segments(q + 1).GetRadius(999999.99)
                     tmpD = Radians(tmpD)
 
@@ -317,6 +317,7 @@ Public Class TSD
             _myGraphics.DrawRectangle(redPen, 0, 0, CSng(unk_3), CSng(unk_4))
         End If
         _myGraphics.EndContainer(newGC)
+        redPen.Dispose() : tsdMatrix.Dispose()
 
 
     End Sub
