@@ -390,9 +390,9 @@ Public Class LPRec
         If tseg(segq + 1).GetSegType = 1 Or tseg(segq + 1).GetSegType = 2 Then
             If tseg(segq + 1).GetAngleRadians < CenteLine.Radians(180) Then
 
-                seqr *= 360 : seqr /= 2 : seqr /= 3.14159 : seqr /= tseg(segq + 1).GetRadius : seqr = CenteLine.Radians(seqr)
+                seqr *= 360 : seqr /= 2 : seqr /= CenteLine.pi : seqr /= tseg(segq + 1).GetRadius : seqr = CenteLine.Radians(seqr)
             Else
-                seqr *= 360 : seqr /= 2 : seqr /= 3.14159 : seqr /= tseg(segq + 1).GetRadius : seqr = CenteLine.Radians(seqr)
+                seqr *= 360 : seqr /= 2 : seqr /= CenteLine.pi : seqr /= tseg(segq + 1).GetRadius : seqr = CenteLine.Radians(seqr)
             End If
 
         End If
@@ -483,6 +483,7 @@ Public Class LPRec
             _myGraphics.EndContainer(v)
 
         End If
+        mypen.Dispose() : redpen.Dispose() : mymx.Dispose()
 
     End Sub
 
