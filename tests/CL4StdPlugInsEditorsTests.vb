@@ -310,6 +310,23 @@ Public Class CL4StdPlugInsEditorsTests
     End Sub
 
     <Fact>
+    Public Sub GeneralSettingsWithANorthAngleThatIsNoNumberChangeNothing()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim doc As CL4Lib.ClTrkDocument = Open(f, dir)
+            Show(f)
+            Using New ModalDriver(Sub(m)
+                                      Dim dlg As CL4StdPlugIns.frmTrackGenEdit = m
+                                      dlg.tbNightRed.Text = "5"
+                                      dlg.tbNorthAngle.Text = "north"
+                                      dlg.bnOK.PerformClick()
+                                  End Sub)
+                Call New CL4StdPlugIns.TrackGenEdit().PerformAction(f)
+            End Using
+            Assert.Equal(1.0, doc.nightred)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub TrackWizardLeavesOutATemplateWithNoText()
         File.WriteAllText(Path.Combine(dir, "CLTrackTemplates.xml"), "<CLTrackTemplates><TrackTemplate><TrackTTF>a.xtf</TrackTTF></TrackTemplate>" &
             "<TrackTemplate><Text>Plain track</Text><TrackTTF>PlainTrack.xtf</TrackTTF></TrackTemplate></CLTrackTemplates>")

@@ -19,15 +19,19 @@ Public Class frmTrackGenEdit
     End Sub
 
     Private Sub bnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnOK.Click
+        ' The numbers are read before anything is set, so text that isn't a number throws (the
+        ' editor reports it) with nothing changed and the dialog open.
+        Dim red As Double = CDbl(tbNightRed.Text)
+        Dim green As Double = CDbl(tbNightGreen.Text)
+        Dim blue As Double = CDbl(tbNightBlue.Text)
+        Dim north As Single = CSng(tbNorthAngle.Text)
+
         'set data to doc
         clDoc.night = cbNight.Checked
-
-        ' Text that isn't a number throws here, which leaves the fields already set above changed
-        ' and the dialog still open.
-        clDoc.nightred = CDbl(tbNightRed.Text)
-        clDoc.nightgreen = CDbl(tbNightGreen.Text)
-        clDoc.nightblue = CDbl(tbNightBlue.Text)
-        clDoc.northAngle = CSng(tbNorthAngle.Text)
+        clDoc.nightred = red
+        clDoc.nightgreen = green
+        clDoc.nightblue = blue
+        clDoc.northAngle = north
         mainform.OutputLine("General Setting updated.")
         Me.Close()
     End Sub
