@@ -47,13 +47,20 @@ Public Class frmTrackImageLoad
     End Sub
 
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
+        ' The numbers are read before anything is set, so text that isn't a number throws (the
+        ' editor reports it) with nothing changed and the dialog open.
+        Dim locX As Integer = CInt(Me.tbLocX.Text)
+        Dim locY As Integer = CInt(Me.tbLocY.Text)
+        Dim sizX As Integer = CInt(Me.tbSizX.Text)
+        Dim sizY As Integer = CInt(Me.tbSizY.Text)
+        Dim rot As Integer = CInt(Me.tbRot.Text)
         clDoc.ImageFile = Me.tbImageFile.Text
         clDoc.trkBMP = New Bitmap(clDoc.ImageFile)
-        clDoc.trkLocX = CInt(Me.tbLocX.Text)
-        clDoc.trklocY = CInt(Me.tbLocY.Text)
-        clDoc.trkSizX = CInt(Me.tbSizX.Text)
-        clDoc.trkSizY = CInt(Me.tbSizY.Text)
-        clDoc.trkrot = CInt(Me.tbRot.Text)
+        clDoc.trkLocX = locX
+        clDoc.trklocY = locY
+        clDoc.trkSizX = sizX
+        clDoc.trkSizY = sizY
+        clDoc.trkrot = rot
         ' The track views draw the image under the track on their next paint.
         mainform.Invalidate(True)
         Me.Close()
