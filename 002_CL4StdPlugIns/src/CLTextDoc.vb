@@ -19,6 +19,7 @@ Public Class BankEdit
             frm.SetProperties(trkDoc.segCount)
             frm.ShowDialog(f)
         End If
+        frm.Dispose()
     End Sub
 End Class
 Public Class BankTransEdit
@@ -36,6 +37,7 @@ Public Class BankTransEdit
             frm.SetProp(f)
             frm.ShowDialog(f)
         End If
+        frm.Dispose()
     End Sub
 End Class
 ''' <summary>
