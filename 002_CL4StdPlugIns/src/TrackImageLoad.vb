@@ -18,6 +18,7 @@ Public Class TrackImageLoad
             TILDlg.SetDocument(inDoc)
             TILDlg.ShowDialog(f)
         End If
+        TILDlg.Dispose()
     End Sub
 
 End Class
