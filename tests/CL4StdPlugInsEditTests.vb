@@ -28,6 +28,24 @@ Public Class CL4StdPlugInsEditTests
     End Sub
 
     <Fact>
+    Public Sub DeletedSegmentIsLeftOutOfTheSavedTrack()
+        Dim doc As ClTrkDocument = CL4LibModelTests.NewTrack(dir, 3)
+        Using f As New CL4StdPlugIns.frmSegmentEdit
+            f.SetDocument(doc)
+            f.Show()
+            f.tvS.SelectedNode = f.tvS.Nodes(0).Nodes(1)
+            Using New ModalDriver(DialogResult.Yes)
+                ClickMenu(f, "mnuDel")
+            End Using
+            ' File > Save while the segment editor's tab is shown.
+            doc.Save()
+        End Using
+        Dim saved As New Xml.XmlDocument
+        saved.Load(doc.FileName)
+        Assert.Equal(2, saved.SelectNodes("//SegmentDescriptor").Count)
+    End Sub
+
+    <Fact>
     Public Sub ValidateChecksARightCurveAgainstItsCentreSide()
         Dim doc As ClTrkDocument = CL4LibModelTests.NewTrack(dir, 1)
         ' Radius 40, centre on the right (negative) side: lat 50 is the outside, lat -45 beyond the centre.

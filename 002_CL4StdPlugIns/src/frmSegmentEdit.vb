@@ -170,6 +170,7 @@ Public Class frmSegmentEdit
         f.setProperties(LVS_Items(0).Text, LVS_Items(0).SubItems(1).Text)
         f.ShowDialog()
         Dim result As String = f.getProperites()
+        f.Dispose()
         If Not result = "" Then
             Dim test As Double
             ' Angle properties are checked in radians whatever unit is shown. The absolute value
@@ -293,6 +294,12 @@ Public Class frmSegmentEdit
 
 
         End If
+        Pen1.Dispose()
+        Pen2.Dispose()
+        Pen3.Dispose()
+        BrushW.Dispose()
+        BrushR.Dispose()
+        smallerfont.Dispose()
 
 
     End Sub
@@ -613,6 +620,8 @@ Public Class frmSegmentEdit
                     End If
                 Next
                 segcount = count
+                clDoc.segments = segments
+                clDoc.segCount = segcount
                 ' The selection moves to the preceding segment, or to 1 when the first one was
                 ' deleted.
                 curseg = curseg - 1
