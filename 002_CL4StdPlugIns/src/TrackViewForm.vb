@@ -133,6 +133,7 @@ Public Class TrackViewForm
         f.setProperties(item.Text, item.SubItems(1).Text)
         f.ShowDialog()
         Dim newValue As String = f.getProperites()
+        f.Dispose()
         If newValue <> "" Then
             item.SubItems(1).Text = newValue
             obj.UpdateProp(item.Text, newValue)
@@ -169,6 +170,7 @@ Public Class TrackViewForm
         For i As Integer = 1 To clDoc.segCount
             clDoc.segments(i).DrawSF(g, False)
         Next
+        pen.Dispose()
     End Sub
 
     Protected Sub Redraw()
