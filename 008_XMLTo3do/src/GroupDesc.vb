@@ -112,7 +112,7 @@ Public Class GroupDesc
                 childcnt += 1
                 ReDim Preserve children(childcnt - 1)
                 ' An element name not listed here leaves its slot Nothing. The message is shown,
-                ' but the slot still counts in childcnt.
+                ' and the slot is not counted in childcnt.
                 Select Case childNode.LocalName
                     Case "ShapeDescriptor"
                         children(childcnt - 1) = New ShapeDesc(childNode)
@@ -140,7 +140,10 @@ Public Class GroupDesc
                         children(childcnt - 1) = New LinkDesc(childNode)
                 End Select
 
-                If children(childcnt - 1) Is Nothing Then MsgBox("Error child not processed")
+                If children(childcnt - 1) Is Nothing Then
+                    MsgBox("Error child not processed")
+                    childcnt -= 1
+                End If
                 childNode = childNode.NextSibling
             Loop
         End If
