@@ -175,7 +175,7 @@ Public Class LodSwitchDesc
 				childcnt += 1
 				ReDim Preserve children(childcnt - 1)
 				' The match is exact on the local name. An unmatched name leaves its slot
-				' Nothing but still counts in childcnt.
+				' Nothing and is not counted in childcnt.
 				Select Case temp.LocalName
 					Case "ShapeDescriptor"
 						children(childcnt - 1) = New ShapeDesc(temp)
@@ -204,6 +204,7 @@ Public Class LodSwitchDesc
 				End Select
 				If children(childcnt - 1) Is Nothing Then
 					MsgBox("Error child not processed")
+					childcnt -= 1
 				End If
 				temp = temp.NextSibling
 			Loop
