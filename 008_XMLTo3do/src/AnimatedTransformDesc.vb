@@ -152,6 +152,7 @@ Public Class AnimatedTransformDesc
             End Select
             If children(childcnt - 1) Is Nothing Then
                 MsgBox("Error child not processed")
+                childcnt = childcnt - 1
             End If
 
             curchildnode = curchildnode.NextSibling
