@@ -83,6 +83,16 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
+    Public Sub AnEditOfAnEmptyValueIsSaved()
+        Dim file As String = MakeModel("model.xml", Shape(""))
+        OpenModel(file)
+        window.tv1.SelectedNode = Group().Nodes(0)
+        EditProperty(0, "rear")
+
+        Assert.Equal(New String() {"rear"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+    End Sub
+
+    <Fact>
     Public Sub AModelWithEmptyTextureSlotsIsSavedWithThem()
         Dim file As String = MakeModel("model.xml", System.Text.RegularExpressions.Regex.Replace(Shape("left"), "<TextureDescriptor.*?</TextureDescriptor>", "<TextureDescriptor>[Empty texture]</TextureDescriptor>"))
         OpenModel(file)

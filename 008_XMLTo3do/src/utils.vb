@@ -1,7 +1,7 @@
 ''' <summary>
-''' All settings are string values under one subkey of HKEY_LOCAL_MACHINE. Each getter and setter
-''' reopens it with CreateSubKey, which creates the key on first use, so even a read needs write
-''' access to that hive.
+''' All settings are string values under one subkey of HKEY_LOCAL_MACHINE. Each getter opens it
+''' read-only and gives its default when the key is missing; each setter creates it with
+''' CreateSubKey. Each closes the key.
 ''' </summary>
 Module utils
 
@@ -20,12 +20,14 @@ Module utils
     End Function
 
     ''' <summary>
-    ''' Only replaces existing text, so an element with no child is left unchanged. node must not be
-    ''' Nothing.
+    ''' Replaces the first child's text, or adds a text node to an element with no child. node must
+    ''' not be Nothing.
     ''' </summary>
     Public Sub SetValue(ByVal node As Xml.XmlNode, ByVal _val As String)
         If Not (node.FirstChild Is Nothing) Then
             node.FirstChild.Value = _val
+        Else
+            node.AppendChild(node.OwnerDocument.CreateTextNode(_val))
         End If
     End Sub
 
@@ -35,11 +37,15 @@ Module utils
 
         localMachine = Microsoft.Win32.Registry.LocalMachine
 
-        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+        p_key = localMachine.OpenSubKey("Software\LanveNor\MX")
 
         If Not (p_key Is Nothing) Then
-            Return CType(p_key.GetValue("ImageDir", "c:\"), String)
+            Dim res As String = CType(p_key.GetValue("ImageDir", "c:\"), String)
+            p_key.Close()
+            Return res
         End If
+
+        Return "c:\"
 
     End Function
 
@@ -53,6 +59,7 @@ Module utils
 
         If Not (p_key Is Nothing) Then
             p_key.SetValue("ImageDir", _dir)
+            p_key.Close()
         End If
 
     End Function
@@ -66,10 +73,12 @@ Module utils
 
         localMachine = Microsoft.Win32.Registry.LocalMachine
 
-        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+        p_key = localMachine.OpenSubKey("Software\LanveNor\MX")
 
         If Not (p_key Is Nothing) Then
-            Return p_key.GetValue("FilePath", "C:\")
+            Dim res As Object = p_key.GetValue("FilePath", "C:\")
+            p_key.Close()
+            Return res
         End If
 
         Return "C:\"
@@ -86,6 +95,7 @@ Module utils
 
         If Not (p_key Is Nothing) Then
             p_key.SetValue("FilePath", _filePath)
+            p_key.Close()
         End If
 
     End Sub
@@ -101,14 +111,15 @@ Module utils
         Dim val As String
         Dim retColor As Color
 
-        retColor = New Color
+        retColor = Color.Blue
 
         localMachine = Microsoft.Win32.Registry.LocalMachine
 
-        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+        p_key = localMachine.OpenSubKey("Software\LanveNor\MX")
 
         If Not (p_key Is Nothing) Then
             val = CType(p_key.GetValue("BGColor", CStr(Color.Blue.ToArgb)), String)
+            p_key.Close()
             retColor = Color.FromArgb(CInt(val))
         End If
 
@@ -126,6 +137,7 @@ Module utils
 
         If Not (p_key Is Nothing) Then
             p_key.SetValue("BGColor", CStr(_color.ToArgb))
+            p_key.Close()
         End If
 
     End Function
@@ -143,10 +155,11 @@ Module utils
 
         localMachine = Microsoft.Win32.Registry.LocalMachine
 
-        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+        p_key = localMachine.OpenSubKey("Software\LanveNor\MX")
 
         If Not (p_key Is Nothing) Then
             val = CType(p_key.GetValue("Preview", CStr(1)), String)
+            p_key.Close()
             res = CInt(val)
         End If
 
@@ -164,6 +177,7 @@ Module utils
 
         If Not (p_key Is Nothing) Then
             p_key.SetValue("Preview", CStr(_preview))
+            p_key.Close()
         End If
 
     End Function
@@ -174,11 +188,15 @@ Module utils
 
         localMachine = Microsoft.Win32.Registry.LocalMachine
 
-        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+        p_key = localMachine.OpenSubKey("Software\LanveNor\MX")
 
         If Not (p_key Is Nothing) Then
-            Return CType(p_key.GetValue("LinkDir", "c:\"), String)
+            Dim res As String = CType(p_key.GetValue("LinkDir", "c:\"), String)
+            p_key.Close()
+            Return res
         End If
+
+        Return "c:\"
 
     End Function
 
@@ -192,6 +210,7 @@ Module utils
 
         If Not (p_key Is Nothing) Then
             p_key.SetValue("LinkDir", _dir)
+            p_key.Close()
         End If
 
     End Function
@@ -209,10 +228,11 @@ Module utils
 
         localMachine = Microsoft.Win32.Registry.LocalMachine
 
-        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+        p_key = localMachine.OpenSubKey("Software\LanveNor\MX")
 
         If Not (p_key Is Nothing) Then
             val = CType(p_key.GetValue("GroundPlane", CStr(1)), String)
+            p_key.Close()
             res = CInt(val)
         End If
 
@@ -230,6 +250,7 @@ Module utils
 
         If Not (p_key Is Nothing) Then
             p_key.SetValue("GroundPlane", CStr(_plane))
+            p_key.Close()
         End If
 
     End Function
@@ -244,12 +265,15 @@ Module utils
         Dim val As String
         Dim res As Double
 
+        res = -0.5
+
         localMachine = Microsoft.Win32.Registry.LocalMachine
 
-        p_key = localMachine.CreateSubKey("Software\LanveNor\MX")
+        p_key = localMachine.OpenSubKey("Software\LanveNor\MX")
 
         If Not (p_key Is Nothing) Then
             val = CType(p_key.GetValue("Zmin", CStr(-0.5)), String)
+            p_key.Close()
             res = CDbl(val)
         End If
 
@@ -267,6 +291,7 @@ Module utils
 
         If Not (p_key Is Nothing) Then
             p_key.SetValue("Zmin", CStr(_zmin))
+            p_key.Close()
         End If
 
     End Function
