@@ -243,9 +243,9 @@ Public Class TSO
         ' Drawn inside the container, so the label moves and turns with the object.
         _myGraphics.DrawString("(" & _tsonum & ")", boxFont, currentfontbrush, -10, 5)
         Finally
-        _myGraphics.EndContainer(mycontainer)
-        myPen.Dispose() : boxPen.Dispose() : boxFont.Dispose()
-        boxFontBrush.Dispose() : highlightfontbrush.Dispose() : rotTransMatrix.Dispose()
+            _myGraphics.EndContainer(mycontainer)
+            myPen.Dispose() : boxPen.Dispose() : boxFont.Dispose()
+            boxFontBrush.Dispose() : highlightfontbrush.Dispose() : rotTransMatrix.Dispose()
         End Try
     End Sub
 
@@ -300,7 +300,7 @@ Public Class TSO
             datafilefooter = br.ReadInt32()
             boundsKnown = numvertices > 0
             Finally
-            br.Close()
+                br.Close()
             End Try
         End If
 
