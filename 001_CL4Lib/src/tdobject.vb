@@ -90,8 +90,8 @@ Public Class TDObject
     ''' uses the position; drawOH ignores it.
     ''' </summary>
     Public Sub Rotate(ByVal angle As Double)
-        Dim sin_t As Double = Math.Sin(angle * 3.141592654 / 180)
-        Dim cos_t As Double = Math.Cos(angle * 3.141592654 / 180)
+        Dim sin_t As Double = Math.Sin(angle * CenteLine.pi / 180)
+        Dim cos_t As Double = Math.Cos(angle * CenteLine.pi / 180)
         Dim tempx As Double = (position_x * cos_t) - (position_z * sin_t)
         Dim tempy As Double = (position_x * sin_t) + (position_z * cos_t)
         position_z = tempy
