@@ -139,28 +139,28 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
         Do Until tmpxNode Is Nothing
             If tmpxNode.Name = "X_SectionDescriptor" Then
                 If (i + 1) = curLat Then
-                    Dim startLatNode, endLatNode, startAltNode, _
-                    endAltNode, startSlopeNode, endSlopeNode As XmlNode
+                    Dim startAltNode, endLatNode, startSlopeNode, _
+                    endAltNode, endSlopeNode, midNode2 As XmlNode
                     Dim freakBit2Node, freakBit3Node, midNode As XmlNode
-                    Dim prevNode As XmlNode
+                    Dim startLatNode As XmlNode
 
-                    prevNode = tmpxNode.FirstChild
-                    startLatNode = prevNode.NextSibling
+                    startLatNode = tmpxNode.FirstChild
                     startAltNode = startLatNode.NextSibling
-                    endLatNode = startAltNode.NextSibling
+                    startSlopeNode = startAltNode.NextSibling
+                    endLatNode = startSlopeNode.NextSibling
                     endAltNode = endLatNode.NextSibling
-                    startSlopeNode = endAltNode.NextSibling
-                    freakBit2Node = startSlopeNode.NextSibling
+                    endSlopeNode = endAltNode.NextSibling
+                    freakBit2Node = endSlopeNode.NextSibling
                     midNode = freakBit2Node.NextSibling
                     freakBit3Node = midNode.NextSibling
-                    endSlopeNode = freakBit2Node.NextSibling
+                    midNode2 = freakBit2Node.NextSibling
 
-                    sLat = CenteLine.GetValue(prevNode)
+                    sLat = CenteLine.GetValue(startLatNode)
                     eLat = CenteLine.GetValue(endLatNode)
-                    sAlt = CenteLine.GetValue(startLatNode)
+                    sAlt = CenteLine.GetValue(startAltNode)
                     eAlt = CenteLine.GetValue(endAltNode)
-                    sSlope = CenteLine.GetValue(startAltNode)
-                    eSlope = CenteLine.GetValue(startSlopeNode)
+                    sSlope = CenteLine.GetValue(startSlopeNode)
+                    eSlope = CenteLine.GetValue(endSlopeNode)
                     FB2 = CenteLine.GetValue(freakBit2Node)
                     FB3 = CenteLine.GetValue(freakBit3Node)
                     LVX.Items.Clear()
@@ -305,43 +305,43 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
     ''' </summary>
     Public Sub UpdateNode(ByVal _prop As String, ByVal _editValue As String)
         Dim i As Integer = 0
-        Dim startLatNode, endLatNode, startAltNode, _
-        endAltNode, startSlopeNode, endSlopeNode As XmlNode
+        Dim startAltNode, endLatNode, startSlopeNode, _
+        endAltNode, endSlopeNode, midNode2 As XmlNode
 
         Dim freakBit2Node, freakBit3Node, midNode As XmlNode
-        Dim prevNode As XmlNode
+        Dim startLatNode As XmlNode
         Dim tmpxNode As XmlNode
         tmpxNode = xmlNode.FirstChild
 
         Do Until tmpxNode Is Nothing
             If tmpxNode.Name = "X_SectionDescriptor" Then
                 If (i + 1) = curLat Then
-                    prevNode = tmpxNode.FirstChild
-                    startLatNode = prevNode.NextSibling
+                    startLatNode = tmpxNode.FirstChild
                     startAltNode = startLatNode.NextSibling
-                    endLatNode = startAltNode.NextSibling
+                    startSlopeNode = startAltNode.NextSibling
+                    endLatNode = startSlopeNode.NextSibling
                     endAltNode = endLatNode.NextSibling
-                    startSlopeNode = endAltNode.NextSibling
-                    freakBit2Node = startSlopeNode.NextSibling
+                    endSlopeNode = endAltNode.NextSibling
+                    freakBit2Node = endSlopeNode.NextSibling
                     midNode = freakBit2Node.NextSibling
                     freakBit3Node = midNode.NextSibling
-                    endSlopeNode = freakBit2Node.NextSibling
+                    midNode2 = freakBit2Node.NextSibling
                     ' The labels must match the list texts in tvX_AfterSelect exactly, including
                     ' the colon, since the edited row's text is passed straight in. An unknown
                     ' label writes nothing.
                     Select Case _prop
                         Case "Start Lat:"
-                            CenteLine.SetValue(prevNode, _editValue)
+                            CenteLine.SetValue(startLatNode, _editValue)
                         Case "End Lat:"
                             CenteLine.SetValue(endLatNode, _editValue)
                         Case "Start Alt:"
-                            CenteLine.SetValue(startLatNode, _editValue)
+                            CenteLine.SetValue(startAltNode, _editValue)
                         Case "End Alt:"
                             CenteLine.SetValue(endAltNode, _editValue)
                         Case "Start Slope:"
-                            CenteLine.SetValue(startAltNode, _editValue)
-                        Case "End Slope:"
                             CenteLine.SetValue(startSlopeNode, _editValue)
+                        Case "End Slope:"
+                            CenteLine.SetValue(endSlopeNode, _editValue)
                         Case "Freak Bit 2:"
                             CenteLine.SetValue(freakBit2Node, _editValue)
                         Case "Freak Bit 3:"
@@ -400,34 +400,34 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
     ''' </summary>
     Public Function getXValue(ByVal _section As Integer, ByVal _prop As String)
         Dim i As Integer = 0
-        Dim prevNode As XmlNode
-        Dim startLatNode, endLatNode, startAltNode As XmlNode
-        Dim endAltNode, startSlopeNode As XmlNode
+        Dim startLatNode As XmlNode
+        Dim startAltNode, endLatNode, startSlopeNode As XmlNode
+        Dim endAltNode, endSlopeNode As XmlNode
         Dim tmpxNode As XmlNode
         tmpxNode = xmlNode.FirstChild
 
         Do Until tmpxNode Is Nothing
             If tmpxNode.Name = "X_SectionDescriptor" Then
                 If (i + 1) = _section Then
-                    prevNode = tmpxNode.FirstChild
-                    startLatNode = prevNode.NextSibling
+                    startLatNode = tmpxNode.FirstChild
                     startAltNode = startLatNode.NextSibling
-                    endLatNode = startAltNode.NextSibling
+                    startSlopeNode = startAltNode.NextSibling
+                    endLatNode = startSlopeNode.NextSibling
                     endAltNode = endLatNode.NextSibling
-                    startSlopeNode = endAltNode.NextSibling
+                    endSlopeNode = endAltNode.NextSibling
                     Select Case _prop
                         Case "Start Lat:"
-                            Return CenteLine.GetValue(prevNode)
+                            Return CenteLine.GetValue(startLatNode)
                         Case "End Lat:"
                             Return CenteLine.GetValue(endLatNode)
                         Case "Start Alt:"
-                            Return CenteLine.GetValue(startLatNode)
+                            Return CenteLine.GetValue(startAltNode)
                         Case "End Alt:"
                             Return CenteLine.GetValue(endAltNode)
                         Case "Start Slope:"
-                            Return CenteLine.GetValue(startAltNode)
-                        Case "End Slope:"
                             Return CenteLine.GetValue(startSlopeNode)
+                        Case "End Slope:"
+                            Return CenteLine.GetValue(endSlopeNode)
                     End Select
 
                     Exit Do
@@ -445,34 +445,34 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
     ''' </summary>
     Public Function getPrevXValue(ByVal _section As Integer, ByVal _prop As String)
         Dim i As Integer = 0
-        Dim prevNode As XmlNode
-        Dim startLatNode, endLatNode, startAltNode As XmlNode
-        Dim endAltNode, startSlopeNode As XmlNode
+        Dim startLatNode As XmlNode
+        Dim startAltNode, endLatNode, startSlopeNode As XmlNode
+        Dim endAltNode, endSlopeNode As XmlNode
         Dim tmpxNode As XmlNode
         tmpxNode = prevSeg.GetXMLNode().FirstChild
 
         Do Until tmpxNode Is Nothing
             If tmpxNode.Name = "X_SectionDescriptor" Then
                 If (i + 1) = _section Then
-                    prevNode = tmpxNode.FirstChild
-                    startLatNode = prevNode.NextSibling
+                    startLatNode = tmpxNode.FirstChild
                     startAltNode = startLatNode.NextSibling
-                    endLatNode = startAltNode.NextSibling
+                    startSlopeNode = startAltNode.NextSibling
+                    endLatNode = startSlopeNode.NextSibling
                     endAltNode = endLatNode.NextSibling
-                    startSlopeNode = endAltNode.NextSibling
+                    endSlopeNode = endAltNode.NextSibling
                     Select Case _prop
                         Case "Start Lat:"
-                            Return CenteLine.GetValue(prevNode)
+                            Return CenteLine.GetValue(startLatNode)
                         Case "End Lat:"
                             Return CenteLine.GetValue(endLatNode)
                         Case "Start Alt:"
-                            Return CenteLine.GetValue(startLatNode)
+                            Return CenteLine.GetValue(startAltNode)
                         Case "End Alt:"
                             Return CenteLine.GetValue(endAltNode)
                         Case "Start Slope:"
-                            Return CenteLine.GetValue(startAltNode)
-                        Case "End Slope:"
                             Return CenteLine.GetValue(startSlopeNode)
+                        Case "End Slope:"
+                            Return CenteLine.GetValue(endSlopeNode)
                     End Select
 
                     Exit Do
@@ -489,34 +489,34 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
     ''' </summary>
     Public Function getAftXValue(ByVal _section As Integer, ByVal _prop As String)
         Dim i As Integer = 0
-        Dim prevNode As XmlNode
-        Dim startLatNode, endLatNode, startAltNode As XmlNode
-        Dim endAltNode, startSlopeNode As XmlNode
+        Dim startLatNode As XmlNode
+        Dim startAltNode, endLatNode, startSlopeNode As XmlNode
+        Dim endAltNode, endSlopeNode As XmlNode
         Dim tmpxNode As XmlNode
         tmpxNode = aftSeg.GetXMLNode().FirstChild
 
         Do Until tmpxNode Is Nothing
             If tmpxNode.Name = "X_SectionDescriptor" Then
                 If (i + 1) = _section Then
-                    prevNode = tmpxNode.FirstChild
-                    startLatNode = prevNode.NextSibling
+                    startLatNode = tmpxNode.FirstChild
                     startAltNode = startLatNode.NextSibling
-                    endLatNode = startAltNode.NextSibling
+                    startSlopeNode = startAltNode.NextSibling
+                    endLatNode = startSlopeNode.NextSibling
                     endAltNode = endLatNode.NextSibling
-                    startSlopeNode = endAltNode.NextSibling
+                    endSlopeNode = endAltNode.NextSibling
                     Select Case _prop
                         Case "Start Lat:"
-                            Return CenteLine.GetValue(prevNode)
+                            Return CenteLine.GetValue(startLatNode)
                         Case "End Lat:"
                             Return CenteLine.GetValue(endLatNode)
                         Case "Start Alt:"
-                            Return CenteLine.GetValue(startLatNode)
+                            Return CenteLine.GetValue(startAltNode)
                         Case "End Alt:"
                             Return CenteLine.GetValue(endAltNode)
                         Case "Start Slope:"
-                            Return CenteLine.GetValue(startAltNode)
-                        Case "End Slope:"
                             Return CenteLine.GetValue(startSlopeNode)
+                        Case "End Slope:"
+                            Return CenteLine.GetValue(endSlopeNode)
                     End Select
 
                     Exit Do
@@ -633,8 +633,8 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
         prevNode = prevSeg.GetXMLNode()
         Dim s, e, sl As Double
         Dim i As Integer
-        Dim sLatNode, eLatNode, sAltNode As XmlNode
-        Dim eAltNode, sSlopeNode, eSlopeNode As XmlNode
+        Dim sAltNode, eLatNode, sSlopeNode As XmlNode
+        Dim eAltNode, sLatNode, eSlopeNode As XmlNode
         Dim fbt2Node, fbt3Node, midNode, nextNode As XmlNode
 
         Dim tmpxNode As XmlNode
@@ -643,21 +643,21 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
         Do Until tmpxNode Is Nothing
             If tmpxNode.Name = "X_SectionDescriptor" Then
                 If (i + 1) = curLat Then
-                    sSlopeNode = tmpxNode.FirstChild
-                    sLatNode = sSlopeNode.NextSibling
+                    sLatNode = tmpxNode.FirstChild
                     sAltNode = sLatNode.NextSibling
-                    eLatNode = sAltNode.NextSibling
+                    sSlopeNode = sAltNode.NextSibling
+                    eLatNode = sSlopeNode.NextSibling
                     eAltNode = eLatNode.NextSibling
                     eSlopeNode = eAltNode.NextSibling
                     fbt2Node = eSlopeNode.NextSibling
                     midNode = fbt2Node.NextSibling
                     fbt3Node = midNode.NextSibling
                     nextNode = fbt2Node.NextSibling
-                    s = CenteLine.GetValue(sSlopeNode)
+                    s = CenteLine.GetValue(sLatNode)
                     sa = CenteLine.GetValue(eLatNode)
-                    e = CenteLine.GetValue(sLatNode)
+                    e = CenteLine.GetValue(sAltNode)
                     ea = CenteLine.GetValue(eAltNode)
-                    sl = CenteLine.GetValue(sAltNode)
+                    sl = CenteLine.GetValue(sSlopeNode)
                     es = CenteLine.GetValue(eSlopeNode)
                     fb2 = CenteLine.GetValue(fbt2Node)
                     fb3 = CenteLine.GetValue(fbt3Node)
@@ -690,21 +690,21 @@ Partial Public Class frmXSectionEdit : Inherits CLTrkDocForm
         Do Until tmpxNode Is Nothing
             If tmpxNode.Name = "X_SectionDescriptor" Then
                 If (i + 1) = curLat Then
-                    sSlopeNode = tmpxNode.FirstChild
-                    sLatNode = sSlopeNode.NextSibling
+                    sLatNode = tmpxNode.FirstChild
                     sAltNode = sLatNode.NextSibling
-                    eLatNode = sAltNode.NextSibling
+                    sSlopeNode = sAltNode.NextSibling
+                    eLatNode = sSlopeNode.NextSibling
                     eAltNode = eLatNode.NextSibling
                     eSlopeNode = eAltNode.NextSibling
                     fbt2Node = eSlopeNode.NextSibling
                     midNode = fbt2Node.NextSibling
                     fbt3Node = midNode.NextSibling
                     nextNode = fbt2Node.NextSibling
-                    s = CenteLine.GetValue(sSlopeNode)
+                    s = CenteLine.GetValue(sLatNode)
                     sa = CenteLine.GetValue(eLatNode)
-                    e = CenteLine.GetValue(sLatNode)
+                    e = CenteLine.GetValue(sAltNode)
                     ea = CenteLine.GetValue(eAltNode)
-                    sl = CenteLine.GetValue(sAltNode)
+                    sl = CenteLine.GetValue(sSlopeNode)
                     es = CenteLine.GetValue(eSlopeNode)
                     fb2 = CenteLine.GetValue(fbt2Node)
                     fb3 = CenteLine.GetValue(fbt3Node)
