@@ -154,13 +154,13 @@ Partial Public Class frmFSectionEdit
 
     End Sub
     Private Sub tvF_AfterSelect(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tvF.AfterSelect
-        Dim borodin As TreeNode = e.Node
-        Dim str As String = borodin.Text
+        Dim selNode As TreeNode = e.Node
+        Dim str As String = selNode.Text
         Dim index As Integer
         Dim obj As Object
         Dim parentNode As TreeNode
         curNode = e.Node
-        obj = borodin.Tag
+        obj = selNode.Tag
         LVF.Items.Clear()
         LVF.BeginUpdate()
         ' The Prev and Aft columns are hidden unless a surface is selected.
@@ -179,10 +179,10 @@ Partial Public Class frmFSectionEdit
             ' Appearance and texture-coordinate nodes sit directly under a surface node; the other
             ' two types sit one level deeper.
             If TypeOf obj Is ApperanceDesc Or TypeOf obj Is TexCoordDesc Then
-                parentNode = borodin.Parent
+                parentNode = selNode.Parent
             End If
             If TypeOf obj Is MysteryCoord Or TypeOf obj Is Evil Then
-                parentNode = borodin.Parent.Parent
+                parentNode = selNode.Parent.Parent
             End If
 
             If Not parentNode Is Nothing Then
