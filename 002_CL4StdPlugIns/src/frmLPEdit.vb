@@ -169,7 +169,7 @@ Partial Public Class frmLPEdit
     Private Sub pbLP_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles pbLP.Paint
         Dim i As Integer
         Dim g As Graphics = e.Graphics()
-        Dim pencup As New Pen(Color.Blue, 1)
+        Dim penblue As New Pen(Color.Blue, 1)
         Dim penred As New Pen(Color.Red, 1)
         ' GDI+ prepends each transform, so points are rotated first, then scaled, then moved.
         ' Rotation therefore turns about the crosshair drawn below, which sits at pixel (400 +
@@ -179,9 +179,9 @@ Partial Public Class frmLPEdit
         g.ScaleTransform((zoom / 4), (zoom / 4))
         g.RotateTransform(rotate)
 
-        g.DrawLine(pencup, 0, -10, 0, 10)
-        g.DrawLine(pencup, -10, 0, 10, 0)
-        With pencup
+        g.DrawLine(penblue, 0, -10, 0, 10)
+        g.DrawLine(penblue, -10, 0, 10, 0)
+        With penblue
             ' Segments are indexed from 1 to segcount, so slot 0 is never drawn.
             For i = 1 To segcount
                 segments(i).DrawFSection(g, clDoc.flevel)
@@ -191,11 +191,11 @@ Partial Public Class frmLPEdit
                     ' Segments of type 1 or 2 are drawn as curves. Every other type gets a
                     ' straight start-to-end line.
                     If (segments(i).GetSegType() = 1 Or segments(i).GetSegType() = 2) Then
-                        segments(i).DrawCurve(g, pencup, True)
+                        segments(i).DrawCurve(g, penblue, True)
                     Else
                         ' Y is negated so track coordinates, with Y pointing up, draw correctly on
                         ' a surface whose Y grows downward.
-                        g.DrawLine(pencup, CInt(segments(i).GetSX(999999.99)), CInt(-segments(i).GetSY(999999.99)), CInt(segments(i).GetEX(999999.99)), CInt(-segments(i).GetEY(999999.99)))
+                        g.DrawLine(penblue, CInt(segments(i).GetSX(999999.99)), CInt(-segments(i).GetSY(999999.99)), CInt(segments(i).GetEX(999999.99)), CInt(-segments(i).GetEY(999999.99)))
                     End If
                 End If
             Next
@@ -207,7 +207,7 @@ Partial Public Class frmLPEdit
             ' is drawn.
             If (curLPRec > 0) Then LP.Draw(g, curLPRec - 1)
         End If
-        pencup.Dispose()
+        penblue.Dispose()
         penred.Dispose()
     End Sub
 
