@@ -67,7 +67,7 @@ Public Class frmBankEdit
         endseg = NumSegEnd.Value
         ' Non-numeric section text makes CType throw here, before any segment changes.
         section = CType(tbSection.Text, Integer)
-        angle = CType(tbAngle.Value, Integer)
+        angle = tbAngle.Value
 
         Dim TrkDoc As ClTrkDocument = Me.GetDocument
 

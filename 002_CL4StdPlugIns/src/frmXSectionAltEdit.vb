@@ -50,7 +50,7 @@ Public Class frmXSectionAltEdit
         clDoc = GetDocument()
         Me.Text = clDoc.FileName
 
-        segments = CType(clDoc.segments, Segment())
+        segments = clDoc.segments
         segcount = clDoc.segCount
         curseg = clDoc.curSeg
         ' Segment numbering starts at 1, so a document reporting 0 still opens on the first
@@ -71,7 +71,7 @@ Public Class frmXSectionAltEdit
             aftSeg = segments(curseg + 1)
         End If
         '--- Store XML Node in Variable ---
-        xmlNode = CType(segment.GetXMLNode, Xml.XmlNode)
+        xmlNode = segment.GetXMLNode
 
 
         zoom = 4
@@ -134,7 +134,7 @@ Public Class frmXSectionAltEdit
 
         xmlindx = 0
 
-        tvX.Nodes.Add(New TreeNode(CStr("X-Sections")))
+        tvX.Nodes.Add(New TreeNode("X-Sections"))
 
         node = xmlNode.FirstChild
 
@@ -1038,7 +1038,7 @@ Public Class frmXSectionAltEdit
             aftSeg = segments(curseg + 1)
         End If
         '--- Store XML Node in Variable ---
-        xmlNode = CType(segment.GetXMLNode, Xml.XmlNode)
+        xmlNode = segment.GetXMLNode
 
         LoadTreeView()
         PictureBox1.Invalidate()
@@ -1071,7 +1071,7 @@ Public Class frmXSectionAltEdit
             aftSeg = segments(curseg + 1)
         End If
         '--- Store XML Node in Variable ---
-        xmlNode = CType(segment.GetXMLNode, Xml.XmlNode)
+        xmlNode = segment.GetXMLNode
 
         LoadTreeView()
         PictureBox1.Invalidate()
@@ -1197,7 +1197,7 @@ Public Class frmXSectionAltEdit
     End Sub
     Public Overrides Sub OnActivateTab()
 
-        segments = CType(clDoc.segments, Segment())
+        segments = clDoc.segments
         ' The segment count may have shrunk in another tab, so curseg is pulled back inside the
         ' new range before indexing.
         If curseg > clDoc.segCount Then
@@ -1219,7 +1219,7 @@ Public Class frmXSectionAltEdit
             aftSeg = segments(curseg + 1)
         End If
         '--- Store XML Node in Variable ---
-        xmlNode = CType(segment.GetXMLNode, Xml.XmlNode)
+        xmlNode = segment.GetXMLNode
 
         LoadTreeView()
 

@@ -26,7 +26,7 @@ Public Class LinkDesc
         ' imported into _parentDoc.
         Dim xmlstr As String = "<root><LinkDescriptor loc=""0"" ref=""0""/></root>"
         newXmlDoc.LoadXml(xmlstr)
-        childnode = CType(newXmlDoc.DocumentElement, XmlNode).FirstChild
+        childnode = newXmlDoc.DocumentElement.FirstChild
         xmlnode = _parentDoc.ImportNode(childnode, True)
         xmlRef = xmlnode.Attributes.ItemOf("ref")
         ref = xmlRef.Value

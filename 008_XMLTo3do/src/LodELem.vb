@@ -24,7 +24,7 @@ Public Class LodElem
         Dim doc As XmlDocument = New XmlDocument()
         doc.LoadXml("<root><switch>0</switch></root>")
 
-        Dim newNode As XmlNode = DirectCast(doc.DocumentElement, XmlNode).FirstChild
+        Dim newNode As XmlNode = doc.DocumentElement.FirstChild
 
         xmlNode = _parentDoc.ImportNode(newNode, True)
     End Sub
