@@ -652,7 +652,7 @@ Public Class Segment
         Dim rc, DiffFromSegStart As Double
         Dim x0, y0, x1, y1, x2, y2, x3, y3, x4, y4, x5, y5, x6, y6 As Double
         Dim gotaPoint1 As Xml.XmlNode
-        Dim gotaPoint2 As Xml.XmlNode
+        Dim endLatNode As Xml.XmlNode
         Dim node As Xml.XmlNode
         node = xmlNode.FirstChild
         While Not node Is Nothing
@@ -661,9 +661,9 @@ Public Class Segment
                 gotaX1 = node.FirstChild
                 gotaPoint1 = gotaX1.NextSibling
                 gotaPoint1 = gotaPoint1.NextSibling
-                gotaPoint2 = gotaPoint1.NextSibling
+                endLatNode = gotaPoint1.NextSibling
                 DiffFromSegStart = GetValue(gotaX1)
-                EndDiff = GetValue(gotaPoint2) 'ending diff
+                EndDiff = GetValue(endLatNode) 'ending diff
                 latNum = latNum + 1
                 If type = 1 Or type = 2 Then 'curved
                     rc = CenteLine.Radians(270.0)
@@ -1823,7 +1823,7 @@ Public Class Segment
     ''' </summary>
     Public Function GetSegLengthX(ByVal _section As Integer) As Double
         'returns the length of the Segment at the given x-section
-        Dim keepAlt, rv, keepLat, ang As Double
+        Dim keepEndLat, rv, keepLat, ang As Double
         Dim latNum As Integer = 0
 
         If type = 1 Or type = 2 Then
@@ -1840,7 +1840,7 @@ Public Class Segment
                         keepItem = slope.NextSibling
 
                         keepLat = GetValue(gotaX1)
-                        keepAlt = GetValue(keepItem)
+                        keepEndLat = GetValue(keepItem)
                         Exit While
                     Else
                         latNum = latNum + 1
@@ -1854,7 +1854,7 @@ Public Class Segment
             If Angle < CenteLine.Radians(180.0) Then 'left
                 rv = (Math.Sqrt(ang ^ 2) * 2 * CenteLine.pi * Math.Sqrt((Radius - keepLat) ^ 2)) / 360
             Else 'right
-                rv = (Math.Sqrt(ang ^ 2) * 2 * CenteLine.pi * Math.Sqrt((Radius + keepAlt) ^ 2)) / 360
+                rv = (Math.Sqrt(ang ^ 2) * 2 * CenteLine.pi * Math.Sqrt((Radius + keepEndLat) ^ 2)) / 360
             End If
         Else
             rv = Radius
@@ -1942,7 +1942,7 @@ Public Class Segment
     ''' </summary>
     Public Function GetAlt(ByVal _section As Integer, ByVal _begin As Boolean, Optional ByVal _alt As Double = 999999.99)
         'get begin/end alt
-        Dim rv, keepSlope As Double
+        Dim rv, endAlt As Double
         Dim latNum As Integer = 0
         Dim slope2, alt2, lat2 As Xml.XmlNode
 
@@ -1970,8 +1970,8 @@ Public Class Segment
                         If _alt <> 999999.99 Then
                             SetValue(alt2, _alt)
                         End If
-                        keepSlope = GetValue(alt2)
-                        Return keepSlope
+                        endAlt = GetValue(alt2)
+                        Return endAlt
                     End If
                 Else
                     latNum = latNum + 1
@@ -1987,7 +1987,7 @@ Public Class Segment
     ''' </summary>
     Public Function GetLat(ByVal _section As Integer, ByVal _begin As Boolean, Optional ByVal _lat As Double = 999999.99)
         'get begin/end lat
-        Dim rv, keepSlope As Double
+        Dim rv, endLat As Double
         Dim latNum As Integer = 0
         Dim alt2, lat2, slope2 As Xml.XmlNode
 
@@ -2015,8 +2015,8 @@ Public Class Segment
                         If _lat <> 999999.99 Then
                             SetValue(lat2, _lat)
                         End If
-                        keepSlope = GetValue(lat2)
-                        Return keepSlope
+                        endLat = GetValue(lat2)
+                        Return endLat
                     End If
                 Else
                     latNum = latNum + 1
