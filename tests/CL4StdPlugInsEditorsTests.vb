@@ -27,6 +27,13 @@ Public Class CL4StdPlugInsEditorsTests
         Return plugIn.GetDocument()
     End Function
 
+    ' The same track with a copy of the first section of that kind added to one segment's XML.
+    Private Shared Function OpenWithSecond(ByVal f As CL4Lib.CL4Mainform, ByVal dir As String, ByVal seg As Integer, ByVal kind As String) As XmlNode
+        Dim node As XmlNode = OpenSections(f, dir).segments(seg).GetXMLNode()
+        node.AppendChild(node.SelectSingleNode(kind).Clone())
+        Return node
+    End Function
+
     ' The main window shown with its file tabs filling it, as the editor lays it out.
     Private Shared Sub Show(ByVal f As CL4Lib.CL4Mainform)
         f.Controls.OfType(Of TabControl).Single().Dock = DockStyle.Fill
@@ -82,6 +89,87 @@ Public Class CL4StdPlugInsEditorsTests
             ed.LVF.Items(4).Focused = True ' as the click on the row does; the list shows its hint
             EditRow(ed.LVF, ed.LVF.Items(4), "2")
             Assert.Equal({"-5", "-15", "0", "3", "2"}, Values(doc.segments(2).GetXMLNode(), "F_SectionDescriptor"))
+        End Using
+    End Sub
+
+    ' Section 2 of segment 1, which its neighbour (segment 2, both ways round) lacks: both neighbour
+    ' columns are blank, and neither link writes anything into it.
+    <Fact>
+    Public Sub XSectionLinksSkipANeighbourLackingTheSection()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim seg As XmlNode = OpenWithSecond(f, dir, 1, "X_SectionDescriptor")
+            Call New CL4StdPlugIns.XSectionEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmXSectionEdit = Editor(Of CL4StdPlugIns.frmXSectionEdit)(f)
+            ed.tvX.SelectedNode = ed.tvX.Nodes(0).Nodes(1)
+            Assert.Equal({"End Lat:", "-10", ""}, ed.LVX.Items(1).SubItems.Cast(Of ListViewItem.ListViewSubItem).Select(Function(s) s.Text))
+            ed.bnLnkPrev.PerformClick()
+            ed.bnLinkAft.PerformClick()
+            Assert.Equal({"-10", "0", "0", "-10", "0", "0", "1", "0", "2"}, seg.SelectNodes("X_SectionDescriptor")(1).ChildNodes.Cast(Of XmlNode).Select(Function(n) n.InnerText))
+        End Using
+    End Sub
+
+    ' In the other X-section editor: Copy empties the list, then the links; then section 2, which
+    ' the neighbour lacks. Neither section changes.
+    <Fact>
+    Public Sub XSectionAltLinksAfterCopyOrToAMissingSectionChangeNothing()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim doc As CL4Lib.ClTrkDocument = OpenSections(f, dir)
+            Call New CL4StdPlugIns.XSectionAltEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmXSectionAltEdit = Editor(Of CL4StdPlugIns.frmXSectionAltEdit)(f)
+            Dim press As Action(Of ToolBarButton) = Sub(b) Raise(ed.ToolBar2, "OnButtonClick", New ToolBarButtonClickEventArgs(b))
+            ed.tvX.SelectedNode = ed.tvX.Nodes(0).Nodes(0)
+            press(ed.tbCopy)
+            press(ed.tbLnkPrv)
+            press(ed.tbLnkAft)
+            ed.tvX.SelectedNode = ed.tvX.Nodes(0).Nodes(1)
+            press(ed.tbLnkPrv)
+            press(ed.tbLnkAft)
+            For Each section As XmlNode In doc.segments(1).GetXMLNode().SelectNodes("X_SectionDescriptor")
+                Assert.Equal({"-10", "0", "0", "-10", "0", "0", "1", "0", "2"}, section.ChildNodes.Cast(Of XmlNode).Select(Function(n) n.InnerText))
+            Next
+        End Using
+    End Sub
+
+    ' A right click before any surface is chosen offers nothing. Segment 2 gets a second surface,
+    ' which both neighbours lack: linking it changes nothing.
+    <Fact>
+    Public Sub FSectionLinkToNeighbourLackingSurfaceChangesNothing()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim seg As XmlNode = OpenWithSecond(f, dir, 2, "F_SectionDescriptor")
+            Call New CL4StdPlugIns.FSectionEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmFSectionEdit = Editor(Of CL4StdPlugIns.frmFSectionEdit)(f)
+            PopUp(ed.ContextMenu1, ed.tvF)
+            Assert.Empty(ed.ContextMenu1.MenuItems)
+            ed.bnSegUp.PerformClick()
+            ed.tvF.SelectedNode = ed.tvF.Nodes(0).Nodes(1)
+            RightClick(ed.ContextMenu1, ed.tvF, "Link Prev")
+            RightClick(ed.ContextMenu1, ed.tvF, "Link Aft")
+            Assert.Equal({"-20", "-15", "0", "3", "1"}, seg.SelectNodes("F_SectionDescriptor")(1).ChildNodes.Cast(Of XmlNode).Select(Function(n) n.InnerText))
+        End Using
+    End Sub
+
+    ' A value of race.lp is edited, then raceline.lp is chosen and the save declined; choosing
+    ' race.lp again asks no more.
+    <Fact>
+    Public Sub LpSwitchAsksToSaveOnlyOnce()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            OpenSections(f, dir)
+            CL4Lib.CenteLine.setTrackDir(dir)
+            Dim lp As Byte() = New Byte() {1, 2, 3, 4}.Concat(BitConverter.GetBytes(2)).Concat(New Byte(47) {}).ToArray()
+            File.WriteAllBytes(Path.Combine(dir, "race.lp"), lp)
+            File.WriteAllBytes(Path.Combine(dir, "raceline.lp"), lp)
+            Call New CL4StdPlugIns.LPEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmLPEdit = Editor(Of CL4StdPlugIns.frmLPEdit)(f)
+            ed.cbRace.Checked = True
+            ed.tvLP.SelectedNode = ed.tvLP.Nodes(0).Nodes(0).Nodes(0)
+            Dim row As ListViewItem = ed.LVLP.Items.Cast(Of ListViewItem).First(Function(i) i.Text = "Speed")
+            row.Focused = True ' as the click on the row does
+            EditRow(ed.LVLP, row, "7")
+            Using closer As New ModalDriver(DialogResult.No)
+                ed.cbRaceLine.Checked = True
+                ed.cbRace.Checked = True
+                Assert.Equal({"Do you want to save changes first?"}, closer.Texts)
+            End Using
         End Using
     End Sub
 
@@ -219,6 +307,45 @@ Public Class CL4StdPlugInsEditorsTests
             Assert.Null(doc.ImageFile)
             Assert.Equal(0, doc.trkSizX)
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub GeneralSettingsWithANorthAngleThatIsNoNumberChangeNothing()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim doc As CL4Lib.ClTrkDocument = Open(f, dir)
+            Show(f)
+            Using New ModalDriver(Sub(m)
+                                      Dim dlg As CL4StdPlugIns.frmTrackGenEdit = m
+                                      dlg.tbNightRed.Text = "5"
+                                      dlg.tbNorthAngle.Text = "north"
+                                      dlg.bnOK.PerformClick()
+                                  End Sub)
+                Call New CL4StdPlugIns.TrackGenEdit().PerformAction(f)
+            End Using
+            Assert.Equal(1.0, doc.nightred)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TrackWizardLeavesOutATemplateWithNoText()
+        File.WriteAllText(Path.Combine(dir, "CLTrackTemplates.xml"), "<CLTrackTemplates><TrackTemplate><TrackTTF>a.xtf</TrackTTF></TrackTemplate>" &
+            "<TrackTemplate><Text>Plain track</Text><TrackTTF>PlainTrack.xtf</TrackTTF></TrackTemplate></CLTrackTemplates>")
+        Dim offered As Object() = Nothing
+        Dim cwd As String = Environment.CurrentDirectory
+        Environment.CurrentDirectory = dir
+        Try
+            Using f As CL4Lib.CL4Mainform = NewMainform(), driver As New ModalDriver(
+                    Sub(m)
+                        If TypeOf m Is CL4StdPlugIns.frmTrackWiz1 Then CType(m, CL4StdPlugIns.frmTrackWiz1).btnNext.PerformClick()
+                        If TypeOf m Is CL4StdPlugIns.frmTrackWiz2 Then offered = CType(m, CL4StdPlugIns.frmTrackWiz2).cbTemplates.Items.Cast(Of Object).ToArray()
+                    End Sub)
+                Show(f)
+                Call New CL4StdPlugIns.ImportTrackWiz().PerformAction(f)
+            End Using
+        Finally
+            Environment.CurrentDirectory = cwd
+        End Try
+        Assert.Equal({"Plain track"}, offered)
     End Sub
 
     ' Picks a Draw CL tool and drags with the left button held; returns what the form then draws.

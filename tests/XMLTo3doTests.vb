@@ -83,6 +83,16 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
+    Public Sub AnEditOfAnEmptyValueIsSaved()
+        Dim file As String = MakeModel("model.xml", Shape(""))
+        OpenModel(file)
+        window.tv1.SelectedNode = Group().Nodes(0)
+        EditProperty(0, "rear")
+
+        Assert.Equal(New String() {"rear"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+    End Sub
+
+    <Fact>
     Public Sub AModelWithEmptyTextureSlotsIsSavedWithThem()
         Dim file As String = MakeModel("model.xml", System.Text.RegularExpressions.Regex.Replace(Shape("left"), "<TextureDescriptor.*?</TextureDescriptor>", "<TextureDescriptor>[Empty texture]</TextureDescriptor>"))
         OpenModel(file)
@@ -127,6 +137,16 @@ Public Class XMLTo3doTests
         doc.Load(file)
         Assert.Equal("2", doc.DocumentElement.GetAttribute("xmlver"))
         Assert.Equal("tdo", doc.DocumentElement.LocalName)
+    End Sub
+
+    <Fact>
+    Public Sub AFileWithoutAnyObjectOpens()
+        Dim file As String = Path.Combine(dir, "new.xml")
+        System.IO.File.WriteAllText(file, "<tdo xmlver=""2"" />")
+        OpenModel(file)
+
+        Assert.Equal("3do", window.tv1.Nodes(0).Text)
+        Assert.Empty(window.tv1.Nodes(0).Nodes)
     End Sub
 
     <Fact>
@@ -194,6 +214,24 @@ Public Class XMLTo3doTests
 
         Assert.Equal(String.Join("|", Path.Combine(dir, "images"), Path.Combine(dir, "links"), True, False, "-1.5"), shown)
         Assert.Equal(Path.Combine(dir, "links"), utils.GetLinkDir())
+    End Sub
+
+    <Fact>
+    Public Sub OptionsWithANonNumericPlaneZStayOpenAndSaveNothing()
+        Dim imageDir As String = utils.GetImageDir()
+        Dim stayedOpen As Boolean = False
+        Using New ModalDriver(Sub(f)
+                                  Dim options As frmOptions = CType(f, frmOptions)
+                                  options.tbImageDir.Text = Path.Combine(dir, "images")
+                                  options.tbZPlane.Text = "abc"
+                                  options.btnOk.PerformClick()
+                                  stayedOpen = options.Visible
+                              End Sub)
+            window.ToolsOptions.PerformClick()
+        End Using
+
+        Assert.True(stayedOpen)
+        Assert.Equal(imageDir, utils.GetImageDir())
     End Sub
 
     ''' <summary>Opens the tree's context menu on the node, as a right-click does, and returns the item named, or Nothing where it isn't offered.</summary>
@@ -435,6 +473,21 @@ Public Class XMLTo3doTests
     End Sub
 
     <Fact>
+    Public Sub AMorphedVariableWithoutVerticesLeavesTheOthersApplied()
+        Dim empty As String = "<variable><name>rend_damage</name><unk_1>0</unk_1><value>24</value><vert_offset_count>0</vert_offset_count></variable>"
+        OpenModel(MakeModel("model.xml", Shape("car", verts:=MorphVerts().Replace("<variable_count>1</variable_count>", "<variable_count>2</variable_count>" & empty))))
+        window.tv1.SelectedNode = Group().Nodes(0)
+        Try
+            window.rend_damage.PerformClick()
+            window.damage_24.PerformClick()
+            Assert.Contains("6.000000;0.000000;0.000000;,", ExportX(Group().Nodes(0)))
+        Finally
+            window.rend_damage.PerformClick()
+            window.damage_24.PerformClick()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StateAndSwitchValuesAreAdded()
         Dim file As String = MakeModel("model.xml")
         OpenModel(file)
@@ -485,6 +538,36 @@ Public Class XMLTo3doTests
 
         Dim doc As XmlDocument = Saved(file)
         Assert.Equal(Enumerable.Repeat("0", 7).ToArray(), Texts(doc, "//children//*[self::ShapeDescriptor or self::BillboardDescriptor or self::PointLightingDescriptor or self::SelfLightingDescriptor]/@ref"))
+    End Sub
+
+    <Fact>
+    Public Sub ACommentBeforeAChildIsPassedOver()
+        Dim note As String = "<!-- note -->"
+        Dim file As String = MakeModel("model.xml", Transform("<child>" & note & Shape("moved") & "</child>") & _
+            "<BillboardDescriptor ref=""0""><child>" & note & Shape("board") & "</child></BillboardDescriptor>" & _
+            "<PointLightingDescriptor ref=""0""><child>" & note & Shape("lamp") & "</child></PointLightingDescriptor>" & _
+            "<SelfLightingDescriptor ref=""0""><headname>glow</headname><version>1</version>" & Unks(20) & "<child>" & note & Shape("glow") & "</child></SelfLightingDescriptor>")
+        OpenModel(file)
+
+        Assert.Equal(Enumerable.Repeat("Shape", 4).ToArray(), Group().Nodes.Cast(Of TreeNode).Select(Function(n) String.Join("|", Labels(n))).ToArray())
+        Assert.Equal(New String() {"moved", "board", "lamp", "glow"}, Texts(Saved(file), "//ShapeDescriptor/headname"))
+    End Sub
+
+    <Fact>
+    Public Sub ALinkIsPastedIntoAChildElement()
+        Dim file As String = MakeModel("model.xml", "<LinkDescriptor ref=""7"" />" & Transform("<child />") & "<BillboardDescriptor ref=""0""><child /></BillboardDescriptor>" & _
+            "<SelfLightingDescriptor ref=""0""><headname>glow</headname><version>1</version>" & Unks(20) & "<child /></SelfLightingDescriptor>")
+        OpenModel(file)
+        MenuItem(Group().Nodes(0), "Copy").PerformClick()
+        Using driver As New ModalDriver()
+            For i As Integer = 1 To 3
+                MenuItem(Group().Nodes(i), "Paste").PerformClick()
+            Next
+            Assert.Empty(driver.Texts)
+        End Using
+
+        Assert.Equal(Enumerable.Repeat("Link", 3).ToArray(), Group().Nodes.Cast(Of TreeNode).Skip(1).Select(Function(n) String.Join("|", Labels(n))).ToArray())
+        Assert.Equal(3, Saved(file).SelectNodes("/tdo/GroupDescriptor/children/*/child/LinkDescriptor").Count)
     End Sub
 
     <Fact>
