@@ -1333,10 +1333,8 @@ Public Class frmXSectionAltEdit
 #Region " Initialize And Render "
 
 
-    Public Function InitializeGraphics() As Boolean
-
-
-        ' Resources of any earlier device are released before a new one is made.
+    ''' <summary>Releases the font, the ground buffers and the device, where they exist.</summary>
+    Private Sub ReleaseGraphics()
         If Not drawingFont Is Nothing Then
             drawingFont.Dispose(Me, Nothing)
             drawingFont = Nothing
@@ -1353,6 +1351,13 @@ Public Class frmXSectionAltEdit
             device.Dispose()
             device = Nothing
         End If
+    End Sub
+
+    Public Function InitializeGraphics() As Boolean
+
+
+        ' Resources of any earlier device are released before a new one is made.
+        ReleaseGraphics()
 
         ' Initialize the font's internal textures
         drawingFont = New GraphicsFont("Arial", System.Drawing.FontStyle.Bold)
@@ -1854,25 +1859,7 @@ Public Class frmXSectionAltEdit
                 bMin = True
 
 
-                If Not device Is Nothing Then
-                    device.Dispose()
-                    device = Nothing
-                End If
-
-                If Not groundVertexBuffer Is Nothing Then
-                    groundVertexBuffer.Dispose()
-                    groundVertexBuffer = Nothing
-                End If
-
-                If Not groundIndexBuffer Is Nothing Then
-                    groundIndexBuffer.Dispose()
-                    groundIndexBuffer = Nothing
-                End If
-
-                If Not Me.drawingFont Is Nothing Then
-                    drawingFont.Dispose(sender, e)
-                    drawingFont = Nothing
-                End If
+                ReleaseGraphics()
 
             Else
 
@@ -1887,30 +1874,10 @@ Public Class frmXSectionAltEdit
                     resizepass1 = False
                 End If
 
-                ' Everything tied to the old device is released before InitializeGraphics makes a
+                ' InitializeGraphics releases everything tied to the old device before it makes a
                 ' new one. Render then recreates the ground buffers because they are left as
                 ' Nothing.
                 If Not device Is Nothing Then
-
-                    device.Dispose()
-                    device = Nothing
-
-                    If Not groundVertexBuffer Is Nothing Then
-                        groundVertexBuffer.Dispose()
-                        groundVertexBuffer = Nothing
-                    End If
-
-                    If Not groundIndexBuffer Is Nothing Then
-                        groundIndexBuffer.Dispose()
-                        groundIndexBuffer = Nothing
-                    End If
-
-
-                    If Not Me.drawingFont Is Nothing Then
-                        drawingFont.Dispose(sender, e)
-                        drawingFont = Nothing
-                    End If
-
 
                     InitializeGraphics()
 
