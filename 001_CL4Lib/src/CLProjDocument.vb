@@ -55,6 +55,7 @@ Public Class CLProjDocument
             stream = System.IO.File.Open(ProjFileName, System.IO.FileMode.Open)
 
             Dim bformatter As New BinaryFormatter
+            bformatter.Binder = New ProjFileBinder
 
             Try
                 ProjFile = bformatter.Deserialize(stream)
@@ -84,5 +85,21 @@ Public Class CLProjDocument
         End If
     End Sub
 
+    ''' <summary>
+    ''' A project file holds one ProjFile and its strings; any other type named in the file is
+    ''' refused before it is made.
+    ''' </summary>
+    Private Class ProjFileBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Select Case typeName
+                Case GetType(ProjFile).FullName
+                    Return GetType(ProjFile)
+                Case GetType(String()).FullName
+                    Return GetType(String())
+            End Select
+            Throw New System.Runtime.Serialization.SerializationException("Not a project file: " & typeName)
+        End Function
+    End Class
 
 End Class
