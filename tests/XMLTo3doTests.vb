@@ -578,6 +578,18 @@ Public Class XMLTo3doTests
         Assert.Equal(New String() {"AnimatedTransform", "Switches"}, Labels(Group().Nodes(0)))
     End Sub
 
+    ' An older file without lodArray, where a comment follows unk_12: its switch moves into a new lodArray.
+    <Fact>
+    Public Sub ALodSwitchWithoutLodArrayBehindACommentIsLoaded()
+        Dim file As String = MakeModel("model.xml", "<LodSwitchDescriptor ref=""0""><headname>lod</headname><version>1</version>" & Unks(8) & "<childcount>0</childcount>" & _
+            "<unk_9>0</unk_9><unk_10>0</unk_10><unk_11>0</unk_11><unk_12>0</unk_12><!-- near --><switch>5</switch><children /></LodSwitchDescriptor>")
+        Assert.True(Threading.Tasks.Task.Run(Sub() Call New tdo().open3doXmlFile(file)).Wait(10000), "the file was still loading after 10 s")
+        OpenModel(file)
+
+        Assert.Equal(New String() {"Switch"}, Labels(Group().Nodes(0).Nodes(0)))
+        Assert.Equal(New String() {"5"}, Texts(Saved(file), "//LodSwitchDescriptor/lodArray/switch"))
+    End Sub
+
     <Fact>
     Public Sub AFanCountsAndExportsItsOwnTriangles()
         Dim fan As String = "<TriFanDescriptor ref=""0""><headname>fan</headname><version>1</version><unk_1>0</unk_1><vert_count>4</vert_count><vert>0</vert><vert>1</vert><vert>2</vert><vert>1</vert></TriFanDescriptor>"

@@ -153,17 +153,19 @@ Public Class LodSwitchDesc
 				switcharr(x) = New LodElem(switches(x))
 			Next
 
-			' The search starts again from unk_12 on each pass because a removed node no
-			' longer has a usable NextSibling.
+			' Each pass looks after the last node kept, because a removed node no longer has a
+			' usable NextSibling.
+			Dim kept As Xml.XmlNode = xmlNode.SelectSingleNode("unk_12")
 			Do
-				tmp = xmlNode.SelectSingleNode("unk_12")
-				tmp = tmp.NextSibling
+				tmp = kept.NextSibling
 				If tmp Is Nothing OrElse (tmp.LocalName = "children" Or tmp.LocalName = "lodArray") Then
 					Exit Do
 				End If
 
 				If tmp.LocalName.StartsWith("switch") Then
 					xmlNode.RemoveChild(tmp)
+				Else
+					kept = tmp
 				End If
 			Loop
 		End If
