@@ -125,6 +125,20 @@ Public Class CL4LibModelTests
         AssertNear(lineCentre, MarkCentre(Sub(g) rec.Draw(g)))
     End Sub
 
+    ' A TSD half a metre past the track's end is drawn there, on the last segment; one whose
+    ' texture has no file name loads and is drawn with the placeholder.
+    <Fact>
+    Public Sub TsdPastTheTrackEndOrWithoutTextureNameIsDrawn()
+        Dim doc As ClTrkDocument = NewTrack(dir, 1, TsdXml(2 * HalfRightCurve + 0.5, 0), TsdXml(HalfRightCurve, 5).Replace("road.tga", ""))
+        Using img As New Bitmap(2, 2)
+            Using g As Graphics = Graphics.FromImage(img)
+                g.Clear(Color.Black)
+            End Using
+            AssertNear(New PointF(50, 50.5F), MarkCentre(Sub(g) doc.tsds(0).DrawTSD(g, doc.segments, doc.segCount, img)))
+            AssertNear(LeftOfRightCurve, MarkCentre(Sub(g) doc.tsds(1).DrawTSD(g, doc.segments, doc.segCount, img)))
+        End Using
+    End Sub
+
     <Fact>
     Public Sub SaveWritesAddedTrackDetails()
         Dim doc As ClTrkDocument = NewTrack(dir, 2, TsdXml(5, 0))

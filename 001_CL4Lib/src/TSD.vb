@@ -66,12 +66,12 @@ Public Class TSD
         End If
 
         tmpString = Trim(tsdApperance.GetTexFileName1)
-        ' Swaps the last four characters for ".bmp", so "road.tga" becomes "road.bmp". This runs
-        ' outside the Try, so a name shorter than four characters throws here.
-        tmpString = tmpString.Substring(0, tmpString.Length - 4)
-        tmpString = tmpString + ".bmp"
-        ' A missing or unreadable file is ignored and tsdBMP stays Nothing.
+        ' Swaps the last four characters for ".bmp", so "road.tga" becomes "road.bmp". A name
+        ' shorter than four characters, or a missing or unreadable file, is ignored and tsdBMP
+        ' stays Nothing.
         Try
+            tmpString = tmpString.Substring(0, tmpString.Length - 4)
+            tmpString = tmpString + ".bmp"
             tsdBMP = New System.Drawing.Bitmap(system.Drawing.Image.FromFile(IO.Path.Combine(trkDir, tmpString)))
         Catch
 
@@ -235,6 +235,8 @@ Public Class TSD
                     Exit For
                 End If
             Next
+            ' A DLong at or past the track's end falls on the last segment.
+            If q = _segcount Then q -= 1
             ' After the loop, q + 1 is the segment holding DLong and tmpCent becomes its starting
             ' distance. Segments are read from index 1 up to _segcount. Example: lengths 100 and
             ' 50 with DLong 120 stop at q = 1, so tmpCent = 100 and tmpD = 20.
