@@ -130,6 +130,24 @@ Public Class CL4StdPlugInsEditorsTests
         End Using
     End Sub
 
+    ' Segment 1's surface gets an appearance and texture coordinates without the two optional
+    ' nodes: the editor lists them.
+    <Fact>
+    Public Sub FSectionWithTextureCoordsLackingOptionalNodesOpens()
+        Using f As CL4Lib.CL4Mainform = NewMainform()
+            Dim surface As XmlNode = OpenSections(f, dir).segments(1).GetXMLNode().SelectSingleNode("F_SectionDescriptor")
+            Dim parts As New XmlDocument
+            parts.LoadXml("<p>" & CL4LibModelTests.TsdXml(0, 0) & "<TexCoords><v>4</v><v>3</v>" & String.Concat(Enumerable.Repeat("<c><n>0</n></c>", 24)) & "</TexCoords></p>")
+            surface.AppendChild(surface.OwnerDocument.ImportNode(parts.SelectSingleNode("p/TSD/Apperance"), True))
+            surface.AppendChild(surface.OwnerDocument.ImportNode(parts.SelectSingleNode("p/TexCoords"), True))
+            Call New CL4StdPlugIns.FSectionEdit().PerformAction(f)
+            Dim ed As CL4StdPlugIns.frmFSectionEdit = Editor(Of CL4StdPlugIns.frmFSectionEdit)(f)
+            Dim coords As TreeNode = ed.tvF.Nodes(0).Nodes(0).Nodes(1)
+            Assert.Equal("Texture Coords", coords.Text)
+            Assert.Equal(22, coords.Nodes.Count)
+        End Using
+    End Sub
+
     ' A right click before any surface is chosen offers nothing. Segment 2 gets a second surface,
     ' which both neighbours lack: linking it changes nothing.
     <Fact>

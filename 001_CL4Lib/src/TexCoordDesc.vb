@@ -26,8 +26,9 @@ Public Class TexCoordDesc
 
         For i = 0 To 1
             childnode = childnode.NextSibling
-            ' A missing optional node leaves its slot as Nothing.
-            If Not childnode Is Nothing Then evilSlots(i) = New Evil(childnode)
+            ' A missing optional node leaves its slot, and any after it, as Nothing.
+            If childnode Is Nothing Then Exit For
+            evilSlots(i) = New Evil(childnode)
         Next
     End Sub
 
