@@ -298,6 +298,10 @@ Public Class CL4LibModelTests
         Assert.Equal(6, recs.Length)
         Assert.Equal(6.0, CDbl(recs(5).getLatoffset))
         Assert.Equal(2.0, CDbl(recs(5).getLength))
+        ' it is drawn 10 m along the track, where a record loaded at that distance is drawn
+        Dim doc As ClTrkDocument = NewTrack(dir, 2)
+        Dim loaded As New LPRec(0, 0, 6, 0, 0, 0, 10, doc.segments, doc.segCount)
+        AssertNear(MarkCentre(Sub(g) loaded.Draw(g)), MarkCentre(Sub(g) recs(5).Draw(g)))
     End Sub
 
     <Fact>
@@ -309,6 +313,10 @@ Public Class CL4LibModelTests
             Assert.Equal(10, recs.Length)
             Assert.Equal(1.0, CDbl(recs(0).getLatoffset))
             Assert.Equal(4.5, CDbl(recs(7).getLatoffset), 4)
+            ' the last, past every sample, between the last sample and the first one lap on
+            Assert.Equal(3.0, CDbl(recs(9).getLatoffset), 4)
+            ' no sample near the start line: no record
+            Assert.Empty(ImportTel(12, True, 5, 1, 7, 2))
         End Using
     End Sub
 

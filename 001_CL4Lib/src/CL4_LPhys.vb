@@ -277,14 +277,17 @@ Public Class LPFile
         milptel.Close()
 
         milp = New LPTelInterPol(midata, mirecnum, milplen)
-        If _interpol = False Then nRecLen = mirecnum
+        ' Without interpolation, or with no line kept to interpolate from, there is one record for
+        ' each kept line.
+        If _interpol = False Or mirecnum = 0 Then nRecLen = mirecnum
         ReDim Preserve lpRecs(nRecLen)
         If _interpol = True Then
             reclen = milplen / nRecLen
             milp.SetLen(reclen)
             For loopcount = 1 To nRecLen
 
-                lpRecs(loopcount - 1) = New LPRec(0, 0, 0, 0, 0, 0, 0, segments, segcount)
+                ' Each record is placed on the track at the distance it ends at.
+                lpRecs(loopcount - 1) = New LPRec(0, 0, 0, 0, 0, 0, singlenum + reclen, segments, segcount)
                 milp.GetNextInterPol()
 
                 If _speed = True Then
@@ -312,7 +315,7 @@ Public Class LPFile
             reclen = milplen / nRecLen
 
             For loopcount = 1 To nRecLen
-                lpRecs(loopcount - 1) = New LPRec(0, 0, 0, 0, 0, 0, 0, segments, segcount)
+                lpRecs(loopcount - 1) = New LPRec(0, 0, 0, 0, 0, 0, singlenum + midata(loopcount - 1).getLen, segments, segcount)
                 If _speed = True Then
                     lpRecs(loopcount - 1).getSpeed((midata(loopcount - 1).getSpeed / 100) * 3.1 * 5) 'this isn't quite working correcty.
                 End If

@@ -59,10 +59,9 @@ Public Class LPTelInterPol
 				Exit For
 			End If
 		Next
-		' Past every record, the span wraps from the second-to-last record to the first, moved on
-		' by trkLen.
+		' Past every record, the span wraps from the last record to the first, moved on by trkLen.
 		If nexti = reccount Then
-			prevrec = recs(reccount - 2)
+			prevrec = recs(reccount - 1)
 			prevdlong = CSng(prevrec.getDlong())
 			nextrec = recs(0)
 			nextdlong = CSng(nextrec.getDlong() + trkLen)
