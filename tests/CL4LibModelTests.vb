@@ -105,6 +105,15 @@ Public Class CL4LibModelTests
         Assert.Equal(-90.0, CDbl(doc.segments(1).GetAngleDegrees()), 6)
     End Sub
 
+    ' A straight made a left 90 of radius 10 from (0,0) ends at (10,10).
+    <Fact>
+    Public Sub AStraightSetToACurveEndsOnTheCurve()
+        Dim doc As ClTrkDocument = NewTrack(dir, 2)
+        doc.segments(2).SetAll(0, 0, 0, CenteLine.Radians(90), 10, 1)
+        Assert.Equal(1, CInt(doc.segments(2).GetSegType))
+        Assert.Equal(10.0, CDbl(doc.segments(2).GetEY()), 6)
+    End Sub
+
     <Fact>
     Public Sub RightCurvePlacesTsdAndLpRecordOnTheCurve()
         ' The TSD's texture road.bmp, black, is in the image folder; the placeholder given is clear,

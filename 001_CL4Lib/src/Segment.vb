@@ -137,6 +137,7 @@ Public Class Segment
         Angle = _angle
         Radius = _radius
         If _type = 1 Or _type = 2 Then
+            type = _type
             ' An angle on the wrong side is mirrored to 360 minus it. Example: 270 degrees with
             ' type 1 becomes 90.
             If _type = 1 And Angle >= CenteLine.Radians(180.0) Then
