@@ -216,6 +216,25 @@ Public Class XMLTo3doTests
         Assert.Equal(Path.Combine(dir, "links"), utils.GetLinkDir())
     End Sub
 
+    ' With the preview off from the start, a file is opened and the window resized: the preview
+    ' box follows the window.
+    <Fact>
+    Public Sub WithThePreviewOffFromTheStartTheWindowResizes()
+        utils.SetPreview(0)
+        Try
+            Using w As New frmXMLToThreedo()
+                w.Show()
+                Using New ModalDriver(Sub(f) ModalDriver.ChooseFile(f, MakeModel("model.xml")))
+                    w.FileOpen.PerformClick()
+                End Using
+                w.Width += 50
+                Assert.Equal(w.Width - w.pb3d.Left, w.pb3d.Width)
+            End Using
+        Finally
+            utils.SetPreview(1)
+        End Try
+    End Sub
+
     <Fact>
     Public Sub OptionsWithANonNumericPlaneZStayOpenAndSaveNothing()
         Dim imageDir As String = utils.GetImageDir()

@@ -294,6 +294,9 @@ Public Class frmXMLToThreedo
             If (time - lastTime > 1.0F) And ((oldwidth <> pb3d.Width) Or (oldheight <> pb3d.Height)) Then
                 device.Dispose()
                 device = Nothing
+                ' Dropped so that the ground buffers are built again on the new device below.
+                groundVertexBuffer = Nothing
+                groundIndexBuffer = Nothing
                 InitializeGraphics()
                 ' Geometry belongs to the device it was built on, so the current node's
                 ' geometry is rebuilt on the new device.
@@ -497,6 +500,9 @@ Public Class frmXMLToThreedo
                 device.Dispose()
                 device = Nothing
             End If
+            ' Dropped so the next Render builds ground buffers on the new device.
+            groundVertexBuffer = Nothing
+            groundIndexBuffer = Nothing
             saveFileDialog.Dispose()        'Dispose control
             InitializeGraphics()
             tv1.Nodes.Item(0).ExpandAll()
@@ -1064,6 +1070,9 @@ Public Class frmXMLToThreedo
                 device.Dispose()
                 device = Nothing
             End If
+            ' Dropped so the next Render builds ground buffers on the new device.
+            groundVertexBuffer = Nothing
+            groundIndexBuffer = Nothing
             node = _object.GetXmlNode()
             openFileDialog = New OpenFileDialog()
             openFileDialog.InitialDirectory = utils.GetFilePath()
@@ -1195,7 +1204,7 @@ Public Class frmXMLToThreedo
         If Not curNode Is Nothing Then
             Dim _object As Object
             _object = curNode.Tag
-            If Not _object Is Nothing Then
+            If Not _object Is Nothing And Not device Is Nothing Then
                 _object.CreateGeometry(device)
                 objectRadius = _object.GetRadius()
                 arcBall.Radius = objectRadius
