@@ -138,6 +138,10 @@ Public Class frmXMLToThreedo
                 'The control that Direct3D renders to
                 presentParams.DeviceWindow = Me.pb3d
                 objectRadius = 20.0F
+                ' Ground buffers belong to the device they were built on, so the next Render
+                ' builds them again on this one.
+                groundVertexBuffer = Nothing
+                groundIndexBuffer = Nothing
                 device = New Device(0, DeviceType.Hardware, pb3d, CreateFlags.SoftwareVertexProcessing, presentParams)
 
                 ' Hook the device reset event
@@ -294,9 +298,6 @@ Public Class frmXMLToThreedo
             If (time - lastTime > 1.0F) And ((oldwidth <> pb3d.Width) Or (oldheight <> pb3d.Height)) Then
                 device.Dispose()
                 device = Nothing
-                ' Dropped so that the ground buffers are built again on the new device below.
-                groundVertexBuffer = Nothing
-                groundIndexBuffer = Nothing
                 InitializeGraphics()
                 ' Geometry belongs to the device it was built on, so the current node's
                 ' geometry is rebuilt on the new device.
@@ -500,9 +501,6 @@ Public Class frmXMLToThreedo
                 device.Dispose()
                 device = Nothing
             End If
-            ' Dropped so the next Render builds ground buffers on the new device.
-            groundVertexBuffer = Nothing
-            groundIndexBuffer = Nothing
             saveFileDialog.Dispose()        'Dispose control
             InitializeGraphics()
             tv1.Nodes.Item(0).ExpandAll()
@@ -1070,9 +1068,6 @@ Public Class frmXMLToThreedo
                 device.Dispose()
                 device = Nothing
             End If
-            ' Dropped so the next Render builds ground buffers on the new device.
-            groundVertexBuffer = Nothing
-            groundIndexBuffer = Nothing
             node = _object.GetXmlNode()
             openFileDialog = New OpenFileDialog()
             openFileDialog.InitialDirectory = utils.GetFilePath()
